@@ -739,7 +739,7 @@ Partial Public Class FimtExtension
         End Set
     End Property
 
-    Private Property IIncidentInfo_Layer(ByVal elayer As FIMTLayers) As IFeatureLayer Implements IIncidentInfo.Layer
+    Private Property IIncidentInfo_Layer(ByVal elayer As FIMTLayers) As IFeatureLayer Implements IIncidentInfo.IncidentLayer
         Get
             On Error Resume Next
             If mdctFIMTLayers.ContainsKey(CStr(elayer)) Then
