@@ -40,6 +40,15 @@ Public Class UpdatePerimeterExtension
         End Get
     End Property
 
+    ''' <summary>
+    ''' Keeps the application for the sync classes and joins the editor's change and delete events.
+    ''' </summary>
+    Protected Overrides Sub OnStartup()
+        mMXApp = My.ArcMap.ThisApplication
+        AddHandler EditorEvents.OnChangeFeature, AddressOf mEditEvents_OnChangeFeature
+        AddHandler EditorEvents.OnDeleteFeature, AddressOf mEditEvents_OnDeleteFeature
+    End Sub
+
 #Region "Event_Methods"
 
     ''' <summary>

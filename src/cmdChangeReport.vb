@@ -148,8 +148,8 @@ Public NotInheritable Class cmdChangeReport
             Hdr1Str = "SnapshotDate, SnapshotTime"                          'Sort by date and time
             With TabSort                                                    'Set Sort Object Parameters
                 .Fields = Hdr1Str                                           '
-                .set_Ascending("SnapshotDate", True)                 '
-                .set_Ascending("SnapshotTime", True)                 '
+                .Ascending("SnapshotDate") = True                 '
+                .Ascending("SnapshotTime") = True                 '
                 .QueryFilter = Query                                        '
                 .Table = TabCls                                             '
             End With                                                        '

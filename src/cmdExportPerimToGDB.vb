@@ -194,7 +194,7 @@ Public NotInheritable Class cmdExportPerimToGDB
                 Exit Sub
             End If
             'Create an access personal geodatabase
-            Dim pWSFactoryType As Type = Type.GetTypeFromProgID("esriDataSourcesGDB.AccessWorkspaceFactory")
+            Dim pWSFactoryType As Type = CreateObject("esriDataSourcesGDB.AccessWorkspaceFactory").GetType()
             Dim pWorkspaceFactory As IWorkspaceFactory = DirectCast(Activator.CreateInstance(pWSFactoryType), IWorkspaceFactory)
             ' Creates the geodatabase the check above tested, OutPath\PerimFileName.mdb; only its
             ' name is returned, and the converter opens it through that name.

@@ -200,7 +200,7 @@ Public NotInheritable Class cmdExportToShape
             Dim pOutWrksp As IWorkspace
             Dim pOutWrkspEdit As IWorkspaceEdit
             Dim domain As IDomain
-            Dim comType As Type = Type.GetTypeFromProgID("esriDataSourcesFile.ShapefileWorkspaceFactory")
+            Dim comType As Type = CreateObject("esriDataSourcesFile.ShapefileWorkspaceFactory").GetType()
             Dim pFromFeat As IFeature
             Dim pFromFC_Cursor As IFeatureCursor = Nothing
             Dim pToFeat As IFeature
@@ -327,7 +327,7 @@ Public NotInheritable Class cmdExportToShape
                                     ByRef ChgFileName As String) As IFeatureClass
         Dim outDataset As IDataset = Nothing
         Try
-            Dim comType As Type = Type.GetTypeFromProgID("esriDataSourcesFile.ShapefileWorkspaceFactory")
+            Dim comType As Type = CreateObject("esriDataSourcesFile.ShapefileWorkspaceFactory").GetType()
             Dim pInShapeFC As IFeatureClass          'create a new object
             Dim pOutShapeFC As IFeatureClass
             Dim pInDataset As IDataset          'create a new object

@@ -54,7 +54,7 @@ Public NotInheritable Class cmdIncidentInfo
             Dim DeclinatioSites As Boolean
 
             Dim SiteCodes As ListDictionary
-            Dim acomtype As Type = Type.GetTypeFromProgID("esriDataSourcesGDB.AccessWorkspaceFactory")
+            Dim acomtype As Type = CreateObject("esriDataSourcesGDB.AccessWorkspaceFactory").GetType()
             Dim oWorkFact As IWorkspaceFactory = CType(System.Activator.CreateInstance(acomtype), IWorkspaceFactory)
             Dim strDbPath As String = ResourceFolder + "FIMT_Template.mdb"
             Dim oFeatWrkspc As IWorkspace

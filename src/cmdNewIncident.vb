@@ -217,8 +217,8 @@ Public NotInheritable Class cmdNewIncident
 
             ' The template is always opened with the Access factory because it is a .mdb. Only the
             ' target factory depends on sType.
-            Dim fileGDBFactoryType As System.Type = System.Type.GetTypeFromProgID("esriDataSourcesGDB.AccessWorkspaceFactory")
-            Dim fileGDBFileFactoryType As System.Type = System.Type.GetTypeFromProgID("esriDataSourcesGDB.FileGDBWorkspaceFactory")
+            Dim fileGDBFactoryType As System.Type = CreateObject("esriDataSourcesGDB.AccessWorkspaceFactory").GetType()
+            Dim fileGDBFileFactoryType As System.Type = CreateObject("esriDataSourcesGDB.FileGDBWorkspaceFactory").GetType()
 
             Dim pWSF As IWorkspaceFactory
             Dim pTempWSF As IWorkspaceFactory = (CType(Activator.CreateInstance(fileGDBFactoryType), IWorkspaceFactory))

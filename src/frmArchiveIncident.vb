@@ -20,6 +20,26 @@ Friend Class frmArchiveIncident
         isCancelled = False
         Me.Hide()
     End Sub
+    ''' <summary>
+    ''' Picks the folder the archive is written to; cancelling keeps the path shown.
+    ''' </summary>
+    Private Sub cmdBrowse_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+        Try
+            Dim pEnumGx As ESRI.ArcGIS.Catalog.IEnumGxObject = Nothing
+            Dim pDialog As ESRI.ArcGIS.CatalogUI.IGxDialog = New ESRI.ArcGIS.CatalogUI.GxDialog
+            With pDialog
+                .ObjectFilter = New ESRI.ArcGIS.CatalogUI.GxFilterBasicTypes
+                .AllowMultiSelect = False
+                .Title = "Archive Folder"
+                .ButtonCaption = "Select"
+            End With
+            If pDialog.DoModalOpen(0, pEnumGx) Then
+                txtPath.Text = pEnumGx.Next().FullName
+            End If
+        Catch ex As Exception
+            LogError(ex.ToString)
+        End Try
+    End Sub
     Private Sub radDb_CheckedChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles radDb.CheckedChanged
         ' Unchecking the other button raises its handler, which sees Checked False and does
         ' nothing, so the two never loop.

@@ -331,7 +331,7 @@ Partial Friend Class frmFIMTInfo
             Dim factoryType As Type
             ' An unregistered ProgID gives Nothing here, and CreateInstance then throws into the
             ' catch.
-            factoryType = Type.GetTypeFromProgID("esriDataSourcesGDB.AccessWorkspaceFactory")
+            factoryType = CreateObject("esriDataSourcesGDB.AccessWorkspaceFactory").GetType()
             Dim workspaceFactory = TryCast(Activator.CreateInstance(factoryType), IWorkspaceFactory)
 
             'get a reference to the workspace
@@ -691,6 +691,27 @@ Partial Friend Class frmFIMTInfo
 		End If
 	End Sub
 
+
+	''' <summary>
+	''' Picks the folder the new incident geodatabase is written to; cancelling keeps the path.
+	''' </summary>
+	Private Sub cmdBrowse_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+		Try
+			Dim pEnumGx As ESRI.ArcGIS.Catalog.IEnumGxObject = Nothing
+			With dialog
+				.ObjectFilter = New GxFilterBasicTypes
+				.AllowMultiSelect = False
+				.Title = "Incident Geodatabase Folder"
+				.ButtonCaption = "Select"
+			End With
+			If dialog.DoModalOpen(0, pEnumGx) Then
+				IncGDBPath = pEnumGx.Next().FullName
+				UpdateGdbName()
+			End If
+		Catch ex As Exception
+			LogError(ex.ToString)
+		End Try
+	End Sub
 	Public Sub UpdateGdbName(Optional ByVal [override] As Boolean = False)
 		If mMode = FIMTINFOMODE.FIMTINFOMODE_NEW OrElse [override] Then
 			' For example, path "D:\Fires", name "Ridge" and type "gdb" give "D:\Fires\Ridge.gdb".

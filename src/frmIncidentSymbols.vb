@@ -608,6 +608,39 @@ Friend Class frmIncidentSymbols
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Multiplies the text symbol's size by Multiplier; the symbol is changed in place.
+    ''' </summary>
+    Private Sub ScaleTextSymbol(ByRef pTxtSym As ESRI.ArcGIS.Display.ITextSymbol, ByRef Multiplier As Double)
+        Try
+            pTxtSym.Size = pTxtSym.Size * Multiplier
+        Catch ex As Exception
+            LogError(ex.ToString)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Multiplies the marker symbol's size by Multiplier; the symbol is changed in place.
+    ''' </summary>
+    Private Sub ScaleAnyMarker(ByRef QBSym As ESRI.ArcGIS.Display.IMarkerSymbol, ByRef Multiplier As Double)
+        Try
+            QBSym.Size = QBSym.Size * Multiplier
+        Catch ex As Exception
+            LogError(ex.ToString)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Multiplies the line symbol's width by Multiplier; the symbol is changed in place.
+    ''' </summary>
+    Private Sub ScaleAnyLine(ByRef LS As ESRI.ArcGIS.Display.ILineSymbol, ByRef Multiplier As Double)
+        Try
+            LS.Width = LS.Width * Multiplier
+        Catch ex As Exception
+            LogError(ex.ToString)
+        End Try
+    End Sub
+
     Private Sub IncrementLineMarkers(ByRef FLayer As ESRI.ArcGIS.Carto.IFeatureLayer, ByRef Multiplier As Double)
         Try
         Catch ex As Exception

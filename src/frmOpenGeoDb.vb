@@ -69,9 +69,9 @@ Friend Class frmOpenGeoDb
             If bExists Then
                 ' Both factories are created by ProgID and both get asked, so either kind of
                 ' workspace is accepted.
-                pType = GetTypeFromProgID("esriDataSourcesGDB.AccessWorkspaceFactory")
+                pType = CreateObject("esriDataSourcesGDB.AccessWorkspaceFactory").GetType()
                 Dim pType2 As Type
-                pType2 = GetTypeFromProgID("esriDataSourcesGDB.FileGDBWorkspaceFactory")
+                pType2 = CreateObject("esriDataSourcesGDB.FileGDBWorkspaceFactory").GetType()
                 pWorkspaceFactory = Activator.CreateInstance(pType)
                 pWSFactory2 = CType(Activator.CreateInstance(pType2), IWorkspaceFactory)
                 bIsAccdb = pWorkspaceFactory.IsWorkspace(txtPath.Text)

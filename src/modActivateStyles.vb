@@ -16,7 +16,7 @@ Module modActivateStyles
             Dim sMonoStyleName As String
             Dim i As Short
 
-            oGalleryType = Type.GetTypeFromProgID("esriFramework.StyleGallery")
+            oGalleryType = CreateObject("esriFramework.StyleGallery").GetType()
             oGalleryObj = Activator.CreateInstance(oGalleryType)
             oGallery = CType(oGalleryObj, IStyleGallery)
             oGalleryStorage = CType(oGallery, IStyleGalleryStorage)

@@ -122,4 +122,9 @@ Public Module modCom_CVDSupport
             Return 0
         End Try
     End Function
+    'This function will return the coded value domain of the given name from the workspace
+    Public Function GetDomainFromWorkspace(ByVal pWorkspace As IWorkspace, ByVal sDomainName As String) As ICodedValueDomain
+        Dim pWorkspaceDomains As IWorkspaceDomains = CType(pWorkspace, IWorkspaceDomains)
+        GetDomainFromWorkspace = CType(pWorkspaceDomains.DomainByName(sDomainName), ICodedValueDomain)
+    End Function
 End Module

@@ -37,4 +37,11 @@ Public Module modExtensionNETGlobals
     FIMTUnivTransMercator
   End Enum
 
+  ''' <summary>
+  ''' The geometry type (esriGeometryType) that IsRightFeatureType compares for a FIMT layer.
+  ''' </summary>
+  Public Enum enumFimtIdLayer
+    FireLine = 3
+  End Enum
+
 End Module

@@ -6,4 +6,8 @@ Public Module modResources
 
   Public ResourceFolder As String
 
+  ' The Data folder below the application folder, with the separators around it, as
+  ' modActivateStyles joins it to My.Application.Info.DirectoryPath.
+  Public Const gsResourceFolder As String = "\Data\"
+
 End Module

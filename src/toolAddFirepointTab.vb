@@ -412,6 +412,36 @@ Partial Public NotInheritable Class toolAddFirepointTab
 
     End Sub
     ''' <summary>
+    ''' Lays strArr (columns by rows, headers in row 0) out as fixed-width text for a monospaced
+    ''' font: each column is padded by PadString to its widest value, columns are two spaces
+    ''' apart and each row ends with a line break.
+    ''' </summary>
+    Private Function CreateFlatTable(ByVal iNumCols As Integer) As String
+        Try
+            Dim iCol As Integer
+            Dim iRow As Integer
+            Dim iWidth(iNumCols - 1) As Short
+            Dim sLine As String
+            Dim sTable As String = ""
+            For iCol = 0 To iNumCols - 1
+                For iRow = 0 To UBound(strArr, 2)
+                    If Len(Trim(strArr(iCol, iRow))) > iWidth(iCol) Then iWidth(iCol) = Len(Trim(strArr(iCol, iRow)))
+                Next iRow
+            Next iCol
+            For iRow = 0 To UBound(strArr, 2)
+                sLine = ""
+                For iCol = 0 To iNumCols - 1
+                    sLine = sLine & PadString(strArr(iCol, iRow), iWidth(iCol)) & "  "
+                Next iCol
+                sTable = sTable & RTrim(sLine) & vbCrLf
+            Next iRow
+            CreateFlatTable = sTable
+        Catch ex As Exception
+            LogError(ex.ToString)
+            CreateFlatTable = ""
+        End Try
+    End Function
+    ''' <summary>
     ''' Numbers are right-aligned and text is left-aligned, both within inWidth. For example, "12"
     ''' at width 5 gives "   12". A value longer than inWidth gets a negative pad count, so it is
     ''' returned trimmed but not cut.
@@ -546,7 +576,7 @@ Partial Public NotInheritable Class toolAddFirepointTab
             Dim pInputPoint As IPoint
             pGeoCoordSys = pSpatialRefFactory.CreateGeographicCoordinateSystem(esriSRGeoCSType.esriSRGeoCS_WGS1984)
 
-            pInputPoint = New Point
+            pInputPoint = New ESRI.ArcGIS.Geometry.Point
             pInputPoint.X = dLon
             pInputPoint.Y = dLat
             pInputPoint.SpatialReference = pGeoCoordSys

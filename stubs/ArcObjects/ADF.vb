@@ -134,6 +134,17 @@ Namespace ESRI.ArcGIS.ADF
 
 End Namespace
 
+Namespace ESRI.ArcGIS.ADF.COMSupport
+
+    ''' <summary>Pictures for command faces: the stand-in hands the bitmap on as it is.</summary>
+    Public NotInheritable Class OLE
+        Public Shared Function GetIPictureDispFromBitmap(ByVal bitmap As System.Drawing.Bitmap) As Object
+            Return bitmap
+        End Function
+    End Class
+
+End Namespace
+
 Namespace ESRI.ArcGIS.SystemUI
 
     Public Interface ICommand
