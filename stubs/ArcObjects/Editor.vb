@@ -1,6 +1,11 @@
 ' Stand-in for the host's object library: ESRI.ArcGIS.Editor, the editor, its tasks, sketch and
 ' events, as the add-in calls them.
 Imports ESRI.ArcGIS.Geodatabase
+Imports ESRI.ArcGIS.Geometry
+Imports ESRI.ArcGIS.Carto
+Imports ESRI.ArcGIS.Display
+Imports ESRI.ArcGIS.Framework
+Imports ESRI.ArcGIS.esriSystem
 
 Namespace ESRI.ArcGIS.Editor
 
@@ -44,5 +49,77 @@ Namespace ESRI.ArcGIS.Editor
     Public Interface Editor
         Inherits IEditor, IEditEvents_Event
     End Interface
+
+    Public Enum esriEditState
+        esriStateNotEditing = 0
+        esriStateEditing = 1
+        esriStateEditingUnfocused = 2
+    End Enum
+
+    ''' <summary>The editor; the editor object itself is made by the host stand-in program.</summary>
+    Public Interface IEditor
+        ReadOnly Property Parent() As IApplication
+        ReadOnly Property Display() As IScreenDisplay
+        ReadOnly Property Map() As IMap
+        ReadOnly Property EditState() As esriEditState
+        ReadOnly Property EditSelection() As IEnumFeature
+        ReadOnly Property SelectionCount() As Integer
+        Sub StartEditing(ByVal workspace As IWorkspace)
+        Sub StopEditing(ByVal saveChanges As Boolean)
+        Function HasEdits() As Boolean
+        Sub StartOperation()
+        Sub StopOperation(ByVal menuText As String)
+        Sub AbortOperation()
+        Property CurrentTask() As IEditTask
+        ReadOnly Property TaskCount() As Integer
+        ReadOnly Property Task(ByVal index As Integer) As IEditTask
+        Function FindExtension(ByVal extensionID As UID) As IExtension
+    End Interface
+
+    Public Interface IEditSketch
+        Property Geometry() As IGeometry
+        Property GeometryType() As esriGeometryType
+    End Interface
+
+    Public Interface IEditLayers
+        ReadOnly Property CurrentLayer() As IFeatureLayer
+        Sub SetCurrentLayer(ByVal layer As IFeatureLayer, ByVal subtype As Integer)
+    End Interface
+
+    Public Interface ISnapAgent
+    End Interface
+
+    Public Interface IFeatureSnapAgent
+        Inherits ISnapAgent
+        Property FeatureClass() As IFeatureClass
+        Property HitType() As esriGeometryHitPartType
+    End Interface
+
+    Public Interface ISnapEnvironment
+        Sub AddSnapAgent(ByVal snapAgent As ISnapAgent)
+        Sub ClearSnapAgents()
+    End Interface
+
+    Public Interface ISnappingWindow
+        Sub RefreshContents()
+    End Interface
+
+    ''' <summary>Snaps to the features of one feature class, at the parts its hit type names.</summary>
+    Public Class FeatureSnap
+        Implements IFeatureSnapAgent
+
+        Public Property FeatureClass() As IFeatureClass Implements IFeatureSnapAgent.FeatureClass
+        Public Property HitType() As esriGeometryHitPartType Implements IFeatureSnapAgent.HitType
+    End Class
+
+    Public Class FeatureSnapClass
+        Inherits FeatureSnap
+    End Class
+
+    ''' <summary>Snaps to the sketch's anchor point.</summary>
+    <System.Runtime.InteropServices.ProgId("esriEditor.AnchorSnap")>
+    Public Class AnchorSnap
+        Implements ISnapAgent
+    End Class
 
 End Namespace

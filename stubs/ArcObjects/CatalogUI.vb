@@ -1,0 +1,156 @@
+' Stand-in for the host's object library: ESRI.ArcGIS.CatalogUI (the catalog browse/save dialog,
+' its filters, the coordinate-system dialog, the document's datasets), written from the add-in's
+' callers. The dialogs keep their settings here; they are shown as plain WinForms dialogs later.
+Imports System.Collections.Generic
+Imports ESRI.ArcGIS.Catalog
+Imports ESRI.ArcGIS.Geodatabase
+Imports ESRI.ArcGIS.Geometry
+
+Namespace ESRI.ArcGIS.CatalogUI
+
+    Public Interface IGxDialog
+        Property AllowMultiSelect() As Boolean
+        Property ButtonCaption() As String
+        Property Title() As String
+        Property RememberLocation() As Boolean
+        Property ObjectFilter() As IGxObjectFilter
+        Property Name() As String
+        ReadOnly Property FinalLocation() As IGxObject
+        Function DoModalOpen(ByVal parentWindow As Integer, ByRef selection As IEnumGxObject) As Boolean
+        Function DoModalSave(ByVal parentWindow As Integer) As Boolean
+    End Interface
+
+    Public Class GxDialog
+        Implements IGxDialog, IGxObjectFilterCollection
+
+        Private ReadOnly m_filters As New List(Of IGxObjectFilter)
+        Private m_finalLocation As IGxObject
+
+        Public Property AllowMultiSelect() As Boolean Implements IGxDialog.AllowMultiSelect
+        Public Property ButtonCaption() As String = "" Implements IGxDialog.ButtonCaption
+        Public Property Title() As String = "" Implements IGxDialog.Title
+        Public Property RememberLocation() As Boolean Implements IGxDialog.RememberLocation
+        Public Property Name() As String = "" Implements IGxDialog.Name
+
+        Public Property ObjectFilter() As IGxObjectFilter Implements IGxDialog.ObjectFilter
+            Get
+                If m_filters.Count = 0 Then Return Nothing
+                Return m_filters(0)
+            End Get
+            Set(ByVal value As IGxObjectFilter)
+                m_filters.Remove(value)
+                m_filters.Insert(0, value)
+            End Set
+        End Property
+
+        Public ReadOnly Property Filters() As IList(Of IGxObjectFilter)
+            Get
+                Return m_filters.AsReadOnly()
+            End Get
+        End Property
+
+        Public Sub AddFilter(ByVal filter As IGxObjectFilter, ByVal defaultFilter As Boolean) Implements IGxObjectFilterCollection.AddFilter
+            If defaultFilter Then
+                ObjectFilter = filter
+            Else
+                m_filters.Add(filter)
+            End If
+        End Sub
+
+        Public ReadOnly Property FinalLocation() As IGxObject Implements IGxDialog.FinalLocation
+            Get
+                Return m_finalLocation
+            End Get
+        End Property
+
+        Public Function DoModalOpen(ByVal parentWindow As Integer, ByRef selection As IEnumGxObject) As Boolean Implements IGxDialog.DoModalOpen
+            Throw New NotImplementedException("GxDialog.DoModalOpen")
+        End Function
+
+        Public Function DoModalSave(ByVal parentWindow As Integer) As Boolean Implements IGxDialog.DoModalSave
+            Throw New NotImplementedException("GxDialog.DoModalSave")
+        End Function
+    End Class
+
+    Public Class GxDialogClass
+        Inherits GxDialog
+    End Class
+
+    ''' <summary>Shows folders, geodatabases and files.</summary>
+    Public Class GxFilterBasicTypes
+        Implements IGxObjectFilter
+
+        Public ReadOnly Property Name() As String Implements IGxObjectFilter.Name
+            Get
+                Return "BasicTypes"
+            End Get
+        End Property
+
+        Public ReadOnly Property Description() As String Implements IGxObjectFilter.Description
+            Get
+                Return "Basic Types"
+            End Get
+        End Property
+    End Class
+
+    Public Class GxFilterBasicTypesClass
+        Inherits GxFilterBasicTypes
+    End Class
+
+    ''' <summary>Shows personal geodatabases (.mdb).</summary>
+    Public Class GxFilterPersonalGeodatabases
+        Implements IGxObjectFilter
+
+        Public ReadOnly Property Name() As String Implements IGxObjectFilter.Name
+            Get
+                Return "PersonalGeodatabases"
+            End Get
+        End Property
+
+        Public ReadOnly Property Description() As String Implements IGxObjectFilter.Description
+            Get
+                Return "Personal Geodatabases"
+            End Get
+        End Property
+    End Class
+
+    ''' <summary>Shows feature classes (in geodatabases and shapefiles).</summary>
+    Public Class GxFilterFeatureClasses
+        Implements IGxObjectFilter
+
+        Public ReadOnly Property Name() As String Implements IGxObjectFilter.Name
+            Get
+                Return "FeatureClasses"
+            End Get
+        End Property
+
+        Public ReadOnly Property Description() As String Implements IGxObjectFilter.Description
+            Get
+                Return "Feature classes"
+            End Get
+        End Property
+    End Class
+
+    Public Interface ISpatialReferenceDialog2
+        Function DoModalEdit(ByVal spatialReference As ISpatialReference, ByVal showXYPrecision As Boolean, _
+                             ByVal showZPrecision As Boolean, ByVal showMPrecision As Boolean, _
+                             ByVal showXYTolerance As Boolean, ByVal showZMTolerance As Boolean, _
+                             ByVal hWnd As Integer) As ISpatialReference
+    End Interface
+
+    Public Class SpatialReferenceDialog
+        Implements ISpatialReferenceDialog2
+
+        Public Function DoModalEdit(ByVal spatialReference As ISpatialReference, ByVal showXYPrecision As Boolean, _
+                                    ByVal showZPrecision As Boolean, ByVal showMPrecision As Boolean, _
+                                    ByVal showXYTolerance As Boolean, ByVal showZMTolerance As Boolean, _
+                                    ByVal hWnd As Integer) As ISpatialReference Implements ISpatialReferenceDialog2.DoModalEdit
+            Throw New NotImplementedException("SpatialReferenceDialog.DoModalEdit")
+        End Function
+    End Class
+
+    Public Interface IDocumentDatasets
+        ReadOnly Property Datasets() As IEnumDataset
+    End Interface
+
+End Namespace
