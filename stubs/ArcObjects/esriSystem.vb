@@ -424,4 +424,84 @@ Namespace ESRI.ArcGIS.esriSystem
         esriJobCancelled = 8
     End Enum
 
+    Public Interface IClassifyGEN
+        Sub Classify(ByVal doubleArrayValues As Object, ByVal longArrayFrequencies As Object, ByRef numClasses As Integer)
+        ReadOnly Property ClassBreaks() As Object
+    End Interface
+
+    ''' <summary>
+    ''' Jenks natural breaks over the values weighted by their frequencies. ClassBreaks holds the
+    ''' lowest value followed by the upper bound of each class.
+    ''' </summary>
+    Public Class NaturalBreaksClass
+        Implements IClassifyGEN
+
+        Private m_breaks As Double()
+
+        Public Sub Classify(ByVal doubleArrayValues As Object, ByVal longArrayFrequencies As Object, ByRef numClasses As Integer) Implements IClassifyGEN.Classify
+            Dim values As New List(Of Double)
+            For i As Integer = 0 To UBound(doubleArrayValues)
+                Dim n As Long = If(longArrayFrequencies Is Nothing, 1, CLng(longArrayFrequencies(i)))
+                For j As Long = 1 To n
+                    values.Add(CDbl(doubleArrayValues(i)))
+                Next
+            Next
+            values.Sort()
+            Dim distinct As Integer = values.Distinct().Count()
+            If numClasses > distinct Then numClasses = distinct
+            Dim k As Integer = numClasses
+            Dim m As Integer = values.Count
+            If k < 1 OrElse m = 0 Then
+                m_breaks = New Double() {}
+                Exit Sub
+            End If
+            ' lower(l, c) is the first value (1-based) of the last class when the first l values
+            ' form c classes; cost(l, c) the smallest sum of squared deviations for that.
+            Dim lower(m, k) As Integer
+            Dim cost(m, k) As Double
+            For c As Integer = 1 To k
+                lower(1, c) = 1
+                For l As Integer = 2 To m
+                    cost(l, c) = Double.MaxValue
+                Next
+            Next
+            For l As Integer = 2 To m
+                Dim s1 As Double = 0, s2 As Double = 0, w As Double = 0
+                For first As Integer = l To 1 Step -1
+                    Dim v As Double = values(first - 1)
+                    s1 += v
+                    s2 += v * v
+                    w += 1
+                    Dim variance As Double = s2 - s1 * s1 / w
+                    If first > 1 Then
+                        For c As Integer = 2 To k
+                            If cost(l, c) >= variance + cost(first - 1, c - 1) Then
+                                lower(l, c) = first
+                                cost(l, c) = variance + cost(first - 1, c - 1)
+                            End If
+                        Next
+                    End If
+                Next
+                lower(l, 1) = 1
+                cost(l, 1) = s2 - s1 * s1 / w
+            Next
+            Dim breaks(k) As Double
+            breaks(0) = values(0)
+            breaks(k) = values(m - 1)
+            Dim last As Integer = m
+            For c As Integer = k To 2 Step -1
+                Dim first As Integer = lower(last, c)
+                breaks(c - 1) = values(first - 2)
+                last = first - 1
+            Next
+            m_breaks = breaks
+        End Sub
+
+        Public ReadOnly Property ClassBreaks() As Object Implements IClassifyGEN.ClassBreaks
+            Get
+                Return m_breaks
+            End Get
+        End Property
+    End Class
+
 End Namespace
