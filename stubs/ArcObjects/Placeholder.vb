@@ -8,10 +8,6 @@ Namespace ESRI.ArcGIS.Geometry
     End Enum
 End Namespace
 
-
-
-
-
 Namespace ESRI.ArcGIS.Carto
     Public Interface IMap
     End Interface
