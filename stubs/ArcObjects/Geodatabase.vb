@@ -1573,7 +1573,7 @@ Namespace ESRI.ArcGIS.Geodatabase
                 Return mType
             End Get
         End Property
-        Public Overridable Function Open() As Object
+        Public Overridable Function Open() As Object Implements IName.Open
             Dim ws As Workspace = DirectCast(DirectCast(WorkspaceName, WorkspaceName).Open(), Workspace)
             Select Case mType
                 Case esriDatasetType.esriDTFeatureDataset : Return ws.OpenFeatureDataset(Name)
@@ -1619,7 +1619,7 @@ Namespace ESRI.ArcGIS.Geodatabase
                 Return GdbUtil.FactoryFromProgID(WorkspaceFactoryProgID)
             End Get
         End Property
-        Public Function Open() As Object
+        Public Function Open() As Object Implements IName.Open
             Return WorkspaceFactory.OpenFromFile(PathName, 0)
         End Function
     End Class
