@@ -224,11 +224,8 @@ Public NotInheritable Class cmdExportToShape
             pOutWrkspEdit.StartEditOperation()
 
             Using RC As New ComReleaser
-                pToFeatBuf = pToFC.CreateFeatureBuffer
                 ' The insert cursor buffers rows, and they reach the file only at the Flush below.
-                ' The one feature buffer is reused for every row.
                 pInsertCursor = pToFC.Insert(True)
-                pToFeat = CType(pToFeatBuf, IFeature)
                 If pInsertCursor IsNot Nothing Then
                     RC.ManageLifetime(pInsertCursor)
                 End If
@@ -246,6 +243,10 @@ Public NotInheritable Class cmdExportToShape
                         firstGo = True
                         RC.ManageLifetime(pFromFeat)
                     End If
+                    ' A new feature buffer for each row, so a null field is not given the
+                    ' previous row's value.
+                    pToFeatBuf = pToFC.CreateFeatureBuffer
+                    pToFeat = CType(pToFeatBuf, IFeature)
                     For i = 0 To pFromFeat.Fields.FieldCount - 1
                         If Not (IsDBNull(pFromFeat.Value(i))) Then
                             ToFld = pFromFeat.Fields.Field(i)

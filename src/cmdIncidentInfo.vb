@@ -75,7 +75,7 @@ Public NotInheritable Class cmdIncidentInfo
             While tabDataset IsNot Nothing
                 ' Option Compare Text makes this name match case-insensitive.
                 If tabDataset.Name = _
-                  "DeclinationSites" Then
+                  "FIMT_DeclinationSites" Then
                     Dim pTable As ITable = CType(tabDataset, ITable)
                     Dim pQFilter As IQueryFilter = New QueryFilter
                     ' This is slightly strange, but really helps guarantee that we release COM object references.
@@ -110,7 +110,7 @@ Public NotInheritable Class cmdIncidentInfo
                             pRow = pCursor.NextRow()
                         Loop
                     End Using
-                    ' Set only when the DeclinationSites table is found. Otherwise the form gets
+                    ' Set only when the FIMT_DeclinationSites table is found. Otherwise the form gets
                     ' no site list.
                     pFimt_InfoForm.MagneticDeclinationSites = SiteCodes
                 End If

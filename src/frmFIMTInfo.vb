@@ -116,9 +116,10 @@ Partial Friend Class frmFIMTInfo
         Dim Cancel As Boolean = eventArgs.Cancel
         Dim UnloadMode As CloseReason = eventArgs.CloseReason
         Try
-            ' Close() called from code also reports UserClosing. Saving the last projection and
-            ' format therefore happens only for other reasons, such as owner closing or shutdown.
-            If UnloadMode = CloseReason.UserClosing Then
+            ' Closing the shown form, or closing it from code after Cancel, counts as cancelled.
+            ' Close() from code after OK also reports UserClosing, and saves the last projection
+            ' and format, as other reasons such as owner closing or shutdown do.
+            If UnloadMode = CloseReason.UserClosing AndAlso (Me.Visible OrElse IncCancelled) Then
                 IncCancelled = True
                 Exit Sub
             End If
