@@ -3,6 +3,7 @@
 ' spatial references are described by factory code and project on ProjNET; MGRS/USNG on GeographicLib.NET.
 Imports System.Collections.Generic
 Imports System.Globalization
+Imports ESRI.ArcGIS.esriSystem
 Imports Nts = NetTopologySuite.Geometries
 
 Namespace ESRI.ArcGIS.Geometry
@@ -369,7 +370,7 @@ Namespace ESRI.ArcGIS.Geometry
 #Region "Geometry classes"
     ''' <summary>Common base of the stand-in geometries: operators on NetTopologySuite.</summary>
     Public MustInherit Class GeometryBase
-        Implements IGeometry2, ITopologicalOperator5, IRelationalOperator, IProximityOperator, ITransform2D
+        Implements IGeometry2, ITopologicalOperator5, IRelationalOperator, IProximityOperator, ITransform2D, IClone
 
         Private mSpatialReference As ISpatialReference
         Private mKnownSimple As Boolean
@@ -411,6 +412,25 @@ Namespace ESRI.ArcGIS.Geometry
             Project(newReferenceSystem)
         End Sub
 
+        ' IClone: a copy of the vertices that keeps the same spatial reference object.
+        Public Function Clone() As IClone Implements IClone.Clone
+            Dim c = CType(MemberwiseClone(), GeometryBase)
+            c.CopyVertices()
+            Return c
+        End Function
+
+        ''' <summary>Gives a memberwise copy its own vertex lists.</summary>
+        Friend Overridable Sub CopyVertices()
+        End Sub
+
+        ''' <summary>Same kind of geometry, the same vertices in the same order, equal spatial references.</summary>
+        Public Function IsEqual(ByVal other As IClone) As Boolean Implements IClone.IsEqual
+            Dim g = TryCast(other, GeometryBase)
+            If g Is Nothing OrElse g.GeometryType <> GeometryType Then Return False
+            If Not SpatialReferences.AreEqual(mSpatialReference, g.SpatialReference) Then Return False
+            Return ToNts().EqualsExact(g.ToNts())
+        End Function
+
         ' ITopologicalOperator
         Public Overridable ReadOnly Property Boundary As IGeometry Implements ITopologicalOperator.Boundary
             Get
@@ -441,7 +461,7 @@ Namespace ESRI.ArcGIS.Geometry
         End Sub
 
         Public Overridable Sub Cut(ByVal cutter As IPolyline, ByRef leftGeom As IGeometry, ByRef rightGeom As IGeometry) Implements ITopologicalOperator.Cut
-            Throw New NotImplementedException(Me.GetType().Name & ".Cut")
+            Throw New InvalidOperationException("Only polylines and polygons can be cut, not " & GeometryType.ToString() & ".")
         End Sub
 
         Public Function Difference(ByVal other As IGeometry) As IGeometry Implements ITopologicalOperator.Difference
@@ -613,7 +633,11 @@ Namespace ESRI.ArcGIS.Geometry
         Inherits GeometryBase
         Implements IPointCollection
 
-        Friend ReadOnly Coords As New List(Of Nts.Coordinate)
+        Friend Coords As New List(Of Nts.Coordinate)
+
+        Friend Overrides Sub CopyVertices()
+            Coords = Coords.Select(Function(c) c.Copy()).ToList()
+        End Sub
 
         Public Overrides ReadOnly Property GeometryType As esriGeometryType
             Get
@@ -768,6 +792,10 @@ Namespace ESRI.ArcGIS.Geometry
 
         Public Overrides Sub SetEmpty()
             Parts.Clear()
+        End Sub
+
+        Friend Overrides Sub CopyVertices()
+            Parts = Parts.Select(Function(p) p.Select(Function(c) c.Copy()).ToList()).ToList()
         End Sub
 
         Friend Overrides Sub MapCoords(ByVal f As Func(Of Nts.Coordinate, Nts.Coordinate))
@@ -965,9 +993,6 @@ Namespace ESRI.ArcGIS.Geometry
         Inherits CurveBase
         Implements IPointCollection, ISegmentCollection
 
-        ' Segments given out by the last QuerySegments, so that AddSegments can take the array its caller passes.
-        <ThreadStatic()> Private Shared sLastQueried As List(Of ISegment)
-
         Public ReadOnly Property PointCount As Integer Implements IPointCollection.PointCount
             Get
                 Dim n = 0
@@ -1031,23 +1056,17 @@ Namespace ESRI.ArcGIS.Geometry
         End Sub
 
         Public Sub AddSegments(ByVal count As Integer, ByRef newSegments As ISegment) Implements ISegmentCollection.AddSegments
-            Dim source As IList(Of ISegment)
-            If sLastQueried IsNot Nothing AndAlso sLastQueried.Count >= count AndAlso sLastQueried.Count > 0 AndAlso sLastQueried(0) Is newSegments Then
-                source = sLastQueried
-            ElseIf count = 1 Then
-                source = {newSegments}
-            Else
-                Throw New NotImplementedException("ISegmentCollection.AddSegments: an array not filled by QuerySegments")
-            End If
             For i = 0 To count - 1
-                AddSegment(source(i))
+                AddSegment(GeometryOps.ElementAt(newSegments, i))
             Next
         End Sub
 
         Public Sub QuerySegments(ByVal index As Integer, ByVal count As Integer, ByRef segments As ISegment) Implements ISegmentCollection.QuerySegments
             Dim all = AllSegments()
-            sLastQueried = all.GetRange(index, count)
-            segments = If(count > 0, sLastQueried(0), Nothing)
+            If index < 0 OrElse count < 0 OrElse index + count > all.Count Then Throw New ArgumentOutOfRangeException(NameOf(count))
+            For i = 0 To count - 1
+                GeometryOps.SetElementAt(segments, i, all(index + i))
+            Next
         End Sub
     End Class
 
@@ -1191,11 +1210,13 @@ Namespace ESRI.ArcGIS.Geometry
         End Property
 
         Public Sub AddGeometries(ByVal count As Integer, ByRef newGeometries As IGeometry) Implements IGeometryCollection.AddGeometries
-            If count <> 1 Then Throw New NotImplementedException("IGeometryCollection.AddGeometries with more than one geometry")
-            Dim c = TryCast(newGeometries, CurveBase)
-            If c Is Nothing Then Throw New ArgumentException("A polyline takes paths.")
-            For Each part In c.Parts
-                Parts.Add(part.Select(Function(p) p.Copy()).ToList())
+            For i = 0 To count - 1
+                Dim c = TryCast(GeometryOps.ElementAt(newGeometries, i), CurveBase)
+                If c Is Nothing Then Throw New ArgumentException("A polyline takes paths.")
+                For Each part In c.Parts
+                    ' A ring added to a polyline keeps its closing segment.
+                    Parts.Add(If(TypeOf c Is Ring, GeometryOps.Closed(part).ToList(), part.Select(Function(p) p.Copy()).ToList()))
+                Next
             Next
         End Sub
 
@@ -1255,6 +1276,53 @@ Namespace ESRI.ArcGIS.Geometry
             MyBase.Simplify()
         End Sub
 
+        Public Overrides Sub Cut(ByVal cutter As IPolyline, ByRef leftGeom As IGeometry, ByRef rightGeom As IGeometry)
+            Dim area = ToNts()
+            Dim cutLine = GeometryOps.ToNts(cutter)
+            ' The rings and the cutter noded together and rebuilt as faces; the faces inside the polygon are its pieces.
+            Dim polygonizer As New NetTopologySuite.Operation.Polygonize.Polygonizer()
+            polygonizer.Add(area.Boundary.Union(cutLine))
+            Dim cutSegments As New List(Of (A As Nts.Coordinate, B As Nts.Coordinate))
+            For Each part In CType(cutter, PointSequenceBase).Parts
+                For i = 1 To part.Count - 1
+                    cutSegments.Add((part(i - 1), part(i)))
+                Next
+            Next
+            Dim tolerance = Math.Max(area.EnvelopeInternal.Width, area.EnvelopeInternal.Height) * 0.000000001
+            Dim leftPieces As New List(Of Nts.Geometry), rightPieces As New List(Of Nts.Geometry)
+            For Each face In polygonizer.GetPolygons().Cast(Of Nts.Polygon)()
+                If Not area.Contains(face.InteriorPoint) Then Continue For
+                Dim side = SideOfCutter(face, cutSegments, tolerance)
+                If side < 0 Then leftPieces.Add(face)
+                If side > 0 Then rightPieces.Add(face)
+            Next
+            If leftPieces.Count = 0 OrElse rightPieces.Count = 0 Then Throw New InvalidOperationException("The cutter does not cut the polygon.")
+            leftGeom = GeometryOps.FromNts(GeometryOps.Factory.BuildGeometry(leftPieces).Union(), esriGeometryType.esriGeometryPolygon, SpatialReference)
+            rightGeom = GeometryOps.FromNts(GeometryOps.Factory.BuildGeometry(rightPieces).Union(), esriGeometryType.esriGeometryPolygon, SpatialReference)
+        End Sub
+
+        ''' <summary>
+        ''' -1 when the face lies left of the cutter, 1 when right, 0 when no edge of it runs along the cutter.
+        ''' With the shell counter-clockwise the face is left of each of its edges, so an edge running the
+        ''' cutter's way puts the face on the cutter's left.
+        ''' </summary>
+        Private Shared Function SideOfCutter(ByVal face As Nts.Polygon, ByVal cutSegments As List(Of (A As Nts.Coordinate, B As Nts.Coordinate)), ByVal tolerance As Double) As Integer
+            Dim shell = face.Shell.Coordinates.ToArray()
+            If Not NetTopologySuite.Algorithm.Orientation.IsCCW(shell) Then Array.Reverse(shell)
+            For i = 1 To shell.Length - 1
+                Dim a = shell(i - 1), b = shell(i)
+                If a.Distance(b) <= tolerance Then Continue For
+                For Each seg In cutSegments
+                    Dim ls As New Nts.LineSegment(seg.A, seg.B)
+                    If ls.Distance(a) <= tolerance AndAlso ls.Distance(b) <= tolerance Then
+                        Dim dot = (b.X - a.X) * (seg.B.X - seg.A.X) + (b.Y - a.Y) * (seg.B.Y - seg.A.Y)
+                        Return If(dot > 0, -1, 1)
+                    End If
+                Next
+            Next
+            Return 0
+        End Function
+
         Public Sub SimplifyPreserveFromTo() Implements IPolygon.SimplifyPreserveFromTo
             For Each part In Parts
                 If part.Count > 0 AndAlso Not part(0).Equals2D(part(part.Count - 1)) Then part.Add(part(0).Copy())
@@ -1305,11 +1373,12 @@ Namespace ESRI.ArcGIS.Geometry
         End Property
 
         Public Sub AddGeometries(ByVal count As Integer, ByRef newGeometries As IGeometry) Implements IGeometryCollection.AddGeometries
-            If count <> 1 Then Throw New NotImplementedException("IGeometryCollection.AddGeometries with more than one geometry")
-            Dim c = TryCast(newGeometries, CurveBase)
-            If c Is Nothing Then Throw New ArgumentException("A polygon takes rings.")
-            For Each part In c.Parts
-                Parts.Add(part.Select(Function(p) p.Copy()).ToList())
+            For i = 0 To count - 1
+                Dim c = TryCast(GeometryOps.ElementAt(newGeometries, i), CurveBase)
+                If c Is Nothing Then Throw New ArgumentException("A polygon takes rings.")
+                For Each part In c.Parts
+                    Parts.Add(part.Select(Function(p) p.Copy()).ToList())
+                Next
             Next
         End Sub
 
@@ -1330,7 +1399,12 @@ Namespace ESRI.ArcGIS.Geometry
         Inherits GeometryBase
         Implements GeometryBag
 
-        Private ReadOnly mItems As New List(Of IGeometry)
+        Private mItems As New List(Of IGeometry)
+
+        Friend Overrides Sub CopyVertices()
+            mItems = mItems.Select(Function(g) CType(CType(g, IClone).Clone(), IGeometry)).ToList()
+            mCursor = 0
+        End Sub
         Private mCursor As Integer
 
         Public Overrides ReadOnly Property GeometryType As esriGeometryType
@@ -1367,8 +1441,9 @@ Namespace ESRI.ArcGIS.Geometry
         End Property
 
         Public Sub AddGeometries(ByVal count As Integer, ByRef newGeometries As IGeometry) Implements IGeometryCollection.AddGeometries
-            If count <> 1 Then Throw New NotImplementedException("IGeometryCollection.AddGeometries with more than one geometry")
-            mItems.Add(newGeometries)
+            For i = 0 To count - 1
+                mItems.Add(GeometryOps.ElementAt(newGeometries, i))
+            Next
         End Sub
 
         Public Sub RemoveGeometries(ByVal index As Integer, ByVal count As Integer) Implements IGeometryCollection.RemoveGeometries
@@ -1400,7 +1475,7 @@ Namespace ESRI.ArcGIS.Geometry
                 Case esriShapeType.esriShapePolyline
                     outGeometry = New PolylineClass()
                 Case Else
-                    Throw New NotImplementedException("GeometryEnvironment.CreateEmptyGeometryByESRIType(" & shapeType.ToString() & ")")
+                    Throw New ArgumentException("Unknown shape type " & shapeType.ToString())
             End Select
         End Sub
     End Class
@@ -1408,6 +1483,27 @@ Namespace ESRI.ArcGIS.Geometry
     ''' <summary>Conversions between the stand-in geometries and NetTopologySuite.</summary>
     Friend Module GeometryOps
         Friend ReadOnly Factory As New Nts.GeometryFactory()
+
+        ''' <summary>
+        ''' COM array idiom: callers pass the first element of their array by reference (as in
+        ''' AddSegments(n, SegArray(0))); element i lies i places further on in the same array.
+        ''' </summary>
+        Friend Function ElementAt(Of T)(ByRef first As T, ByVal i As Integer) As T
+            If i = 0 Then Return first
+            Return System.Runtime.CompilerServices.Unsafe.Add(first, i)
+        End Function
+
+        Friend Sub SetElementAt(Of T)(ByRef first As T, ByVal i As Integer, ByVal value As T)
+            If i = 0 Then
+                first = value
+            Else
+                Store(System.Runtime.CompilerServices.Unsafe.Add(first, i), value)
+            End If
+        End Sub
+
+        Private Sub Store(Of T)(ByRef target As T, ByVal value As T)
+            target = value
+        End Sub
 
         Friend Function ToNts(ByVal g As IGeometry) As Nts.Geometry
             If g Is Nothing Then Throw New ArgumentNullException("other")
@@ -1536,7 +1632,7 @@ Namespace ESRI.ArcGIS.Geometry
 #Region "Spatial references"
     ''' <summary>Common base of the stand-in coordinate systems.</summary>
     Public MustInherit Class SpatialReferenceBase
-        Implements ISpatialReference3, ISpatialReferenceResolution, ISpatialReferenceTolerance, IControlPrecision2
+        Implements ISpatialReference3, ISpatialReferenceResolution, ISpatialReferenceTolerance, IControlPrecision2, IClone
 
         Protected mName As String = "Unknown"
         Protected mFactoryCode As Integer
@@ -1560,6 +1656,21 @@ Namespace ESRI.ArcGIS.Geometry
 
         Public Sub Changed() Implements ISpatialReference.Changed
         End Sub
+
+        Public Function Clone() As IClone Implements IClone.Clone
+            Dim c = CType(MemberwiseClone(), SpatialReferenceBase)
+            c.CopyParts()
+            Return c
+        End Function
+
+        ''' <summary>Gives a memberwise copy its own lists.</summary>
+        Friend Overridable Sub CopyParts()
+        End Sub
+
+        ''' <summary>The same coordinate system (precision and domain are not compared).</summary>
+        Public Function IsEqual(ByVal other As IClone) As Boolean Implements IClone.IsEqual
+            Return SpatialReferences.AreEqual(Me, TryCast(other, ISpatialReference))
+        End Function
 
         ''' <summary>Size of one coordinate unit in meters (degrees taken at the equator).</summary>
         Friend Overridable ReadOnly Property UnitMeters As Double
@@ -1653,6 +1764,10 @@ Namespace ESRI.ArcGIS.Geometry
             mUnit = unit
             mProjection = projection
             mParameters = parameters.Select(Function(p) CType(New ParameterInfo(p.FactoryCode, p.Name, p.Value), IParameter)).ToList()
+        End Sub
+
+        Friend Overrides Sub CopyParts()
+            mParameters = mParameters.Select(Function(p) CType(New ParameterInfo(p.FactoryCode, p.Name, p.Value), IParameter)).ToList()
         End Sub
 
         Public Sub Define(ByVal Name As String, ByVal [Alias] As String, ByVal abbreviation As String, ByVal remarks As String, ByVal usage As String, ByVal GeographicCoordinateSystem As IGeographicCoordinateSystem, ByVal projectedUnit As ILinearUnit, ByVal Projection As IProjection, ByVal parameters As IParameter()) Implements IProjectedCoordinateSystemEdit.Define
@@ -1975,6 +2090,16 @@ Namespace ESRI.ArcGIS.Geometry
                 Case 9102 : Return New AngularUnitInfo(9102, "Degree")
             End Select
             Throw New ArgumentException("Unknown unit code " & code)
+        End Function
+
+        ''' <summary>Two coordinate systems are equal when their definitions are; two unknown ones are equal too.</summary>
+        Friend Function AreEqual(ByVal a As ISpatialReference, ByVal b As ISpatialReference) As Boolean
+            If a Is b Then Return True
+            Dim x = TryCast(a, SpatialReferenceBase), y = TryCast(b, SpatialReferenceBase)
+            If x Is Nothing OrElse y Is Nothing Then Return False
+            Dim wx = x.ToWkt(), wy = y.ToWkt()
+            If wx Is Nothing OrElse wy Is Nothing Then Return wx Is Nothing AndAlso wy Is Nothing
+            Return wx = wy
         End Function
 
         Friend Function IsKnown(ByVal sr As ISpatialReference) As Boolean
