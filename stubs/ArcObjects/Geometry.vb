@@ -1480,6 +1480,32 @@ Namespace ESRI.ArcGIS.Geometry
         End Sub
     End Class
 
+    ''' <summary>
+    ''' Well-known text of a shape, as the geodatabase stand-in keeps it in its files (without the
+    ''' spatial reference, which the feature class holds).
+    ''' </summary>
+    Friend Module GeometryText
+        Friend Function ToText(ByVal g As IGeometry) As String
+            Return New NetTopologySuite.IO.WKTWriter().Write(GeometryOps.ToNts(g))
+        End Function
+
+        Friend Function FromText(ByVal text As String) As IGeometry
+            Dim n = New NetTopologySuite.IO.WKTReader().Read(text)
+            If TypeOf n Is Nts.Point Then Return GeometryOps.FromNts(n, esriGeometryType.esriGeometryPoint, Nothing)
+            If TypeOf n Is Nts.MultiPoint Then Return GeometryOps.FromNts(n, esriGeometryType.esriGeometryMultipoint, Nothing)
+            If TypeOf n Is Nts.Polygon OrElse TypeOf n Is Nts.MultiPolygon Then Return GeometryOps.FromNts(n, esriGeometryType.esriGeometryPolygon, Nothing)
+            If TypeOf n Is Nts.LineString OrElse TypeOf n Is Nts.MultiLineString Then
+                ' Each line string is one path, in its order (no merging of paths that touch).
+                Dim pl As New PolylineClass()
+                For i = 0 To n.NumGeometries - 1
+                    If Not n.GetGeometryN(i).IsEmpty Then pl.Parts.Add(n.GetGeometryN(i).Coordinates.ToList())
+                Next
+                Return pl
+            End If
+            Return GeometryOps.FromNts(n, esriGeometryType.esriGeometryBag, Nothing)
+        End Function
+    End Module
+
     ''' <summary>Conversions between the stand-in geometries and NetTopologySuite.</summary>
     Friend Module GeometryOps
         Friend ReadOnly Factory As New Nts.GeometryFactory()
