@@ -129,7 +129,7 @@ Public NotInheritable Class cmdChangeReport
             Dim PrevDate As String
             Dim PrevTime As String
             Dim Printed As Boolean
-            Dim tmpDate As Date
+            Dim tmpDate As Object
             Dim FieldID1 As Integer
             Dim FieldID2 As Integer
             Dim FieldID3 As Integer
@@ -229,7 +229,7 @@ Public NotInheritable Class cmdChangeReport
                         CurAcres = IIf(IsDBNull(Feat.Value(FieldID2)), 0, Feat.Value(FieldID2))               'Accumulate acres
                         CurHect = IIf(IsDBNull(Feat.Value(FieldID3)), 0, Feat.Value(FieldID3))               'Accumulate acres
                         Printed = False                                 '
-                    ElseIf Feat.Value(FieldID1) = PrevDate And Feat.Value(FieldID4) = PrevTime Then       'Same date and time
+                    ElseIf Format(Feat.Value(FieldID1), "MM/dd/yyyy") = PrevDate And IIf(IsDBNull(Feat.Value(FieldID4)), "0000", Feat.Value(FieldID4)) = PrevTime Then       'Same date and time
                         If Not IsDBNull(Feat.Value(FieldID2)) Then CurAcres = CurAcres + Feat.Value(FieldID2)           'Accumulate acres
                         If Not IsDBNull(Feat.Value(FieldID3)) Then CurHect = CurHect + Feat.Value(FieldID3)           'Accumulate acres
                     Else                                                'Different date

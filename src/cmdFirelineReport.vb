@@ -184,9 +184,8 @@ Public NotInheritable Class cmdFirelineReport
             End If
 
 
-            ' VB upper bounds are inclusive, so this gives CodeCount + 1 rows; the last row is
-            ' left without a code or name.
-            ReDim mdLineType(pCodedDomain.CodeCount, 3)
+            ' VB upper bounds are inclusive, so this gives one row per code.
+            ReDim mdLineType(pCodedDomain.CodeCount - 1, 3)
 
             For iCntr As Integer = 0 To pCodedDomain.CodeCount - 1
                 mdLineType(iCntr, 0) = pCodedDomain.Value(iCntr)
@@ -348,7 +347,7 @@ Public NotInheritable Class cmdFirelineReport
 
         Catch ex As Exception
             LogError(ex.ToString)
-            Return ""
+            Return 0
         End Try
 
     End Function

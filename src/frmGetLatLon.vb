@@ -403,10 +403,10 @@ Friend Class frmGetLatLon
 			Dim i_Zone As Integer
 			If s_Ew = "W" Then
 				' E.g. lon -77.0365 gives 102.9635/6 + 0.5 = 17.66, so zone 18. On an exact
-				' 6-degree line Math.Round gives the even zone, e.g. -78 gives 17.5, so 18.
-				i_Zone = Math.Round((180 - Math.Abs(dLon)) / 6 + 0.5, 0)
+				' 6-degree line the half rounds up to the zone east of it, e.g. -72 gives 18.5, so 19.
+				i_Zone = Math.Round((180 - Math.Abs(dLon)) / 6 + 0.5, 0, MidpointRounding.AwayFromZero)
 			Else
-				i_Zone = Math.Round((360 - (180 - Math.Abs(dLon))) / 6 + 0.5, 0)
+				i_Zone = Math.Round((360 - (180 - Math.Abs(dLon))) / 6 + 0.5, 0, MidpointRounding.AwayFromZero)
 			End If
 
 			Dim pPointConverted As IPoint
@@ -418,7 +418,8 @@ Friend Class frmGetLatLon
 				pPointConverted = WGS84toUTMWGS84(dLat, dLon, i_ZoneId)
 			Else
 				i_ZoneId = 26700 + i_Zone
-				pPointConverted = WGS84toUTMNAD27(dLat, dLon, i_ZoneId)
+				' WGS84toUTMNAD27 shifts the WGS84 point to NAD27 itself.
+				pPointConverted = WGS84toUTMNAD27(Lat, Lon, i_ZoneId)
 			End If
 
 			' E.g. "323394 E 4307396 N Zone 18N"; the hemisphere is carried only by the zone

@@ -595,7 +595,7 @@ Friend Class frmIncidentSymbols
                 Next eCount
             ElseIf TypeOf pGeoFLayer.Renderer Is IClassBreaksRenderer Then
                 pCBRend = pGeoFLayer.Renderer
-                For eCount = 0 To pCBRend.BreakCount ' High is inclusive
+                For eCount = 0 To pCBRend.BreakCount - 1
                     QBSym = pCBRend.Symbol(eCount)
                     ScaleAnyMarker(QBSym, Multiplier)
                 Next
@@ -680,7 +680,7 @@ Friend Class frmIncidentSymbols
                 Next eCount
             ElseIf TypeOf pGeoFLayer.Renderer Is IClassBreaksRenderer Then
                 pCBRend = pGeoFLayer.Renderer
-                For eCount = 0 To pCBRend.BreakCount ' High is inclusive
+                For eCount = 0 To pCBRend.BreakCount - 1
                     LS = pCBRend.Symbol(eCount)
                     ScaleAnyLine(LS, Multiplier)
                 Next

@@ -87,7 +87,7 @@ Public NotInheritable Class toolAddDateTimeToLayout
         Try
 
             ' Any other Button value is ignored.
-            If Button = 1048576 Then
+            If Button = 1 Then
                 Dim pMxApp As IMxApplication = CType(m_application, IMxApplication)
                 Dim pMxDoc As IMxDocument = CType(m_application.Document, IMxDocument)
                 Dim pPnt As IPoint = pMxApp.Display.DisplayTransformation.ToMapPoint(X, Y)

@@ -85,7 +85,7 @@ Public NotInheritable Class toolAddDatum
     Public Overrides Sub OnMouseDown(ByVal Button As Integer, ByVal Shift As Integer, ByVal X As Integer, ByVal Y As Integer)
         Try
             ' Other Button values do nothing.
-            If Button = 1048576 Then
+            If Button = 1 Then
                 Dim pMxApp As IMxApplication = CType(m_application, IMxApplication)
                 Dim pMxDoc As IMxDocument = CType(m_application.Document, IMxDocument)
                 Dim pPnt As IPoint = pMxApp.Display.DisplayTransformation.ToMapPoint(X, Y)

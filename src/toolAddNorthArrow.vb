@@ -102,8 +102,8 @@ Public NotInheritable Class toolAddNorthArrow
         Try
 
             Dim pFile As New System.IO.FileInfo(ResourceFolder & "compass_rose.emf")
-            ' Only a Button value of 1048576 places anything; other buttons do nothing.
-            If Button = 1048576 Then
+            ' Only the left button (1) places anything; other buttons do nothing.
+            If Button = 1 Then
                 Dim pMXApp As IMxApplication = CType(m_application, IMxApplication)
                 Dim pMXDoc As IMxDocument
 

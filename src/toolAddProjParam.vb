@@ -94,8 +94,8 @@ Public NotInheritable Class toolAddProjParam
     Public Overrides Sub OnMouseDown(ByVal Button As Integer, ByVal Shift As Integer, ByVal X As Integer, ByVal Y As Integer)
         Try
 
-            ' Only a Button value of 1048576 places text; other buttons do nothing.
-            If Button = 1048576 Then
+            ' Only the left button (1) places text; other buttons do nothing.
+            If Button = 1 Then
                 Dim pMXApp As IMxApplication = CType(m_application, IMxApplication)
                 Dim pMXDoc As IMxDocument
                 pMXDoc = CType(m_application.Document, IMxDocument)

@@ -92,7 +92,7 @@ Public NotInheritable Class toolAddUserToLayout
     Public Overrides Sub OnMouseDown(ByVal Button As Integer, ByVal Shift As Integer, ByVal X As Integer, ByVal Y As Integer)
         Try
             ' Only this button value places text; other buttons do nothing.
-            If Button = 1048576 Then
+            If Button = 1 Then
                 Dim pMXApp As IMxApplication = m_application
                 Dim pMxDoc As IMxDocument = m_application.Document
 
