@@ -244,7 +244,7 @@ Public Class clsCreateFirePerimeterTaskNet
                 If frmPerimeterType.Cancelled Then
                     frmPerimeterType = Nothing
                     If (bStartedOp) Then
-                        mEditor.StopOperation(EDITTASK_NAME)
+                        mEditor.AbortOperation()
                         bStartedOp = False
                     End If
                     Exit Sub

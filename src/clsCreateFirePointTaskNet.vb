@@ -62,12 +62,12 @@ Public Class clsCreateFirePointTaskNet
                     editSketch.GeometryType = fpFC.ShapeType
                 Else
                     If Not oldTask Is Nothing Then
-                        mEditor.CurrentTask = oldTask
+                        mEditor2.CurrentTask = oldTask
                     End If
                 End If
             Else
                 MsgBox("The Firepoint layer was not found in this map.", MsgBoxStyle.Exclamation, EDITTASK_NAME)
-                mEditor.CurrentTask = oldTask
+                mEditor2.CurrentTask = oldTask
             End If
             editFeatureLayer = Nothing
 

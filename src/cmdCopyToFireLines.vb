@@ -266,7 +266,7 @@ Public NotInheritable Class cmdCopyToFireLines
                     lTypeIndex = pfc.Fields.FindField("FLType")
                     If lTypeIndex > -1 Then
                         ' Use the Defaults for Types and Units if available
-                        If mlTypeCode = -9 Then mlTypeCode = pfc.Fields.Field("FLType").DefaultValue
+                        If mlTypeCode = -9 Then mlTypeCode = pfc.Fields.Field(lTypeIndex).DefaultValue
                     Else
                         MsgBox("The Type field was not found in the Fireline " & vbNewLine & "feature class.  The type will not be set.", MsgBoxStyle.Critical, TOOL_NAME)
                     End If
@@ -274,7 +274,7 @@ Public NotInheritable Class cmdCopyToFireLines
                     lWidthUnitIndex = pfc.Fields.FindField("LineWidthUnits")
                     If lWidthUnitIndex > -1 Then
                         ' Use the Defaults for Types and Units if available
-                        If mlUnitOfMeasure = -9 Then mlUnitOfMeasure = pfc.Fields.Field("FLType").DefaultValue
+                        If mlUnitOfMeasure = -9 Then mlUnitOfMeasure = pfc.Fields.Field(lWidthUnitIndex).DefaultValue
                     Else
                         MsgBox("The 'LineWidthUnits' field was not found in the Fireline " & vbNewLine & "feature class.  The units will not be set.", MsgBoxStyle.Critical, TOOL_NAME)
                     End If
