@@ -35,15 +35,6 @@ Namespace ESRI.ArcGIS.Carto
         esriTVABottom = 3
     End Enum
 
-    Friend Module CartoInterop
-        ''' <summary>Reads a property of another part of the stand-in through the interface that declares it.</summary>
-        Friend Function InterfaceProperty(ByVal obj As Object, ByVal iface As Type, ByVal name As String) As Object
-            Dim p As System.Reflection.PropertyInfo = iface.GetProperty(name)
-            If p Is Nothing Then Throw New NotImplementedException(iface.Name & "." & name)
-            Return p.GetValue(obj, Nothing)
-        End Function
-    End Module
-
     ' ==== active view and its events ====
 
     Public Delegate Sub IActiveViewEvents_ItemAddedEventHandler(ByVal Item As Object)
@@ -187,7 +178,7 @@ Namespace ESRI.ArcGIS.Carto
             Get
                 Dim filter As Guid = Guid.Empty
                 If uid IsNot Nothing Then
-                    Dim text As String = CStr(InterfaceProperty(uid, GetType(IUID), "Value"))
+                    Dim text As String = CStr(uid.Value)
                     If Not Guid.TryParse(text, filter) Then Throw New ArgumentException("Not an interface id: " & text)
                 End If
                 Dim found As New List(Of ILayer)
@@ -359,7 +350,7 @@ Namespace ESRI.ArcGIS.Carto
 
     ''' <summary>The map's selected features, enumerated with Reset and Next.</summary>
     Public Class MapSelection
-        Implements ISelection
+        Implements ISelection, IEnumFeature
 
         Private ReadOnly mFeatures As List(Of IFeature)
         Private mIndex As Integer
@@ -368,19 +359,20 @@ Namespace ESRI.ArcGIS.Carto
             mFeatures = New List(Of IFeature)(features)
         End Sub
 
-        Public Function [Next]() As IFeature
+        Public Function [Next]() As IFeature Implements IEnumFeature.Next
             If mIndex >= mFeatures.Count Then Return Nothing
             mIndex += 1
             Return mFeatures(mIndex - 1)
         End Function
 
-        Public Sub Reset()
+        Public Sub Reset() Implements IEnumFeature.Reset
             mIndex = 0
         End Sub
     End Class
 
+    ''' <summary>A table shown in the map; as a table and dataset it stands for the table it holds.</summary>
     Public Class StandaloneTable
-        Implements IStandaloneTable
+        Implements IStandaloneTable, ITable, IDataset
 
         Private mName As String
 
@@ -388,7 +380,7 @@ Namespace ESRI.ArcGIS.Carto
         Public Property Name() As String Implements IStandaloneTable.Name
             Get
                 If mName IsNot Nothing OrElse Table Is Nothing Then Return mName
-                Return CStr(InterfaceProperty(Table, GetType(IDataset), "Name"))
+                Return CType(Table, IDataset).Name
             End Get
             Set(ByVal value As String)
                 mName = value
@@ -396,6 +388,139 @@ Namespace ESRI.ArcGIS.Carto
         End Property
 
         Public Property Table As ITable Implements IStandaloneTable.Table
+
+        Private ReadOnly Property Source() As ITable
+            Get
+                If Table Is Nothing Then Throw New InvalidOperationException("The standalone table holds no table.")
+                Return Table
+            End Get
+        End Property
+
+        Private ReadOnly Property SourceDataset() As IDataset
+            Get
+                Return CType(Source, IDataset)
+            End Get
+        End Property
+
+        ' -- ITable --
+        Public ReadOnly Property Fields() As IFields Implements IClass.Fields
+            Get
+                Return Source.Fields
+            End Get
+        End Property
+
+        Public ReadOnly Property OIDFieldName() As String Implements IClass.OIDFieldName
+            Get
+                Return Source.OIDFieldName
+            End Get
+        End Property
+
+        Public ReadOnly Property CLSID() As UID Implements IClass.CLSID
+            Get
+                Return Source.CLSID
+            End Get
+        End Property
+
+        Public ReadOnly Property EXTCLSID() As UID Implements IClass.EXTCLSID
+            Get
+                Return Source.EXTCLSID
+            End Get
+        End Property
+
+        Public ReadOnly Property Extension() As Object Implements IClass.Extension
+            Get
+                Return Source.Extension
+            End Get
+        End Property
+
+        Public Function FindField(ByVal FieldName As String) As Integer Implements IClass.FindField
+            Return Source.FindField(FieldName)
+        End Function
+
+        Public Sub AddField(ByVal Field As IField) Implements IClass.AddField
+            Source.AddField(Field)
+        End Sub
+
+        Public Function CreateRow() As IRow Implements ITable.CreateRow
+            Return Source.CreateRow()
+        End Function
+
+        Public Function CreateRowBuffer() As IRowBuffer Implements ITable.CreateRowBuffer
+            Return Source.CreateRowBuffer()
+        End Function
+
+        Public Function Search(ByVal QueryFilter As IQueryFilter, ByVal Recycling As Boolean) As ICursor Implements ITable.Search
+            Return Source.Search(QueryFilter, Recycling)
+        End Function
+
+        Public Function Update(ByVal QueryFilter As IQueryFilter, ByVal Recycling As Boolean) As ICursor Implements ITable.Update
+            Return Source.Update(QueryFilter, Recycling)
+        End Function
+
+        Public Function Insert(ByVal UseBuffering As Boolean) As ICursor Implements ITable.Insert
+            Return Source.Insert(UseBuffering)
+        End Function
+
+        Public Function RowCount(ByVal QueryFilter As IQueryFilter) As Integer Implements ITable.RowCount
+            Return Source.RowCount(QueryFilter)
+        End Function
+
+        Public Sub DeleteSearchedRows(ByVal QueryFilter As IQueryFilter) Implements ITable.DeleteSearchedRows
+            Source.DeleteSearchedRows(QueryFilter)
+        End Sub
+
+        ' -- IDataset --
+        Private ReadOnly Property DatasetName() As String Implements IDataset.Name
+            Get
+                Return SourceDataset.Name
+            End Get
+        End Property
+
+        Public ReadOnly Property Type() As esriDatasetType Implements IDataset.Type
+            Get
+                Return SourceDataset.Type
+            End Get
+        End Property
+
+        Public ReadOnly Property Category() As String Implements IDataset.Category
+            Get
+                Return SourceDataset.Category
+            End Get
+        End Property
+
+        Public ReadOnly Property Workspace() As IWorkspace Implements IDataset.Workspace
+            Get
+                Return SourceDataset.Workspace
+            End Get
+        End Property
+
+        Public ReadOnly Property FullName() As IName Implements IDataset.FullName
+            Get
+                Return SourceDataset.FullName
+            End Get
+        End Property
+
+        Public ReadOnly Property Subsets() As IEnumDataset Implements IDataset.Subsets
+            Get
+                Return SourceDataset.Subsets
+            End Get
+        End Property
+
+        Public Function CanRename() As Boolean Implements IDataset.CanRename
+            Return SourceDataset.CanRename()
+        End Function
+
+        Public Sub Rename(ByVal NewName As String) Implements IDataset.Rename
+            SourceDataset.Rename(NewName)
+        End Sub
+
+        Public Sub Delete() Implements IDataset.Delete
+            SourceDataset.Delete()
+        End Sub
+
+        Public Function Copy(ByVal CopyName As String, ByVal CopyWorkspace As IWorkspace) As IDataset Implements IDataset.Copy
+            Return SourceDataset.Copy(CopyName, CopyWorkspace)
+        End Function
     End Class
 
     ' ==== layers ====
@@ -548,7 +673,7 @@ Namespace ESRI.ArcGIS.Carto
         Public ReadOnly Property DataSourceType() As String Implements IFeatureLayer.DataSourceType
             Get
                 If FeatureClass Is Nothing Then Return ""
-                Return CStr(InterfaceProperty(FeatureClass, GetType(IDataset), "Category"))
+                Return CType(FeatureClass, IDataset).Category
             End Get
         End Property
 
@@ -948,6 +1073,72 @@ Namespace ESRI.ArcGIS.Carto
 
     ''' <summary>Describes an annotation feature class (required fields, shape field) for creating one.</summary>
     Public Class AnnotationFeatureClassDescription
+        Implements IFeatureClassDescription, IObjectClassDescription
+
+        ''' <summary>The fields every annotation class has: the text, its symbol and placement, and the polygon around it.</summary>
+        Public ReadOnly Property RequiredFields() As IFields Implements IObjectClassDescription.RequiredFields
+            Get
+                Dim f As New AnnotationFields
+                f.AddField(NewField("OBJECTID", esriFieldType.esriFieldTypeOID))
+                Dim shape As FieldClass = NewField("SHAPE", esriFieldType.esriFieldTypeGeometry)
+                Dim gd As New GeometryDefClass
+                gd.GeometryType = esriGeometryType.esriGeometryPolygon
+                shape.GeometryDef = gd
+                f.AddField(shape)
+                f.AddField(NewField("FeatureID", esriFieldType.esriFieldTypeInteger))
+                f.AddField(NewField("ZOrder", esriFieldType.esriFieldTypeInteger))
+                f.AddField(NewField("AnnotationClassID", esriFieldType.esriFieldTypeInteger))
+                f.AddField(NewField("Element", esriFieldType.esriFieldTypeBlob))
+                f.AddField(NewField("SymbolID", esriFieldType.esriFieldTypeInteger))
+                f.AddField(NewField("Status", esriFieldType.esriFieldTypeSmallInteger))
+                f.AddField(NewField("TextString", esriFieldType.esriFieldTypeString, 255))
+                f.AddField(NewField("FontName", esriFieldType.esriFieldTypeString, 255))
+                f.AddField(NewField("FontSize", esriFieldType.esriFieldTypeDouble))
+                f.AddField(NewField("Bold", esriFieldType.esriFieldTypeSmallInteger))
+                f.AddField(NewField("Italic", esriFieldType.esriFieldTypeSmallInteger))
+                f.AddField(NewField("Underline", esriFieldType.esriFieldTypeSmallInteger))
+                f.AddField(NewField("VerticalAlignment", esriFieldType.esriFieldTypeSmallInteger))
+                f.AddField(NewField("HorizontalAlignment", esriFieldType.esriFieldTypeSmallInteger))
+                f.AddField(NewField("XOffset", esriFieldType.esriFieldTypeDouble))
+                f.AddField(NewField("YOffset", esriFieldType.esriFieldTypeDouble))
+                f.AddField(NewField("Angle", esriFieldType.esriFieldTypeDouble))
+                Return f
+            End Get
+        End Property
+
+        Public ReadOnly Property ShapeFieldName() As String Implements IFeatureClassDescription.ShapeFieldName
+            Get
+                Return "SHAPE"
+            End Get
+        End Property
+
+        Private Shared Function NewField(ByVal name As String, ByVal type As esriFieldType, Optional ByVal length As Integer = 0) As FieldClass
+            Dim f As New FieldClass
+            f.Name = name
+            f.Type = type
+            If length > 0 Then f.Length = length
+            If type = esriFieldType.esriFieldTypeOID Then f.IsNullable = False
+            Return f
+        End Function
+    End Class
+
+    ''' <summary>The required fields of an annotation class; callers clone them before adding their own.</summary>
+    Public Class AnnotationFields
+        Inherits FieldsClass
+        Implements IClone
+
+        Public Function Clone() As IClone Implements IClone.Clone
+            Dim c As New AnnotationFields
+            For i As Integer = 0 To FieldCount - 1
+                Dim f As IField = Field(i)
+                c.AddField(If(TypeOf f Is FieldClass, CType(CType(f, FieldClass).Clone(), IField), f))
+            Next
+            Return c
+        End Function
+
+        Public Function IsEqual(ByVal other As IClone) As Boolean Implements IClone.IsEqual
+            Return other Is Me
+        End Function
     End Class
 
     ' ==== elements ====
@@ -991,7 +1182,7 @@ Namespace ESRI.ArcGIS.Carto
     End Interface
 
     Public Class TextElement
-        Implements IElement, ITextElement, ISymbolCollectionElement
+        Implements IElement, ITextElement, ISymbolCollectionElement, ITransform2D
 
         Friend ReadOnly SharedSymbols As New Dictionary(Of Integer, ISymbol)
 
@@ -1004,6 +1195,27 @@ Namespace ESRI.ArcGIS.Carto
                 SharedSymbols(Index) = value
             End Set
         End Property
+
+        ''' <summary>The rotation given to the element, in degrees (what an annotation feature stores).</summary>
+        Friend Property Angle As Double
+
+        ' -- ITransform2D --
+        Public Sub Move(ByVal dx As Double, ByVal dy As Double) Implements ITransform2D.Move
+            If Geometry IsNot Nothing Then CType(Geometry, ITransform2D).Move(dx, dy)
+        End Sub
+
+        ''' <summary>Turns the anchor about Origin and the text by the same angle (radians, counter-clockwise).</summary>
+        Public Sub Rotate(ByVal Origin As IPoint, ByVal rotationAngle As Double) Implements ITransform2D.Rotate
+            If Geometry IsNot Nothing Then
+                ' The element turns its own copy, not the caller's geometry.
+                Dim turned As IGeometry = CType(CType(Geometry, IClone).Clone(), IGeometry)
+                CType(turned, ITransform2D).Rotate(Origin, rotationAngle)
+                Geometry = turned
+            End If
+            Dim degrees As Double = rotationAngle * 180.0 / Math.PI
+            Symbol.Angle = Symbol.Angle + degrees
+            Angle = Angle + degrees
+        End Sub
     End Class
 
     Public Class LineElement
@@ -1267,12 +1479,34 @@ Namespace ESRI.ArcGIS.Carto
         Public Property Map As IMap Implements IMapFrame.Map
 
         ''' <summary>A new frame for the surround, tied to this frame's map.</summary>
+        ''' <summary>
+        ''' A new frame for the surround, tied to this frame's map; its geometry is a square the
+        ''' size of the surround (points to page inches) at the centre of this frame.
+        ''' </summary>
         Public Function CreateSurroundFrame(ByVal CLSID As IUID, ByVal optionalStyle As IMapSurround) As IMapSurroundFrame Implements IMapFrame.CreateSurroundFrame
-            If optionalStyle Is Nothing Then Throw New NotImplementedException("MapFrame.CreateSurroundFrame without a surround")
-            optionalStyle.Map = Map
+            Dim surround As IMapSurround = optionalStyle
+            If surround Is Nothing Then
+                Dim id As String = If(CLSID Is Nothing, "", CStr(CLSID.Value))
+                If Not String.Equals(id, "esriCarto.MarkerNorthArrow", StringComparison.OrdinalIgnoreCase) Then
+                    Throw New ArgumentException("No map surround for " & id)
+                End If
+                surround = New MarkerNorthArrow
+            End If
+            surround.Map = Map
             Dim frame As New MapSurroundFrame
             frame.MapFrame = Me
-            frame.MapSurround = optionalStyle
+            frame.MapSurround = surround
+            Dim side As Double = 1.0
+            If TypeOf surround Is INorthArrow Then side = CType(surround, INorthArrow).Size / 72.0
+            Dim cx As Double = 0, cy As Double = 0
+            If Geometry IsNot Nothing AndAlso Not Double.IsNaN(Geometry.Envelope.XMin) Then
+                Dim e As IEnvelope = Geometry.Envelope
+                cx = e.XMin + e.Width / 2
+                cy = e.YMin + e.Height / 2
+            End If
+            Dim box As IEnvelope = New Envelope
+            box.PutCoords(cx - side / 2, cy - side / 2, cx + side / 2, cy + side / 2)
+            frame.Geometry = box
             Return frame
         End Function
     End Class
@@ -1292,8 +1526,16 @@ Namespace ESRI.ArcGIS.Carto
         Public Property CalibrationAngle As Double Implements INorthArrow.CalibrationAngle
         Public Property Size As Double = 48 Implements INorthArrow.Size
 
+        ''' <summary>The arrow's box: a square of Size points (in page inches) centred where oldBounds is centred.</summary>
         Public Sub QueryBounds(ByVal Display As IDisplay, ByVal oldBounds As IEnvelope, ByVal newBounds As IEnvelope) Implements INorthArrow.QueryBounds
-            Throw New NotImplementedException("MarkerNorthArrow.QueryBounds")
+            If newBounds Is Nothing Then Throw New ArgumentNullException("newBounds")
+            Dim side As Double = Size / 72.0
+            Dim cx As Double = 0, cy As Double = 0
+            If oldBounds IsNot Nothing AndAlso Not Double.IsNaN(oldBounds.XMin) Then
+                cx = oldBounds.XMin + oldBounds.Width / 2
+                cy = oldBounds.YMin + oldBounds.Height / 2
+            End If
+            newBounds.PutCoords(cx - side / 2, cy - side / 2, cx + side / 2, cy + side / 2)
         End Sub
     End Class
 
