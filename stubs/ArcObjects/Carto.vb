@@ -695,9 +695,15 @@ Namespace ESRI.ArcGIS.Carto
             ' Listeners hear of selection changes through the map's events; nothing to redraw here.
         End Sub
 
+        ''' <summary>The layer's selected features as a selection set on its feature class (taken when asked).</summary>
         Public ReadOnly Property SelectionSet() As ISelectionSet Implements IFeatureSelection.SelectionSet
             Get
-                Throw New NotImplementedException("FeatureLayer.SelectionSet")
+                If FeatureClass Is Nothing Then Throw New InvalidOperationException("The layer has no feature class.")
+                Dim result As New ESRI.ArcGIS.Geodatabase.SelectionSet(CType(FeatureClass, ITable))
+                For Each f As IFeature In SelectedFeatures
+                    result.Add(f.OID)
+                Next
+                Return result
             End Get
         End Property
 
@@ -740,9 +746,109 @@ Namespace ESRI.ArcGIS.Carto
             mAdding = True
         End Sub
 
+        ''' <summary>The reference scale the annotation's text sizes are given at (what the add-in creates its classes with).</summary>
+        Public Property ReferenceScale As Double = 24000.0
+
+        ''' <summary>
+        ''' Stores each text element as a feature of the annotation class: the text, its symbol's
+        ''' font, size, alignment and angle, and as shape the polygon the text covers at the
+        ''' reference scale.
+        ''' </summary>
         Public Sub DoAddElements(ByVal elements As IElementCollection, ByVal Index As Integer) Implements IAnnotationLayer.DoAddElements
-            Throw New NotImplementedException("FDOGraphicsLayer.DoAddElements")
+            If FeatureClass Is Nothing Then Throw New InvalidOperationException("The annotation layer has no feature class.")
+            Dim collection As ElementCollection = TryCast(elements, ElementCollection)
+            If collection Is Nothing Then Throw New ArgumentException("Not an element collection.", "elements")
+            For Each element As IElement In collection.Elements
+                Dim text As TextElement = TryCast(element, TextElement)
+                If text Is Nothing Then Throw New ArgumentException("Only text elements can be stored as annotation.")
+                StoreText(text)
+            Next
         End Sub
+
+        Private Sub StoreText(ByVal element As TextElement)
+            Dim anchor As IPoint = TryCast(element.Geometry, IPoint)
+            If anchor Is Nothing Then Throw New ArgumentException("A text element needs a point to be stored as annotation.")
+            ' The class's own symbol (shared symbol) when the element names one, else the element's symbol.
+            Dim symbolID As Integer = 0
+            Dim symbol As ITextSymbol = element.Symbol
+            For Each kv As KeyValuePair(Of Integer, ISymbol) In element.SharedSymbols
+                If TypeOf kv.Value Is ITextSymbol Then
+                    symbolID = kv.Key
+                    symbol = CType(kv.Value, ITextSymbol)
+                    Exit For
+                End If
+            Next
+            Dim font As stdole.IFontDisp = symbol.Font
+            ' The element's own symbol turns with the element; a shared symbol keeps the class's angle.
+            Dim angle As Double = If(symbol Is element.Symbol, symbol.Angle, symbol.Angle + element.Angle)
+
+            Dim feature As IFeature = FeatureClass.CreateFeature()
+            feature.Shape = TextOutline(anchor, element.Text, symbol, angle)
+            SetIfPresent(feature, "FeatureID", DBNull.Value)
+            SetIfPresent(feature, "ZOrder", 0)
+            SetIfPresent(feature, "AnnotationClassID", 0)
+            SetIfPresent(feature, "SymbolID", symbolID)
+            SetIfPresent(feature, "Status", 0)
+            SetIfPresent(feature, "TextString", element.Text)
+            If font IsNot Nothing Then
+                SetIfPresent(feature, "FontName", font.Name)
+                SetIfPresent(feature, "Bold", If(font.Bold, 1, 0))
+                SetIfPresent(feature, "Italic", If(font.Italic, 1, 0))
+                SetIfPresent(feature, "Underline", If(font.Underline, 1, 0))
+            End If
+            SetIfPresent(feature, "FontSize", symbol.Size)
+            SetIfPresent(feature, "HorizontalAlignment", CInt(symbol.HorizontalAlignment))
+            SetIfPresent(feature, "VerticalAlignment", CInt(symbol.VerticalAlignment))
+            SetIfPresent(feature, "XOffset", 0.0)
+            SetIfPresent(feature, "YOffset", 0.0)
+            SetIfPresent(feature, "Angle", angle)
+            feature.Store()
+        End Sub
+
+        Private Shared Sub SetIfPresent(ByVal feature As IFeature, ByVal name As String, ByVal value As Object)
+            Dim i As Integer = feature.Fields.FindField(name)
+            If i >= 0 Then feature.Value(i) = value
+        End Sub
+
+        ''' <summary>
+        ''' The box the text covers: its height is the symbol size (points) at the reference scale,
+        ''' its width 0.6 of that per character, placed by the alignment about the anchor and turned
+        ''' by the angle (degrees, counter-clockwise) about it.
+        ''' </summary>
+        Private Function TextOutline(ByVal anchor As IPoint, ByVal text As String, ByVal symbol As ITextSymbol, ByVal angle As Double) As IPolygon
+            Dim sr As ISpatialReference = anchor.SpatialReference
+            If sr Is Nothing Then sr = CType(FeatureClass, IGeoDataset).SpatialReference
+            Dim meters As Double = symbol.Size / 72.0 * 0.0254 * ReferenceScale
+            Dim unitMeters As Double = 1.0
+            If TypeOf sr Is IGeographicCoordinateSystem Then
+                unitMeters = 111320.0
+            ElseIf TypeOf sr Is IProjectedCoordinateSystem Then
+                unitMeters = CType(sr, IProjectedCoordinateSystem).CoordinateUnit.MetersPerUnit
+            End If
+            Dim h As Double = meters / unitMeters
+            Dim w As Double = 0.6 * h * Math.Max(If(text, "").Length, 1)
+            Dim x0 As Double, y0 As Double
+            Select Case symbol.HorizontalAlignment
+                Case esriTextHorizontalAlignment.esriTHALeft : x0 = 0
+                Case esriTextHorizontalAlignment.esriTHARight : x0 = -w
+                Case Else : x0 = -w / 2
+            End Select
+            Select Case symbol.VerticalAlignment
+                Case esriTextVerticalAlignment.esriTVATop : y0 = -h
+                Case esriTextVerticalAlignment.esriTVACenter : y0 = -h / 2
+                Case Else : y0 = 0
+            End Select
+            Dim r As Double = angle * Math.PI / 180.0
+            Dim ring As New List(Of NetTopologySuite.Geometries.Coordinate)
+            ' Clockwise: lower left, upper left, upper right, lower right, lower left.
+            For Each c As Double() In {New Double() {x0, y0}, New Double() {x0, y0 + h}, New Double() {x0 + w, y0 + h}, New Double() {x0 + w, y0}, New Double() {x0, y0}}
+                ring.Add(New NetTopologySuite.Geometries.Coordinate(anchor.X + c(0) * Math.Cos(r) - c(1) * Math.Sin(r), anchor.Y + c(0) * Math.Sin(r) + c(1) * Math.Cos(r)))
+            Next
+            Dim polygon As New PolygonClass
+            polygon.Parts.Add(ring)
+            polygon.SpatialReference = sr
+            Return polygon
+        End Function
 
         Public Sub EndAddElements() Implements IAnnotationLayer.EndAddElements
             mAdding = False
@@ -989,8 +1095,34 @@ Namespace ESRI.ArcGIS.Carto
         Public Property Field As String = "" Implements ITableHistogram.Field
         Public Property Table As ITable Implements ITableHistogram.Table
 
+        ''' <summary>The distinct non-null values of Field over the whole table, ascending, with how often each occurs.</summary>
         Public Sub GetHistogram(ByRef doubleArrayValues As Object, ByRef longArrayFrequencies As Object) Implements IHistogram.GetHistogram
-            Throw New NotImplementedException("TableHistogram.GetHistogram")
+            If Table Is Nothing Then Throw New InvalidOperationException("The histogram has no table.")
+            Dim index As Integer = Table.FindField(Field)
+            If index < 0 Then Throw New ArgumentException("No field " & Field & " in the table.")
+            Dim counts As New SortedDictionary(Of Double, Integer)
+            Dim cursor As ICursor = Table.Search(Nothing, False)
+            Dim row As IRow = cursor.NextRow()
+            While row IsNot Nothing
+                Dim v As Object = row.Value(index)
+                If v IsNot Nothing AndAlso Not TypeOf v Is DBNull Then
+                    Dim d As Double = Convert.ToDouble(v, Globalization.CultureInfo.InvariantCulture)
+                    Dim n As Integer = 0
+                    counts.TryGetValue(d, n)
+                    counts(d) = n + 1
+                End If
+                row = cursor.NextRow()
+            End While
+            Dim values(counts.Count - 1) As Double
+            Dim frequencies(counts.Count - 1) As Integer
+            Dim i As Integer = 0
+            For Each kv As KeyValuePair(Of Double, Integer) In counts
+                values(i) = kv.Key
+                frequencies(i) = kv.Value
+                i += 1
+            Next
+            doubleArrayValues = values
+            longArrayFrequencies = frequencies
         End Sub
     End Class
 
@@ -1062,12 +1194,39 @@ Namespace ESRI.ArcGIS.Carto
     Public Class FDOGraphicsLayerFactory
         Implements IFDOGraphicsLayerFactory, IAnnotationLayerFactory
 
+        ''' <summary>An annotation layer over the workspace's annotation class of that name, named by its alias.</summary>
         Public Function OpenGraphicsLayer(ByVal workspace As IFeatureWorkspace, ByVal featureDataset As IFeatureDataset, ByVal Name As String) As ILayer Implements IFDOGraphicsLayerFactory.OpenGraphicsLayer
-            Throw New NotImplementedException("FDOGraphicsLayerFactory.OpenGraphicsLayer")
+            If workspace Is Nothing Then Throw New ArgumentNullException("workspace")
+            Dim fc As IFeatureClass = workspace.OpenFeatureClass(Name)
+            If fc.FeatureType <> esriFeatureType.esriFTAnnotation Then Throw New ArgumentException("Not an annotation class: " & Name)
+            Dim layer As New FDOGraphicsLayer
+            layer.FeatureClass = fc
+            layer.Name = fc.AliasName
+            Return layer
         End Function
 
         Public Function CreateAnnotationLayer(ByVal workspace As IFeatureWorkspace, ByVal featureDataset As IFeatureDataset, ByVal Name As String, ByVal geometryDef As IGeometryDef, ByVal instanceCLSID As IUID, ByVal annoLayerPropsColl As IAnnotateLayerPropertiesCollection, ByVal graphicsLayerScale As IGraphicsLayerScale, ByVal symbolCollection As ISymbolCollection, ByVal featureLinked As Boolean, ByVal linkWithOwnership As Boolean, ByVal useMapSettings As Boolean, ByVal autoCreate As Boolean, ByVal overposterProperties As IOverposterProperties, ByVal configKeyword As String) As IAnnotationLayer Implements IAnnotationLayerFactory.CreateAnnotationLayer
-            Throw New NotImplementedException("FDOGraphicsLayerFactory.CreateAnnotationLayer")
+            If workspace Is Nothing Then Throw New ArgumentNullException("workspace")
+            ' The annotation class: its required fields, the shape taking the geometry definition given.
+            Dim description As New AnnotationFeatureClassDescription
+            Dim fields As IFields = description.RequiredFields
+            Dim shapeIndex As Integer = fields.FindField(description.ShapeFieldName)
+            If geometryDef IsNot Nothing Then CType(fields.Field(shapeIndex), FieldClass).GeometryDef = geometryDef
+            ' The add-in creates its annotation classes inside a feature dataset.
+            If featureDataset Is Nothing Then Throw New ArgumentNullException("featureDataset")
+            Dim fc As IFeatureClass = featureDataset.CreateFeatureClass(Name, fields, Nothing, Nothing, esriFeatureType.esriFTAnnotation, description.ShapeFieldName, configKeyword)
+            ' The class keeps its text symbols (the geodatabase saves them with the class).
+            If symbolCollection IsNot Nothing Then
+                Dim anno As AnnoClass = TryCast(fc.Extension, AnnoClass)
+                If anno Is Nothing Then Throw New InvalidOperationException("The new class has no annotation extension: " & Name)
+                anno.SymbolCollection = symbolCollection
+            End If
+            Dim layer As New FDOGraphicsLayer
+            layer.FeatureClass = fc
+            layer.Name = fc.AliasName
+            If annoLayerPropsColl IsNot Nothing Then layer.AnnotationProperties = annoLayerPropsColl
+            If graphicsLayerScale IsNot Nothing AndAlso graphicsLayerScale.ReferenceScale > 0 Then layer.ReferenceScale = graphicsLayerScale.ReferenceScale
+            Return layer
         End Function
     End Class
 

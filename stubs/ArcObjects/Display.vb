@@ -72,7 +72,7 @@ Namespace ESRI.ArcGIS.Display
     Public Class TextSymbol
         Implements ISimpleTextSymbol, IFormattedTextSymbol
 
-        Public Property Font As stdole.IFontDisp Implements ITextSymbol.Font
+        Public Property Font As stdole.IFontDisp = New stdole.StdFont Implements ITextSymbol.Font
         Public Property Size As Double = 8 Implements ITextSymbol.Size
         Public Property Color As IColor = New RgbColor Implements ITextSymbol.Color
         Public Property Angle As Double Implements ITextSymbol.Angle
@@ -87,6 +87,13 @@ Namespace ESRI.ArcGIS.Display
         Public Property Color As IColor = New RgbColor Implements ILineSymbol.Color
         Public Property Width As Double = 1 Implements ILineSymbol.Width
         Public Property Style As esriSimpleLineStyle = esriSimpleLineStyle.esriSLSSolid Implements ISimpleLineSymbol.Style
+    End Class
+
+    Public Class SimpleMarkerSymbol
+        Implements IMarkerSymbol
+
+        Public Property Size As Double = 8 Implements IMarkerSymbol.Size
+        Public Property Color As IColor = New RgbColor Implements IMarkerSymbol.Color
     End Class
 
     Public Class SimpleFillSymbol
@@ -269,11 +276,41 @@ Namespace ESRI.ArcGIS.Display
 
         Private ReadOnly mFiles As New List(Of String)
 
+        ''' <summary>
+        ''' The items of the class (and of the category, when one is given) read from the style file
+        ''' StyleSet: a path, or the name of a file added to the gallery or lying beside the program.
+        ''' </summary>
         Public ReadOnly Property Items(ByVal ClassName As String, ByVal StyleSet As Object, ByVal Category As String) As IEnumStyleGalleryItem Implements IStyleGallery.Items
             Get
-                Throw New NotImplementedException("StyleGallery.Items")
+                Dim path As String = FindStyleFile(CStr(StyleSet))
+                Dim found As New List(Of IStyleGalleryItem)
+                Dim doc As System.Xml.Linq.XDocument = System.Xml.Linq.XDocument.Load(path)
+                For Each e As System.Xml.Linq.XElement In doc.Root.Elements("Item")
+                    If Not String.Equals(StyleXml.Text(e, "class"), ClassName, StringComparison.OrdinalIgnoreCase) Then Continue For
+                    If Not String.IsNullOrEmpty(Category) AndAlso Not String.Equals(StyleXml.Text(e, "category"), Category, StringComparison.OrdinalIgnoreCase) Then Continue For
+                    Dim item As New StyleGalleryItem
+                    item.Name = StyleXml.Text(e, "name")
+                    item.Item = StyleXml.ReadObject(e.Elements().First())
+                    found.Add(item)
+                Next
+                Return New EnumStyleGalleryItem(found)
             End Get
         End Property
+
+        Private Function FindStyleFile(ByVal styleSet As String) As String
+            If String.IsNullOrEmpty(styleSet) Then Throw New ArgumentException("No style file named.")
+            Dim candidates As New List(Of String)
+            candidates.Add(styleSet)
+            For Each f As String In mFiles
+                If String.Equals(StyleXml.FileName(f), StyleXml.FileName(styleSet), StringComparison.OrdinalIgnoreCase) Then candidates.Add(f)
+            Next
+            candidates.Add(System.IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, StyleXml.FileName(styleSet)))
+            For Each c As String In candidates
+                Dim local As String = StyleXml.LocalPath(c)
+                If local IsNot Nothing Then Return local
+            Next
+            Throw New System.IO.FileNotFoundException("Style file not found.", styleSet)
+        End Function
 
         Public Sub AddFile(ByVal Path As String) Implements IStyleGalleryStorage.AddFile
             mFiles.Add(Path)
@@ -312,9 +349,40 @@ Namespace ESRI.ArcGIS.Display
 
         Public Property SpatialReference As ISpatialReference Implements IDisplayTransformation.SpatialReference
 
+        ' The host's view sets the pixel size of the view and the map (or page) area it shows.
+        Public Property DeviceWidth As Integer = 800
+        Public Property DeviceHeight As Integer = 600
+        Public Property BoundsXMin As Double = 0
+        Public Property BoundsYMin As Double = 0
+        Public Property BoundsXMax As Double = 800
+        Public Property BoundsYMax As Double = 600
+
+        ' Map units per pixel: the visible bounds fit the view, centred, with the same scale both ways.
+        Public ReadOnly Property Resolution As Double
+            Get
+                Dim w As Double = Math.Max(BoundsXMax - BoundsXMin, 0.000001)
+                Dim h As Double = Math.Max(BoundsYMax - BoundsYMin, 0.000001)
+                Return Math.Max(w / Math.Max(DeviceWidth, 1), h / Math.Max(DeviceHeight, 1))
+            End Get
+        End Property
+
         Public Function ToMapPoint(ByVal X As Integer, ByVal Y As Integer) As IPoint Implements IDisplayTransformation.ToMapPoint
-            Throw New NotImplementedException("DisplayTransformation.ToMapPoint")
+            Dim r As Double = Resolution
+            Dim cx As Double = (BoundsXMin + BoundsXMax) / 2
+            Dim cy As Double = (BoundsYMin + BoundsYMax) / 2
+            Dim p As New PointClass
+            p.PutCoords(cx + (X - DeviceWidth / 2.0) * r, cy - (Y - DeviceHeight / 2.0) * r)
+            p.SpatialReference = SpatialReference
+            Return p
         End Function
+
+        Public Sub FromMapPoint(ByVal Point As IPoint, ByRef X As Integer, ByRef Y As Integer)
+            Dim r As Double = Resolution
+            Dim cx As Double = (BoundsXMin + BoundsXMax) / 2
+            Dim cy As Double = (BoundsYMin + BoundsYMax) / 2
+            X = CInt(Math.Round(DeviceWidth / 2.0 + (Point.X - cx) / r))
+            Y = CInt(Math.Round(DeviceHeight / 2.0 - (Point.Y - cy) / r))
+        End Sub
     End Class
 
     Public Class ScreenDisplay
@@ -374,6 +442,23 @@ Namespace ESRI.ArcGIS.Display
             Vertices.Add(Point)
             CurrentPoint = Point
         End Sub
+
+        Protected Shared Function SameXY(ByVal a As IPoint, ByVal b As IPoint) As Boolean
+            Return a.X = b.X AndAlso a.Y = b.Y
+        End Function
+
+        Protected Shared Function Coordinates(ByVal points As List(Of IPoint)) As List(Of NetTopologySuite.Geometries.Coordinate)
+            Dim coords As New List(Of NetTopologySuite.Geometries.Coordinate)
+            For Each p As IPoint In points
+                coords.Add(New NetTopologySuite.Geometries.Coordinate(p.X, p.Y))
+            Next
+            Return coords
+        End Function
+
+        Protected Shared Function SpatialReferenceOf(ByVal points As List(Of IPoint)) As ISpatialReference
+            If points.Count = 0 Then Return Nothing
+            Return points(0).SpatialReference
+        End Function
     End Class
 
     Public Class NewLineFeedbackClass
@@ -384,8 +469,16 @@ Namespace ESRI.ArcGIS.Display
             BeginAt(Point)
         End Sub
 
+        ''' <summary>The line from the start through the vertices to where the feedback was last moved.</summary>
         Public Function [Stop]() As IPolyline Implements INewLineFeedback.Stop
-            Throw New NotImplementedException("NewLineFeedback.Stop")
+            Dim points As New List(Of IPoint)(Vertices)
+            If CurrentPoint IsNot Nothing AndAlso (points.Count = 0 OrElse Not SameXY(points(points.Count - 1), CurrentPoint)) Then points.Add(CurrentPoint)
+            Dim line As New PolylineClass
+            If points.Count >= 2 Then line.Parts.Add(Coordinates(points))
+            line.SpatialReference = SpatialReferenceOf(points)
+            Vertices.Clear()
+            CurrentPoint = Nothing
+            Return line
         End Function
     End Class
 
@@ -402,8 +495,27 @@ Namespace ESRI.ArcGIS.Display
             CurrentPoint = Point
         End Sub
 
+        ''' <summary>
+        ''' The polygon through the start and the added vertices (repeated clicks on one spot count
+        ''' once), closed, as one clockwise ring; empty when fewer than three vertices were given.
+        ''' </summary>
         Public Function [Stop]() As IPolygon Implements INewPolygonFeedback.Stop
-            Throw New NotImplementedException("NewPolygonFeedback.Stop")
+            Dim points As New List(Of IPoint)
+            For Each p As IPoint In Vertices
+                If points.Count = 0 OrElse Not SameXY(points(points.Count - 1), p) Then points.Add(p)
+            Next
+            If points.Count > 1 AndAlso SameXY(points(0), points(points.Count - 1)) Then points.RemoveAt(points.Count - 1)
+            Dim polygon As New PolygonClass
+            If points.Count >= 3 Then
+                Dim ring As List(Of NetTopologySuite.Geometries.Coordinate) = Coordinates(points)
+                ring.Add(ring(0).Copy())
+                If NetTopologySuite.Algorithm.Orientation.IsCCW(ring.ToArray()) Then ring.Reverse()
+                polygon.Parts.Add(ring)
+            End If
+            polygon.SpatialReference = SpatialReferenceOf(points)
+            Vertices.Clear()
+            CurrentPoint = Nothing
+            Return polygon
         End Function
     End Class
 
@@ -473,5 +585,107 @@ Namespace ESRI.ArcGIS.Display
             ID = added
         End Sub
     End Class
+
+    ' ---- plain XML of symbols and style items (style files; layer files use it too) ----
+
+    ''' <summary>
+    ''' Reads the plain XML the stand-in's style and layer files hold: colours
+    ''' (&lt;Color red= green= blue= /&gt;), symbols (SimpleMarkerSymbol, SimpleLineSymbol,
+    ''' SimpleFillSymbol, TextSymbol), colour ramps (MultiPartColorRamp with its key colours) and
+    ''' north arrows (MarkerNorthArrow).
+    ''' </summary>
+    Friend Module StyleXml
+        Friend Function Text(ByVal e As System.Xml.Linq.XElement, ByVal name As String, Optional ByVal fallback As String = "") As String
+            Dim a As System.Xml.Linq.XAttribute = e.Attribute(name)
+            If a Is Nothing Then Return fallback
+            Return a.Value
+        End Function
+
+        Friend Function Number(ByVal e As System.Xml.Linq.XElement, ByVal name As String, ByVal fallback As Double) As Double
+            Dim a As System.Xml.Linq.XAttribute = e.Attribute(name)
+            If a Is Nothing Then Return fallback
+            Return Double.Parse(a.Value, Globalization.CultureInfo.InvariantCulture)
+        End Function
+
+        Friend Function Flag(ByVal e As System.Xml.Linq.XElement, ByVal name As String, ByVal fallback As Boolean) As Boolean
+            Dim a As System.Xml.Linq.XAttribute = e.Attribute(name)
+            If a Is Nothing Then Return fallback
+            Return Boolean.Parse(a.Value)
+        End Function
+
+        ''' <summary>The last part of a path written with either separator.</summary>
+        Friend Function FileName(ByVal path As String) As String
+            Dim i As Integer = Math.Max(path.LastIndexOf("\"c), path.LastIndexOf("/"c))
+            Return path.Substring(i + 1)
+        End Function
+
+        ''' <summary>The file as given, else with backslashes read as this system's separator; Nothing when neither exists.</summary>
+        Friend Function LocalPath(ByVal path As String) As String
+            If String.IsNullOrEmpty(path) Then Return Nothing
+            If System.IO.File.Exists(path) Then Return path
+            Dim local As String = path.Replace("\"c, System.IO.Path.DirectorySeparatorChar)
+            If System.IO.File.Exists(local) Then Return local
+            Return Nothing
+        End Function
+
+        Friend Function ReadColor(ByVal e As System.Xml.Linq.XElement) As IRgbColor
+            Dim c As New RgbColor
+            If e IsNot Nothing Then
+                c.Red = CInt(Number(e, "red", 0))
+                c.Green = CInt(Number(e, "green", 0))
+                c.Blue = CInt(Number(e, "blue", 0))
+            End If
+            Return c
+        End Function
+
+        ''' <summary>The symbol, ramp or north arrow the element describes.</summary>
+        Friend Function ReadObject(ByVal e As System.Xml.Linq.XElement) As Object
+            Select Case e.Name.LocalName
+                Case "SimpleMarkerSymbol"
+                    Dim m As New SimpleMarkerSymbol
+                    m.Size = Number(e, "size", m.Size)
+                    m.Color = ReadColor(e.Element("Color"))
+                    Return m
+                Case "SimpleLineSymbol"
+                    Dim l As New SimpleLineSymbol
+                    l.Width = Number(e, "width", l.Width)
+                    l.Style = CType([Enum].Parse(GetType(esriSimpleLineStyle), Text(e, "style", "esriSLSSolid")), esriSimpleLineStyle)
+                    l.Color = ReadColor(e.Element("Color"))
+                    Return l
+                Case "SimpleFillSymbol"
+                    Dim f As New SimpleFillSymbol
+                    f.Color = ReadColor(e.Element("Color"))
+                    Return f
+                Case "TextSymbol"
+                    Dim t As New TextSymbol
+                    t.Size = Number(e, "size", t.Size)
+                    t.Angle = Number(e, "angle", 0)
+                    Dim font As New stdole.StdFont
+                    font.Name = Text(e, "font", font.Name)
+                    font.Size = CDec(t.Size)
+                    font.Bold = Flag(e, "bold", False)
+                    font.Italic = Flag(e, "italic", False)
+                    font.Underline = Flag(e, "underline", False)
+                    t.Font = font
+                    t.HorizontalAlignment = CType([Enum].Parse(GetType(ESRI.ArcGIS.Carto.esriTextHorizontalAlignment), Text(e, "horizontalAlignment", "esriTHACenter")), ESRI.ArcGIS.Carto.esriTextHorizontalAlignment)
+                    t.VerticalAlignment = CType([Enum].Parse(GetType(ESRI.ArcGIS.Carto.esriTextVerticalAlignment), Text(e, "verticalAlignment", "esriTVACenter")), ESRI.ArcGIS.Carto.esriTextVerticalAlignment)
+                    t.Color = ReadColor(e.Element("Color"))
+                    Return t
+                Case "MultiPartColorRamp"
+                    Dim r As New MultiPartColorRamp
+                    For Each c As System.Xml.Linq.XElement In e.Elements("Color")
+                        r.Stops.Add(ReadColor(c))
+                    Next
+                    Return r
+                Case "MarkerNorthArrow"
+                    Dim n As New ESRI.ArcGIS.Carto.MarkerNorthArrow
+                    n.Size = Number(e, "size", n.Size)
+                    n.CalibrationAngle = Number(e, "calibrationAngle", 0)
+                    Return n
+                Case Else
+                    Throw New NotSupportedException("Unknown style element: " & e.Name.LocalName)
+            End Select
+        End Function
+    End Module
 
 End Namespace
