@@ -1003,7 +1003,7 @@ Namespace ESRI.ArcGIS.Geodatabase
             Get
                 Dim g As IGeometry = Shape
                 If g Is Nothing Then Return Nothing
-                Return CObj(g).Envelope
+                Return g.Envelope
             End Get
         End Property
         Public ReadOnly Property FeatureType As esriFeatureType Implements IFeature.FeatureType
@@ -1342,8 +1342,20 @@ Namespace ESRI.ArcGIS.Geodatabase
             End Get
         End Property
 
-        ' --- metadata: the property set object as set (kept in memory for now)
+        ' --- metadata: an XML property set, saved as its XML text; each get returns a new copy
         Public Property Metadata As IPropertySet Implements IMetadata.Metadata
+            Get
+                Dim ps As New XmlPropertySet()
+                Dim x As String = Prop(GdbUtil.PropMetadata)
+                If x.Length > 0 Then ps.SetXml(x)
+                Return ps
+            End Get
+            Set(ByVal value As IPropertySet)
+                Dim x As XmlPropertySet = TryCast(value, XmlPropertySet)
+                Data.ExtendedProperties(GdbUtil.PropMetadata) = If(x Is Nothing, "", x.GetXml())
+                Owner.Changed()
+            End Set
+        End Property
         Public Sub Synchronize(ByVal Action As esriMetadataSyncAction, ByVal Interval As Integer) Implements IMetadata.Synchronize
         End Sub
         Public ReadOnly Property CanEditMetadata As Boolean
@@ -1440,9 +1452,16 @@ Namespace ESRI.ArcGIS.Geodatabase
         End Property
         Public ReadOnly Property Extent As IEnvelope
             Get
-                Throw New NotImplementedException("FeatureClass.Extent")
+                Return GdbUtil.ExtentOf(Shapes(), SpatialReference)
             End Get
         End Property
+        Friend Iterator Function Shapes() As IEnumerable(Of IGeometry)
+            Dim i As Integer = Data.Columns.IndexOf(ShapeFieldName)
+            If i < 0 Then Return
+            For Each r As DataRow In Data.Rows
+                If r.RowState <> DataRowState.Deleted AndAlso TypeOf r(i) Is IGeometry Then Yield DirectCast(r(i), IGeometry)
+            Next
+        End Function
         Public ReadOnly Property CanAlterSpatialReference As Boolean Implements IGeoDatasetSchemaEdit.CanAlterSpatialReference
             Get
                 Return True
@@ -1455,9 +1474,25 @@ Namespace ESRI.ArcGIS.Geodatabase
     End Class
 
     ' The extension object of an annotation class: its text symbols.
+    ' Saved as text in the class's ExtendedProperties (GdbUtil.SymbolsToText); one object while open.
     Public Class AnnoClass
         Implements IAnnoClass
+        Private ReadOnly mTable As Table
+        Private mSymbols As ISymbolCollection
+        Friend Sub New(ByVal table As Table)
+            mTable = table
+        End Sub
         Public Property SymbolCollection As ISymbolCollection Implements IAnnoClass.SymbolCollection
+            Get
+                If mSymbols Is Nothing Then mSymbols = GdbUtil.TextToSymbols(mTable.Prop(GdbUtil.PropAnnoSymbols))
+                Return mSymbols
+            End Get
+            Set(ByVal value As ISymbolCollection)
+                mSymbols = value
+                mTable.Data.ExtendedProperties(GdbUtil.PropAnnoSymbols) = GdbUtil.SymbolsToText(value)
+                mTable.Owner.Changed()
+            End Set
+        End Property
     End Class
 
     Public Class FeatureDataset
@@ -1531,7 +1566,11 @@ Namespace ESRI.ArcGIS.Geodatabase
         End Property
         Public ReadOnly Property Extent As IEnvelope
             Get
-                Throw New NotImplementedException("FeatureDataset.Extent")
+                Dim l As New List(Of IGeometry)
+                For Each t As Table In mOwner.AllTables()
+                    If t.Prop(GdbUtil.PropFeatureDataset) = mName AndAlso TypeOf t Is FeatureClass Then l.AddRange(DirectCast(t, FeatureClass).Shapes())
+                Next
+                Return GdbUtil.ExtentOf(l, SpatialReference)
             End Get
         End Property
     End Class
@@ -1557,7 +1596,7 @@ Namespace ESRI.ArcGIS.Geodatabase
 
     ' Name object of a table or feature dataset. (Implements esriSystem.IName once that has members.)
     Public Class TableName
-        Implements IDatasetName, IName
+        Implements IDatasetName, IName, IMetadata
         Public Sub New()
         End Sub
         Friend Sub New(ByVal name As String, ByVal ws As IWorkspaceName, ByVal type As esriDatasetType)
@@ -1581,6 +1620,18 @@ Namespace ESRI.ArcGIS.Geodatabase
                 Case Else : Return ws.OpenTable(Name)
             End Select
         End Function
+        ' --- IMetadata: that of the named table
+        Public Property Metadata As IPropertySet Implements IMetadata.Metadata
+            Get
+                Return DirectCast(Open(), IMetadata).Metadata
+            End Get
+            Set(ByVal value As IPropertySet)
+                DirectCast(Open(), IMetadata).Metadata = value
+            End Set
+        End Property
+        Public Sub Synchronize(ByVal Action As esriMetadataSyncAction, ByVal Interval As Integer) Implements IMetadata.Synchronize
+            DirectCast(Open(), IMetadata).Synchronize(Action, Interval)
+        End Sub
     End Class
 
     Public Class FeatureClassName
@@ -1680,7 +1731,9 @@ Namespace ESRI.ArcGIS.Geodatabase
             If Kind = GdbWorkspaceKind.Shapefiles Then Throw New NotImplementedException("Workspace.Load (shapefiles)")
             mLoading = True
             Try
-                GdbUtil.ReadDataSet(Data, DataFile)
+                mSpatialRefs.Clear()
+                mTables.Clear()
+                GdbUtil.ReadDataSet(Data, DataFile, Function(dt) DirectCast(Wrap(dt), FeatureClass).SpatialReference)
                 mDomains.Clear()
                 mDomains.AddRange(GdbUtil.ReadDomains(Data))
             Finally
@@ -1717,7 +1770,7 @@ Namespace ESRI.ArcGIS.Geodatabase
                     t = New Table(Me, dt)
                 End If
                 If CStr(dt.ExtendedProperties(GdbUtil.PropFeatureType)) = CStr(CInt(esriFeatureType.esriFTAnnotation)) Then
-                    t.Extension = New AnnoClass()
+                    t.Extension = New AnnoClass(t)
                 End If
                 mTables(dt) = t
             End If
@@ -1733,13 +1786,41 @@ Namespace ESRI.ArcGIS.Geodatabase
             End Get
         End Property
 
+        ' Spatial references by table or feature dataset name: saved as text (GdbUtil.SpatialRefToText) in
+        ' the table's or the DataSet's ExtendedProperties; one object per name while the workspace is open.
         Friend Function GetSpatialReference(ByVal name As String) As ISpatialReference
             Dim sr As ISpatialReference = Nothing
-            mSpatialRefs.TryGetValue(name, sr)
+            If mSpatialRefs.TryGetValue(name, sr) Then Return sr
+            Dim s As String
+            If Data.Tables.Contains(name) AndAlso Not FeatureDatasetNames.Contains(name) Then
+                s = CStr(Data.Tables(name).ExtendedProperties(GdbUtil.PropSpatialRef))
+            Else
+                s = CStr(Data.ExtendedProperties(GdbUtil.DatasetSpatialRefKey(name)))
+            End If
+            sr = GdbUtil.TextToSpatialRef(s)
+            mSpatialRefs(name) = sr
             Return sr
         End Function
         Friend Sub SetSpatialReference(ByVal name As String, ByVal sr As ISpatialReference)
             mSpatialRefs(name) = sr
+            If Data.Tables.Contains(name) AndAlso Not FeatureDatasetNames.Contains(name) Then
+                Data.Tables(name).ExtendedProperties(GdbUtil.PropSpatialRef) = GdbUtil.SpatialRefToText(sr)
+            Else
+                Data.ExtendedProperties(GdbUtil.DatasetSpatialRefKey(name)) = GdbUtil.SpatialRefToText(sr)
+            End If
+            ' geometries already stored take the new system
+            If Data.Tables.Contains(name) Then
+                Dim t As Table = Wrap(Data.Tables(name))
+                If TypeOf t Is FeatureClass Then
+                    Dim i As Integer = t.Data.Columns.IndexOf(DirectCast(t, FeatureClass).ShapeFieldName)
+                    If i >= 0 Then
+                        For Each r As DataRow In t.Data.Rows
+                            If r.RowState <> DataRowState.Deleted AndAlso TypeOf r(i) Is IGeometry Then DirectCast(r(i), IGeometry).SpatialReference = sr
+                        Next
+                    End If
+                End If
+            End If
+            Changed()
         End Sub
 
         Friend Function MakeWorkspaceName() As WorkspaceName
@@ -1824,7 +1905,6 @@ Namespace ESRI.ArcGIS.Geodatabase
             l.Add(Name)
             Data.ExtendedProperties(GdbUtil.PropFeatureDatasets) = String.Join("|", l)
             SetSpatialReference(Name, SpatialReference)
-            Changed()
             Return OpenFeatureDataset(Name)
         End Function
 
@@ -1850,7 +1930,8 @@ Namespace ESRI.ArcGIS.Geodatabase
                 dt.ExtendedProperties(GdbUtil.PropShapeField) = shapeFieldName
                 dt.ExtendedProperties(GdbUtil.PropShapeType) = CStr(shapeType)
                 If sr Is Nothing AndAlso featureDataset.Length > 0 Then sr = GetSpatialReference(featureDataset)
-                SetSpatialReference(name, sr)
+                dt.ExtendedProperties(GdbUtil.PropSpatialRef) = GdbUtil.SpatialRefToText(sr)
+                mSpatialRefs(name) = sr
             Else
                 dt.ExtendedProperties(GdbUtil.PropKind) = "Table"
             End If
@@ -1864,20 +1945,26 @@ Namespace ESRI.ArcGIS.Geodatabase
         Friend Function CopyTableFrom(ByVal source As Table, ByVal name As String) As Table
             Dim dt As DataTable = source.Data.Copy()
             dt.TableName = name
+            dt.ExtendedProperties(GdbUtil.PropFeatureDataset) = ""
             Data.Tables.Add(dt)
-            SetSpatialReference(name, source.Owner.GetSpatialReference(source.Name))
-            Changed()
+            If TypeOf source Is FeatureClass Then
+                SetSpatialReference(name, DirectCast(source, FeatureClass).SpatialReference)
+            Else
+                Changed()
+            End If
             Return Wrap(dt)
         End Function
 
         Friend Sub RenameTable(ByVal t As Table, ByVal name As String)
             Dim sr As ISpatialReference = GetSpatialReference(t.Name)
+            mSpatialRefs.Remove(t.Name)
             t.Data.TableName = name
-            SetSpatialReference(name, sr)
+            mSpatialRefs(name) = sr
             Changed()
         End Sub
 
         Friend Sub DeleteTable(ByVal t As Table)
+            mSpatialRefs.Remove(t.Name)
             Data.Tables.Remove(t.Data)
             mTables.Remove(t.Data)
             Changed()
@@ -2103,6 +2190,15 @@ Namespace ESRI.ArcGIS.Geodatabase
         Public Const PropEditable As String = "GdbEditable"
         Public Const DomainsTable As String = "GDB_Domains"
         Public Const FileGdbDataFile As String = "gdb.xml"
+        Public Const PropSpatialRef As String = "GdbSpatialRef"
+        Public Const PropMetadata As String = "GdbMetadata"
+        Public Const PropAnnoSymbols As String = "GdbAnnoSymbols"
+
+        ' Dataset-level key of a feature dataset's spatial reference.
+        Public Function DatasetSpatialRefKey(ByVal name As String) As String
+            Return PropSpatialRef & "_" & Xml.XmlConvert.EncodeLocalName(name)
+        End Function
+
 
         Public Function IsSystemTable(ByVal dt As DataTable) As Boolean
             Return dt.TableName.StartsWith("GDB_", StringComparison.OrdinalIgnoreCase)
@@ -2199,30 +2295,140 @@ Namespace ESRI.ArcGIS.Geodatabase
         End Function
 
         ' filterGeometry <rel> featureGeometry, in the host's sense (Contains: the filter geometry contains
-        ' the feature). Calls the geometry's relational operator late-bound.
+        ' the feature), through the geometry's relational operator; Intersects on NetTopologySuite.
         Public Function SpatialTest(ByVal rel As esriSpatialRelEnum, ByVal filterGeom As IGeometry, ByVal featureGeom As IGeometry) As Boolean
-            Dim g As Object = filterGeom
+            Dim op As IRelationalOperator = DirectCast(filterGeom, IRelationalOperator)
             Select Case rel
-                Case esriSpatialRelEnum.esriSpatialRelTouches : Return CBool(g.Touches(featureGeom))
-                Case esriSpatialRelEnum.esriSpatialRelWithin : Return CBool(g.Within(featureGeom))
-                Case esriSpatialRelEnum.esriSpatialRelContains : Return CBool(g.Contains(featureGeom))
-                Case Else : Return Not CBool(g.Disjoint(featureGeom))
+                Case esriSpatialRelEnum.esriSpatialRelTouches : Return op.Touches(featureGeom)
+                Case esriSpatialRelEnum.esriSpatialRelWithin : Return op.Within(featureGeom)
+                Case esriSpatialRelEnum.esriSpatialRelContains : Return op.Contains(featureGeom)
+                Case Else : Return GeometryOps.ToNts(filterGeom).Intersects(GeometryOps.ToNts(featureGeom))
             End Select
         End Function
 
+        ' A copy through IClone where the geometry has it, else rebuilt from its NetTopologySuite form.
         Public Function CopyGeometry(ByVal g As IGeometry) As IGeometry
             If g Is Nothing Then Return Nothing
-            Return DirectCast(CObj(g).Clone(), IGeometry)
+            Dim c As IClone = TryCast(g, IClone)
+            If c IsNot Nothing Then Return DirectCast(c.Clone(), IGeometry)
+            Return GeometryOps.FromNts(GeometryOps.ToNts(g), g.GeometryType, g.SpatialReference)
         End Function
 
-        ' Geometry <-> WKT text for the saved file: the geometry stand-in provides this later.
+        ' Geometry <-> WKT text for the saved file.
         Public Function GeometryToText(ByVal g As Object) As String
             If g Is Nothing OrElse TypeOf g Is DBNull Then Return Nothing
-            Throw New NotImplementedException("GdbUtil.GeometryToText")
+            Dim n As NetTopologySuite.Geometries.Geometry = GeometryOps.ToNts(DirectCast(g, IGeometry))
+            Return New NetTopologySuite.IO.WKTWriter().Write(n)
         End Function
-        Public Function TextToGeometry(ByVal s As String) As IGeometry
+        Public Function TextToGeometry(ByVal s As String, ByVal shapeType As esriGeometryType, ByVal sr As ISpatialReference) As IGeometry
             If String.IsNullOrEmpty(s) Then Return Nothing
-            Throw New NotImplementedException("GdbUtil.TextToGeometry")
+            Dim n As NetTopologySuite.Geometries.Geometry = New NetTopologySuite.IO.WKTReader().Read(s)
+            If shapeType = esriGeometryType.esriGeometryNull Then
+                Select Case n.OgcGeometryType
+                    Case NetTopologySuite.Geometries.OgcGeometryType.Point : shapeType = esriGeometryType.esriGeometryPoint
+                    Case NetTopologySuite.Geometries.OgcGeometryType.MultiPoint : shapeType = esriGeometryType.esriGeometryMultipoint
+                    Case NetTopologySuite.Geometries.OgcGeometryType.LineString, NetTopologySuite.Geometries.OgcGeometryType.MultiLineString : shapeType = esriGeometryType.esriGeometryPolyline
+                    Case NetTopologySuite.Geometries.OgcGeometryType.Polygon, NetTopologySuite.Geometries.OgcGeometryType.MultiPolygon : shapeType = esriGeometryType.esriGeometryPolygon
+                End Select
+            End If
+            Return GeometryOps.FromNts(n, shapeType, sr)
+        End Function
+
+        ' Union of the envelopes of the geometries; an empty envelope when there are none.
+        Public Function ExtentOf(ByVal geoms As IEnumerable(Of IGeometry), ByVal sr As ISpatialReference) As IEnvelope
+            Dim e As New NetTopologySuite.Geometries.Envelope()
+            For Each g As IGeometry In geoms
+                If g Is Nothing Then Continue For
+                Dim ge As IEnvelope = g.Envelope
+                Dim x0 As Double = ge.XMin, y0 As Double = ge.YMin
+                If Double.IsNaN(x0) OrElse Double.IsNaN(y0) Then Continue For
+                e.ExpandToInclude(x0, y0)
+                e.ExpandToInclude(x0 + ge.Width, y0 + ge.Height)
+            Next
+            Dim env As New EnvelopeClass()
+            If Not e.IsNull Then env.PutCoords(e.MinX, e.MinY, e.MaxX, e.MaxY)
+            env.SpatialReference = sr
+            Return env
+        End Function
+
+        ' Spatial reference <-> text: the factory code; for a defined projected system
+        ' "PCS;name;gcs code;unit code;projection code;parameter=value;..."; "" for none or unknown.
+        Public Function SpatialRefToText(ByVal sr As ISpatialReference) As String
+            Dim b As SpatialReferenceBase = TryCast(sr, SpatialReferenceBase)
+            If b Is Nothing Then Return ""
+            If b.FactoryCode > 0 Then Return CStr(b.FactoryCode)
+            Dim pcs As ProjectedCoordinateSystemClass = TryCast(b, ProjectedCoordinateSystemClass)
+            If pcs Is Nothing OrElse pcs.Projection Is Nothing OrElse pcs.GeographicCoordinateSystem Is Nothing Then Return ""
+            Dim inv As Globalization.CultureInfo = Globalization.CultureInfo.InvariantCulture
+            Dim parts As New List(Of String) From {"PCS", pcs.Name, CStr(pcs.GeographicCoordinateSystem.FactoryCode),
+                                                   CStr(DirectCast(pcs.CoordinateUnit, ISpatialReferenceInfo).FactoryCode), CStr(pcs.Projection.FactoryCode)}
+            Dim getters As New Dictionary(Of String, Func(Of Double)) From {
+                {"False_Easting", Function() pcs.FalseEasting}, {"False_Northing", Function() pcs.FalseNorthing},
+                {"Central_Meridian", Function() pcs.GetCentralLongitude()}, {"Scale_Factor", Function() pcs.ScaleFactor},
+                {"Standard_Parallel_1", Function() pcs.StandardParallel1}, {"Standard_Parallel_2", Function() pcs.StandardParallel2},
+                {"Latitude_Of_Origin", Function() pcs.LatitudeOfOrigin}}
+            For Each kv As KeyValuePair(Of String, Func(Of Double)) In getters
+                Try
+                    parts.Add(kv.Key & "=" & kv.Value.Invoke().ToString("R", inv))
+                Catch ex As InvalidOperationException
+                    ' the projection has no such parameter
+                End Try
+            Next
+            Return String.Join(";", parts)
+        End Function
+        Public Function TextToSpatialRef(ByVal s As String) As ISpatialReference
+            If String.IsNullOrEmpty(s) Then Return Nothing
+            Dim code As Integer
+            If Integer.TryParse(s, code) Then
+                If code >= 4000 AndAlso code < 5000 Then Return SpatialReferences.Geographic(code)
+                Return SpatialReferences.Projected(code)
+            End If
+            Dim p() As String = s.Split(";"c)
+            If p.Length < 5 OrElse p(0) <> "PCS" Then Return Nothing
+            Dim proj As IProjection = SpatialReferences.Projection(CInt(p(4)))
+            Dim values As New Dictionary(Of String, Double)(StringComparer.OrdinalIgnoreCase)
+            For i As Integer = 5 To p.Length - 1
+                Dim kv() As String = p(i).Split("="c)
+                values(kv(0)) = Double.Parse(kv(1), Globalization.CultureInfo.InvariantCulture)
+            Next
+            Dim params() As IParameter = DirectCast(proj, IProjectionGEN).GetDefaultParameters()
+            For Each prm As IParameter In params
+                If values.ContainsKey(prm.Name) Then prm.Value = values(prm.Name)
+            Next
+            Dim pcs As New ProjectedCoordinateSystemClass()
+            pcs.Define(p(1), "", "", "", "", SpatialReferences.Geographic(CInt(p(2))), DirectCast(SpatialReferences.Unit(CInt(p(3))), ILinearUnit), proj, params)
+            Return pcs
+        End Function
+
+        ' Text symbols of an annotation class <-> "font;size;bold;italic;underline;symbol size" joined by |.
+        ' Built late-bound on the display stand-in's TextSymbol and SymbolCollection.
+        Public Function SymbolsToText(ByVal sc As Object) As String
+            If sc Is Nothing Then Return ""
+            Dim inv As Globalization.CultureInfo = Globalization.CultureInfo.InvariantCulture
+            Dim l As New List(Of String)
+            For i As Integer = 0 To CInt(sc.Count) - 1
+                Dim ts As Object = sc.Symbol(i)
+                Dim f As stdole.IFontDisp = DirectCast(ts.Font, stdole.IFontDisp)
+                l.Add(String.Join(";", f.Name, f.Size.ToString(inv), CStr(f.Bold), CStr(f.Italic), CStr(f.Underline), CDbl(ts.Size).ToString("R", inv)))
+            Next
+            Return String.Join("|", l)
+        End Function
+        Public Function TextToSymbols(ByVal s As String) As ISymbolCollection
+            If String.IsNullOrEmpty(s) Then Return Nothing
+            Dim inv As Globalization.CultureInfo = Globalization.CultureInfo.InvariantCulture
+            Dim sc As Object = New ESRI.ArcGIS.Display.SymbolCollection()
+            Dim n As Integer = 0
+            For Each item As String In s.Split("|"c)
+                Dim p() As String = item.Split(";"c)
+                Dim f As New stdole.StdFont With {.Name = p(0), .Size = Decimal.Parse(p(1), inv), .Bold = CBool(p(2)), .Italic = CBool(p(3)), .Underline = CBool(p(4))}
+                Dim ts As Object = New ESRI.ArcGIS.Display.TextSymbol()
+                ts.Font = f
+                ts.Size = Double.Parse(p(5), inv)
+                n += 1
+                Dim id As Object = Nothing
+                sc.AddSymbol(ts, "Symbol " & n, id)
+            Next
+            Return DirectCast(sc, ISymbolCollection)
         End Function
 
         Public Function FactoryFromProgID(ByVal progId As String) As IWorkspaceFactory
@@ -2296,12 +2502,16 @@ Namespace ESRI.ArcGIS.Geodatabase
             copy.WriteXml(file, XmlWriteMode.WriteSchema)
         End Sub
 
-        Public Sub ReadDataSet(ByVal data As DataSet, ByVal file As String)
+        Public Sub ReadDataSet(ByVal data As DataSet, ByVal file As String, ByVal srOf As Func(Of DataTable, ISpatialReference))
             data.Clear()
             data.Tables.Clear()
             data.ReadXml(file, XmlReadMode.ReadSchema)
             For Each c As DataColumn In ShapeColumns(data)
-                SwapColumn(c, GetType(Object), Function(v) If(TypeOf v Is String, TextToGeometry(CStr(v)), Nothing))
+                Dim dt As DataTable = c.Table
+                Dim st As Object = dt.ExtendedProperties(PropShapeType)
+                Dim shapeType As esriGeometryType = If(st Is Nothing OrElse CStr(st).Length = 0, esriGeometryType.esriGeometryNull, CType(CInt(st), esriGeometryType))
+                Dim sr As ISpatialReference = srOf(dt)
+                SwapColumn(c, GetType(Object), Function(v) If(TypeOf v Is String, TextToGeometry(CStr(v), shapeType, sr), Nothing))
             Next
             data.AcceptChanges()
         End Sub
