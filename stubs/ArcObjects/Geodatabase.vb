@@ -2227,10 +2227,10 @@ Namespace ESRI.ArcGIS.Geodatabase
             c.Caption = f.AliasName
             c.AllowDBNull = True
             c.ExtendedProperties(PropFieldType) = CStr(CInt(f.Type))
-            c.ExtendedProperties(PropLength) = CStr(FieldLength(f))
-            c.ExtendedProperties(PropEditable) = CStr(f.Editable)
+            If f.Type = esriFieldType.esriFieldTypeString Then c.ExtendedProperties(PropLength) = CStr(FieldLength(f))
+            If Not f.Editable Then c.ExtendedProperties(PropEditable) = "False"
             If f.Domain IsNot Nothing Then c.ExtendedProperties(PropDomain) = f.Domain.Name
-            If f.DefaultValue IsNot Nothing AndAlso Not TypeOf f.DefaultValue Is DBNull Then c.ExtendedProperties(PropDefault) = CStr(f.DefaultValue)
+            If f.DefaultValue IsNot Nothing AndAlso Not TypeOf f.DefaultValue Is DBNull Then c.ExtendedProperties(PropDefault) = Convert.ToString(f.DefaultValue, Globalization.CultureInfo.InvariantCulture)
             dt.Columns.Add(c)
         End Sub
 
@@ -2246,7 +2246,14 @@ Namespace ESRI.ArcGIS.Geodatabase
             f.Editable = f.Type <> esriFieldType.esriFieldTypeOID AndAlso (e Is Nothing OrElse CBool(e))
             Dim d As Object = c.ExtendedProperties(PropDomain)
             If d IsNot Nothing AndAlso ws IsNot Nothing Then f.Domain = ws.DomainByName(CStr(d))
-            f.DefaultValue = c.ExtendedProperties(PropDefault)
+            Dim dv As Object = c.ExtendedProperties(PropDefault)
+            If dv IsNot Nothing AndAlso c.DataType IsNot GetType(String) AndAlso c.DataType IsNot GetType(Object) AndAlso CStr(dv).Length > 0 Then
+                Try
+                    dv = Convert.ChangeType(CStr(dv), c.DataType, Globalization.CultureInfo.InvariantCulture)
+                Catch ex As FormatException
+                End Try
+            End If
+            f.DefaultValue = dv
             If f.Type = esriFieldType.esriFieldTypeGeometry Then
                 Dim t2 As DataTable = c.Table
                 Dim gd As New GeometryDefClass
@@ -2499,7 +2506,9 @@ Namespace ESRI.ArcGIS.Geodatabase
             Next
             copy.Tables.Add(dt)
             copy.AcceptChanges()
-            copy.WriteXml(file, XmlWriteMode.WriteSchema)
+            Using w As Xml.XmlWriter = Xml.XmlWriter.Create(file, New Xml.XmlWriterSettings With {.Indent = False})
+                copy.WriteXml(w, XmlWriteMode.WriteSchema)
+            End Using
         End Sub
 
         Public Sub ReadDataSet(ByVal data As DataSet, ByVal file As String, ByVal srOf As Func(Of DataTable, ISpatialReference))
