@@ -1158,6 +1158,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         End Function
         Public Sub AddField(ByVal Field As IField) Implements IClass.AddField
             GdbUtil.AddColumn(Data, Field)
+            Owner.MarkDirty(Name)
             Owner.Changed()
         End Sub
 
@@ -1697,6 +1698,12 @@ Namespace ESRI.ArcGIS.Geodatabase
         Private ReadOnly mSpatialRefs As New Dictionary(Of String, ISpatialReference)(StringComparer.OrdinalIgnoreCase)
         Private mEditing As Boolean
         Private mLoading As Boolean
+        Private ReadOnly mDirty As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
+
+        ' A table whose file must be written whole at the next save (shapefiles: new schema or system).
+        Friend Sub MarkDirty(ByVal name As String)
+            If Kind = GdbWorkspaceKind.Shapefiles Then mDirty.Add(name)
+        End Sub
 
         Friend Sub New(ByVal path As String, ByVal kind As GdbWorkspaceKind, ByVal factory As IWorkspaceFactory)
             mPath = path
@@ -1728,9 +1735,18 @@ Namespace ESRI.ArcGIS.Geodatabase
 
         ' --- load / save
         Friend Sub Load()
-            If Kind = GdbWorkspaceKind.Shapefiles Then Throw New NotImplementedException("Workspace.Load (shapefiles)")
             mLoading = True
             Try
+                If Kind = GdbWorkspaceKind.Shapefiles Then
+                    Data.Tables.Clear()
+                    mSpatialRefs.Clear()
+                    mTables.Clear()
+                    For Each f As String In Directory.GetFiles(mPath, "*.shp")
+                        Data.Tables.Add(DataSourcesFile.ShapefileIO.Read(f))
+                    Next
+                    Data.AcceptChanges()
+                    Return
+                End If
                 mSpatialRefs.Clear()
                 mTables.Clear()
                 GdbUtil.ReadDataSet(Data, DataFile, Function(dt) DirectCast(Wrap(dt), FeatureClass).SpatialReference)
@@ -1742,7 +1758,17 @@ Namespace ESRI.ArcGIS.Geodatabase
         End Sub
 
         Public Sub Save()
-            If Kind = GdbWorkspaceKind.Shapefiles Then Throw New NotImplementedException("Workspace.Save (shapefiles)")
+            If Kind = GdbWorkspaceKind.Shapefiles Then
+                ' each new or changed shapefile is written whole
+                For Each t As Table In AllTables()
+                    If TypeOf t Is FeatureClass AndAlso (mDirty.Contains(t.Name) OrElse t.Data.GetChanges() IsNot Nothing) Then
+                        DataSourcesFile.ShapefileIO.Write(DirectCast(t, FeatureClass), mPath)
+                    End If
+                Next
+                mDirty.Clear()
+                Data.AcceptChanges()
+                Return
+            End If
             Data.AcceptChanges()
             GdbUtil.WriteDataSet(Data, mDomains, DataFile)
         End Sub
@@ -1805,6 +1831,7 @@ Namespace ESRI.ArcGIS.Geodatabase
             mSpatialRefs(name) = sr
             If Data.Tables.Contains(name) AndAlso Not FeatureDatasetNames.Contains(name) Then
                 Data.Tables(name).ExtendedProperties(GdbUtil.PropSpatialRef) = GdbUtil.SpatialRefToText(sr)
+                MarkDirty(name)
             Else
                 Data.ExtendedProperties(GdbUtil.DatasetSpatialRefKey(name)) = GdbUtil.SpatialRefToText(sr)
             End If
@@ -1938,6 +1965,7 @@ Namespace ESRI.ArcGIS.Geodatabase
             dt.ExtendedProperties(GdbUtil.PropFeatureDataset) = featureDataset
             dt.ExtendedProperties(GdbUtil.PropAlias) = name
             Data.Tables.Add(dt)
+            MarkDirty(name)
             Changed()
             Return Wrap(dt)
         End Function
@@ -1947,6 +1975,7 @@ Namespace ESRI.ArcGIS.Geodatabase
             dt.TableName = name
             dt.ExtendedProperties(GdbUtil.PropFeatureDataset) = ""
             Data.Tables.Add(dt)
+            MarkDirty(name)
             If TypeOf source Is FeatureClass Then
                 SetSpatialReference(name, DirectCast(source, FeatureClass).SpatialReference)
             Else
@@ -1958,13 +1987,18 @@ Namespace ESRI.ArcGIS.Geodatabase
         Friend Sub RenameTable(ByVal t As Table, ByVal name As String)
             Dim sr As ISpatialReference = GetSpatialReference(t.Name)
             mSpatialRefs.Remove(t.Name)
+            If Kind = GdbWorkspaceKind.Shapefiles Then DataSourcesFile.ShapefileIO.Rename(mPath, t.Name, name)
+            If mDirty.Remove(t.Name) Then mDirty.Add(name)
             t.Data.TableName = name
+            t.Data.ExtendedProperties(GdbUtil.PropAlias) = name
             mSpatialRefs(name) = sr
             Changed()
         End Sub
 
         Friend Sub DeleteTable(ByVal t As Table)
             mSpatialRefs.Remove(t.Name)
+            mDirty.Remove(t.Name)
+            If Kind = GdbWorkspaceKind.Shapefiles Then DataSourcesFile.ShapefileIO.Remove(mPath, t.Name)
             Data.Tables.Remove(t.Data)
             mTables.Remove(t.Data)
             Changed()
@@ -2130,7 +2164,7 @@ Namespace ESRI.ArcGIS.Geodatabase
                     Directory.CreateDirectory(full)
             End Select
             SyncLock sOpen
-                sOpen.Remove(IO.Path.GetFullPath(full))
+                sOpen.Remove(IO.Path.GetFullPath(full).TrimEnd(IO.Path.DirectorySeparatorChar, "\"c))
             End SyncLock
             Return New WorkspaceName With {.PathName = full, .WorkspaceFactoryProgID = ProgID}
         End Function
@@ -2142,7 +2176,7 @@ Namespace ESRI.ArcGIS.Geodatabase
 
         Public Function OpenFromFile(ByVal FileName As String, ByVal hWnd As Integer) As IWorkspace Implements IWorkspaceFactory.OpenFromFile
             If Not IsWorkspace(FileName) Then Throw New System.Runtime.InteropServices.COMException("Not a workspace: " & FileName)
-            Dim key As String = IO.Path.GetFullPath(FileName)
+            Dim key As String = IO.Path.GetFullPath(FileName).TrimEnd(IO.Path.DirectorySeparatorChar, "\"c)
             SyncLock sOpen
                 Dim ws As Workspace = Nothing
                 If Not sOpen.TryGetValue(key, ws) Then
