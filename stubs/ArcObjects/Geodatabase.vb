@@ -448,7 +448,7 @@ Namespace ESRI.ArcGIS.Geodatabase
     ' ---------------------------------------------------------------- fields, domains
 
     Public Class FieldClass
-        Implements IFieldEdit2
+        Implements IFieldEdit2, IClone
         Private mName As String = ""
         Private mAlias As String = ""
         Private mLength As Integer = 50
@@ -506,8 +506,7 @@ Namespace ESRI.ArcGIS.Geodatabase
             Return True
         End Function
 
-        ' IClone.Clone (esriSystem) once that interface has members.
-        Public Function Clone() As Object
+        Public Function Clone() As IClone Implements IClone.Clone
             Dim f As New FieldClass
             f.mName = mName : f.mAlias = mAlias : f.mLength = mLength
             f.Type = Type : f.Domain = Domain : f.Editable = Editable
@@ -519,6 +518,10 @@ Namespace ESRI.ArcGIS.Geodatabase
             End If
             Return f
         End Function
+        Public Function IsEqual(ByVal other As IClone) As Boolean Implements IClone.IsEqual
+            Dim o As FieldClass = TryCast(other, FieldClass)
+            Return o IsNot Nothing AndAlso o.Name = Name AndAlso o.Type = Type AndAlso o.Length = Length AndAlso o.Domain Is Domain
+        End Function
     End Class
 
     Public Class Field
@@ -526,7 +529,7 @@ Namespace ESRI.ArcGIS.Geodatabase
     End Class
 
     Public Class FieldsClass
-        Implements IFieldsEdit
+        Implements IFieldsEdit, IClone
         Private ReadOnly mList As New List(Of IField)
 
         Public Property FieldCount As Integer Implements IFieldsEdit.FieldCount, IFields.FieldCount
@@ -565,13 +568,20 @@ Namespace ESRI.ArcGIS.Geodatabase
             Next
             Return -1
         End Function
-        ' IClone.Clone (esriSystem) once that interface has members.
-        Public Function Clone() As Object
+        Public Function Clone() As IClone Implements IClone.Clone
             Dim c As New FieldsClass
             For Each f As IField In mList
                 c.mList.Add(If(TypeOf f Is FieldClass, DirectCast(DirectCast(f, FieldClass).Clone(), IField), f))
             Next
             Return c
+        End Function
+        Public Function IsEqual(ByVal other As IClone) As Boolean Implements IClone.IsEqual
+            Dim o As FieldsClass = TryCast(other, FieldsClass)
+            If o Is Nothing OrElse o.mList.Count <> mList.Count Then Return False
+            For i As Integer = 0 To mList.Count - 1
+                If Not DirectCast(mList(i), IClone).IsEqual(DirectCast(o.mList(i), IClone)) Then Return False
+            Next
+            Return True
         End Function
     End Class
 
@@ -613,7 +623,7 @@ Namespace ESRI.ArcGIS.Geodatabase
     End Class
 
     Public Class CodedValueDomainClass
-        Implements IDomain, ICodedValueDomain
+        Implements IDomain, ICodedValueDomain, IClone
         Private ReadOnly mCodes As New List(Of KeyValuePair(Of Object, String))
 
         Public Property Name As String = "" Implements IDomain.Name
@@ -637,11 +647,14 @@ Namespace ESRI.ArcGIS.Geodatabase
         Public Sub AddCode(ByVal Value As Object, ByVal Name As String)
             mCodes.Add(New KeyValuePair(Of Object, String)(Value, Name))
         End Sub
-        ' IClone.Clone (esriSystem) once that interface has members.
-        Public Function Clone() As Object
+        Public Function Clone() As IClone Implements IClone.Clone
             Dim d As New CodedValueDomainClass With {.Name = Name, .Description = Description, .FieldType = FieldType}
             d.mCodes.AddRange(mCodes)
             Return d
+        End Function
+        Public Function IsEqual(ByVal other As IClone) As Boolean Implements IClone.IsEqual
+            Dim o As CodedValueDomainClass = TryCast(other, CodedValueDomainClass)
+            Return o IsNot Nothing AndAlso o.Name = Name AndAlso o.mCodes.SequenceEqual(mCodes)
         End Function
     End Class
 
