@@ -1,5 +1,6 @@
 ' Stand-in for the host's object library: ESRI.ArcGIS.Editor, the editor, its tasks, sketch and
 ' events, as the add-in calls them.
+Imports System.Data
 Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
 Imports ESRI.ArcGIS.Carto
@@ -150,6 +151,9 @@ Namespace ESRI.ArcGIS.Editor
         Public Sub New(ByVal application As IApplication)
             m_app = application
             m_tasks.Add(New CreateNewFeatureTask())
+            SyncLock s_editors
+                s_editors.Add(New WeakReference(Me))
+            End SyncLock
         End Sub
 
         Public ReadOnly Property Parent() As IApplication Implements IEditor.Parent
@@ -205,15 +209,58 @@ Namespace ESRI.ArcGIS.Editor
         ''' <summary>Saves the session's edits and goes on editing, as the host's Save Edits does.</summary>
         Public Sub SaveEdits()
             If m_workspace Is Nothing Then Exit Sub
-            Dim ws = WorkspaceEdit(m_workspace)
+            Dim ws As IWorkspaceEdit = WorkspaceEdit(m_workspace)
             ws.StopEditing(True)
             ws.StartEditing(True)
             m_hasEdits = False
         End Sub
 
-        Private Shared Function WorkspaceEdit(ByVal workspace As IWorkspace) As Object
-            Return workspace
+        Private Shared Function WorkspaceEdit(ByVal workspace As IWorkspace) As IWorkspaceEdit
+            Return CType(workspace, IWorkspaceEdit)
         End Function
+
+        ' ---------------------------------------------------------------- feature events
+
+        Private Sub RaiseRowEvent(ByVal row As IObject, ByVal created As Boolean, ByVal deleted As Boolean)
+            If deleted Then
+                RaiseEvent OnDeleteFeature(row)
+            ElseIf created Then
+                RaiseEvent OnCreateFeature(row)
+            Else
+                RaiseEvent OnChangeFeature(row)
+            End If
+        End Sub
+
+        Private Shared ReadOnly s_editors As New List(Of WeakReference)
+        <ThreadStatic()> Private Shared s_raising As List(Of DataRow)
+
+        ''' <summary>
+        ''' Called by the geodatabase stand-in when a row is stored (after it is written) or is about
+        ''' to be deleted: each editor whose session edits that row's workspace raises
+        ''' OnCreateFeature, OnChangeFeature or OnDeleteFeature. A handler that stores the same row
+        ''' again raises nothing more.
+        ''' </summary>
+        Friend Shared Sub RowEdited(ByVal row As Row, ByVal workspace As IWorkspace, ByVal created As Boolean, ByVal deleted As Boolean)
+            If s_raising Is Nothing Then s_raising = New List(Of DataRow)
+            If s_raising.Contains(row.DataRow) Then Exit Sub
+            Dim editors As New List(Of EditorClass)
+            SyncLock s_editors
+                s_editors.RemoveAll(Function(w) Not w.IsAlive)
+                For Each w In s_editors
+                    Dim ed As EditorClass = TryCast(w.Target, EditorClass)
+                    If ed IsNot Nothing AndAlso ed.m_workspace IsNot Nothing AndAlso ed.m_workspace Is workspace Then editors.Add(ed)
+                Next
+            End SyncLock
+            If editors.Count = 0 Then Exit Sub
+            s_raising.Add(row.DataRow)
+            Try
+                For Each ed In editors
+                    ed.RaiseRowEvent(row, created, deleted)
+                Next
+            Finally
+                s_raising.Remove(row.DataRow)
+            End Try
+        End Sub
 
         Public Function HasEdits() As Boolean Implements IEditor.HasEdits
             Return m_workspace IsNot Nothing AndAlso m_hasEdits
@@ -232,7 +279,9 @@ Namespace ESRI.ArcGIS.Editor
 
         Public Sub AbortOperation() Implements IEditor.AbortOperation
             If m_workspace Is Nothing Then Throw New System.Runtime.InteropServices.COMException("Not editing.")
-            WorkspaceEdit(m_workspace).AbortEditOperation()
+            ' The geodatabase stand-in's workspace undoes the operation's changes.
+            Dim ws As Workspace = TryCast(m_workspace, Workspace)
+            If ws IsNot Nothing Then ws.AbortEditOperation()
         End Sub
 
         ''' <summary>

@@ -938,12 +938,15 @@ Namespace ESRI.ArcGIS.Geodatabase
         End Property
 
         Public Overridable Sub Store() Implements IRow.Store
-            If mRow.RowState = DataRowState.Detached Then mTable.AddNewRow(mRow)
+            Dim created As Boolean = mRow.RowState = DataRowState.Detached
+            If created Then mTable.AddNewRow(mRow)
+            ESRI.ArcGIS.Editor.EditorClass.RowEdited(Me, mTable.Owner, created, False)
             mTable.Owner.Changed()
         End Sub
 
         Public Sub Delete() Implements IRow.Delete
             If mRow.RowState = DataRowState.Detached OrElse mRow.RowState = DataRowState.Deleted Then Return
+            ESRI.ArcGIS.Editor.EditorClass.RowEdited(Me, mTable.Owner, False, True)
             mRow.Delete()
             mTable.Owner.Changed()
         End Sub
