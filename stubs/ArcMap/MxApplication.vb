@@ -93,7 +93,7 @@ Public Class MxApplication
     ''' <summary>The screen display of the document's active view.</summary>
     Public ReadOnly Property Display() As IScreenDisplay Implements IMxApplication.Display
         Get
-            Dim view As Object = m_document.ActiveView
+            Dim view As ESRI.ArcGIS.Carto.IActiveView = m_document.ActiveView
             If view Is Nothing Then Return Nothing
             Return view.ScreenDisplay
         End Get
@@ -101,8 +101,7 @@ Public Class MxApplication
 
     ''' <summary>A point of the view in pixels as a point of the active view (map or page units).</summary>
     Public Function ToMapPoint(ByVal x As Integer, ByVal y As Integer) As ESRI.ArcGIS.Geometry.IPoint
-        Dim d As Object = Display
-        Return d.DisplayTransformation.ToMapPoint(x, y)
+        Return Display.DisplayTransformation.ToMapPoint(x, y)
     End Function
 
 End Class

@@ -14,9 +14,11 @@ Public Class MxDocument
     Private ReadOnly m_app As MxApplication
     Private ReadOnly m_commandBars As New CommandBars()
     Private m_focusMap As IMap
+    Private ReadOnly m_maps As New Maps()
     Private m_pageLayout As IPageLayout
     Private m_activeView As IActiveView
     Private m_font As stdole.IFontDisp = New stdole.StdFont()
+    Private ReadOnly m_styleGallery As New StyleGalleryClass()
 
     Public Event NewDocument As IDocumentEvents_NewDocumentEventHandler Implements IDocumentEvents_Event.NewDocument
     Public Event OpenDocument As IDocumentEvents_OpenDocumentEventHandler Implements IDocumentEvents_Event.OpenDocument
@@ -29,6 +31,16 @@ Public Class MxDocument
         Title = "Untitled"
         m_commandBars.Add(New CommandItem(application, SaveDocumentCommand.ID, New SaveDocumentCommand(application)))
         m_commandBars.Add(New CommandItem(application, SketchTool.ID, New SketchTool(application)))
+        ' One map, shown in data view, and a letter page whose one map frame shows it.
+        Dim map As New Map()
+        m_maps.Add(map)
+        m_focusMap = map
+        Dim layout As New PageLayout()
+        Dim frameShape As New ESRI.ArcGIS.Geometry.EnvelopeClass()
+        frameShape.PutCoords(0.5, 0.5, 8.0, 10.5)
+        layout.AddElement(New MapFrame With {.Map = map, .Geometry = frameShape}, 0)
+        m_pageLayout = layout
+        m_activeView = map
     End Sub
 
     Public Property Title() As String Implements IDocument.Title
@@ -59,13 +71,17 @@ Public Class MxDocument
             Return m_focusMap
         End Get
         Set(ByVal value As IMap)
+            If value Is m_focusMap Then Exit Property
+            Dim wasData As Boolean = m_activeView Is m_focusMap
             m_focusMap = value
+            If wasData Then ActiveView = CType(value, IActiveView)
+            If TypeOf m_pageLayout Is IActiveView Then CType(m_pageLayout, IActiveView).FocusMap = value
         End Set
     End Property
 
     Public ReadOnly Property Maps() As IMaps Implements IMxDocument.Maps
         Get
-            Throw New NotImplementedException("Maps: written once the map stand-in lands.")
+            Return m_maps
         End Get
     End Property
 
@@ -116,7 +132,7 @@ Public Class MxDocument
 
     Public ReadOnly Property StyleGallery() As IStyleGallery Implements IMxDocument.StyleGallery
         Get
-            Throw New NotImplementedException("StyleGallery: written once the display stand-in lands.")
+            Return m_styleGallery
         End Get
     End Property
 
@@ -127,7 +143,23 @@ Public Class MxDocument
     ''' <summary>The datasets of the document's layers.</summary>
     Public ReadOnly Property Datasets() As IEnumDataset Implements IDocumentDatasets.Datasets
         Get
-            Throw New NotImplementedException("Datasets: written once the map stand-in lands.")
+            Dim found As New List(Of IDataset)
+            For i As Integer = 0 To m_maps.Count - 1
+                Dim layers As IEnumLayer = m_maps(i).Layers(Nothing, True)
+                Dim layer As ILayer = layers.Next()
+                Do While layer IsNot Nothing
+                    Dim fl As IFeatureLayer = TryCast(layer, IFeatureLayer)
+                    If fl IsNot Nothing AndAlso TypeOf fl.FeatureClass Is IDataset Then found.Add(CType(fl.FeatureClass, IDataset))
+                    layer = layers.Next()
+                Loop
+                Dim tables As IStandaloneTableCollection = TryCast(m_maps(i), IStandaloneTableCollection)
+                If tables IsNot Nothing Then
+                    For t As Integer = 0 To tables.StandaloneTableCount - 1
+                        If TypeOf tables.StandaloneTable(t).Table Is IDataset Then found.Add(CType(tables.StandaloneTable(t).Table, IDataset))
+                    Next
+                End If
+            Next
+            Return New EnumDataset(found)
         End Get
     End Property
 

@@ -312,9 +312,40 @@ Namespace ESRI.ArcGIS.Display
 
         Public Property SpatialReference As ISpatialReference Implements IDisplayTransformation.SpatialReference
 
+        ' The host's view sets the pixel size of the view and the map (or page) area it shows.
+        Public Property DeviceWidth As Integer = 800
+        Public Property DeviceHeight As Integer = 600
+        Public Property BoundsXMin As Double = 0
+        Public Property BoundsYMin As Double = 0
+        Public Property BoundsXMax As Double = 800
+        Public Property BoundsYMax As Double = 600
+
+        ' Map units per pixel: the visible bounds fit the view, centred, with the same scale both ways.
+        Public ReadOnly Property Resolution As Double
+            Get
+                Dim w As Double = Math.Max(BoundsXMax - BoundsXMin, 0.000001)
+                Dim h As Double = Math.Max(BoundsYMax - BoundsYMin, 0.000001)
+                Return Math.Max(w / Math.Max(DeviceWidth, 1), h / Math.Max(DeviceHeight, 1))
+            End Get
+        End Property
+
         Public Function ToMapPoint(ByVal X As Integer, ByVal Y As Integer) As IPoint Implements IDisplayTransformation.ToMapPoint
-            Throw New NotImplementedException("DisplayTransformation.ToMapPoint")
+            Dim r As Double = Resolution
+            Dim cx As Double = (BoundsXMin + BoundsXMax) / 2
+            Dim cy As Double = (BoundsYMin + BoundsYMax) / 2
+            Dim p As New PointClass
+            p.PutCoords(cx + (X - DeviceWidth / 2.0) * r, cy - (Y - DeviceHeight / 2.0) * r)
+            p.SpatialReference = SpatialReference
+            Return p
         End Function
+
+        Public Sub FromMapPoint(ByVal Point As IPoint, ByRef X As Integer, ByRef Y As Integer)
+            Dim r As Double = Resolution
+            Dim cx As Double = (BoundsXMin + BoundsXMax) / 2
+            Dim cy As Double = (BoundsYMin + BoundsYMax) / 2
+            X = CInt(Math.Round(DeviceWidth / 2.0 + (Point.X - cx) / r))
+            Y = CInt(Math.Round(DeviceHeight / 2.0 - (Point.Y - cy) / r))
+        End Sub
     End Class
 
     Public Class ScreenDisplay

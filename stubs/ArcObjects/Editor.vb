@@ -318,15 +318,32 @@ Namespace ESRI.ArcGIS.Editor
         ''' <summary>The selected features of the layers in the edit workspace.</summary>
         Public ReadOnly Property EditSelection() As IEnumFeature Implements IEditor.EditSelection
             Get
-                Throw New NotImplementedException("EditSelection: written once the map stand-in has selections.")
+                Return New EnumFeature(EditSelectionList())
             End Get
         End Property
 
         Public ReadOnly Property SelectionCount() As Integer Implements IEditor.SelectionCount
             Get
-                Return 0
+                Return EditSelectionList().Count
             End Get
         End Property
+
+        ' The selected features of the focus map's layers whose class is in the edit workspace.
+        Private Function EditSelectionList() As List(Of IFeature)
+            Dim result As New List(Of IFeature)
+            Dim m As MapClass = TryCast(Map, MapClass)
+            If m_workspace Is Nothing OrElse m Is Nothing Then Return result
+            For Each fl As FeatureLayer In m.AllFeatureLayers()
+                Dim ds As IDataset = TryCast(fl.FeatureClass, IDataset)
+                If ds IsNot Nothing AndAlso ds.Workspace Is m_workspace Then result.AddRange(fl.SelectedFeatures)
+            Next
+            Return result
+        End Function
+
+        ''' <summary>Raised by the host's Select Features when the selection changes.</summary>
+        Public Sub SelectionChanged()
+            RaiseEvent OnSelectionChanged()
+        End Sub
 
         ''' <summary>The editor's own extensions (the snapping window ...) are not part of the stand-in.</summary>
         Public Function FindExtension(ByVal extensionID As UID) As IExtension Implements IEditor.FindExtension
