@@ -267,3 +267,127 @@ Public Class SketchTool
     End Sub
 
 End Class
+
+''' <summary>
+''' Select Features: a click or a drag over the data view selects the features of the visible,
+''' selectable layers under it (Shift adds to the selection), into each layer's selection, the
+''' map's feature selection and, while editing, the editor's edit selection.
+''' </summary>
+Public Class SelectFeaturesTool
+    Inherits HostCommand
+
+    Public Const ID As String = "Host_SelectFeatures"
+
+    Private m_start As System.Drawing.Point
+    Private m_dragging As Boolean
+
+    Public Sub New(ByVal application As MxApplication)
+        MyBase.New(application)
+    End Sub
+
+    Public Overrides ReadOnly Property Caption() As String
+        Get
+            Return "Select Features"
+        End Get
+    End Property
+
+    Public Overrides ReadOnly Property Enabled() As Boolean
+        Get
+            Return Not m_app.MxDocument.IsLayoutView
+        End Get
+    End Property
+
+    ''' <summary>The rectangle being dragged, in view pixels, while the button is down.</summary>
+    Public ReadOnly Property DragRectangle(ByVal x As Integer, ByVal y As Integer) As Rectangle
+        Get
+            Return Rectangle.FromLTRB(Math.Min(m_start.X, x), Math.Min(m_start.Y, y), Math.Max(m_start.X, x), Math.Max(m_start.Y, y))
+        End Get
+    End Property
+
+    Public ReadOnly Property Dragging() As Boolean
+        Get
+            Return m_dragging
+        End Get
+    End Property
+
+    Public ReadOnly Property DragStart() As System.Drawing.Point
+        Get
+            Return m_start
+        End Get
+    End Property
+
+    Public Overrides Sub OnMouseDown(ByVal Button As Integer, ByVal Shift As Integer, ByVal X As Integer, ByVal Y As Integer)
+        If Button <> 1 Then Exit Sub
+        m_start = New System.Drawing.Point(X, Y)
+        m_dragging = True
+    End Sub
+
+    Public Overrides Sub OnMouseUp(ByVal Button As Integer, ByVal Shift As Integer, ByVal X As Integer, ByVal Y As Integer)
+        If Not m_dragging Then Exit Sub
+        m_dragging = False
+        Dim r As Rectangle = DragRectangle(X, Y)
+        If r.Width < 3 AndAlso r.Height < 3 Then r.Inflate(3, 3)
+        SelectIn(r, (Shift And 1) = 1)
+    End Sub
+
+    ''' <summary>Selects the features under the rectangle of view pixels.</summary>
+    Public Sub SelectIn(ByVal r As Rectangle, ByVal addToSelection As Boolean)
+        Dim a As ESRI.ArcGIS.Geometry.IPoint = m_app.ToMapPoint(r.Left, r.Bottom)
+        Dim b As ESRI.ArcGIS.Geometry.IPoint = m_app.ToMapPoint(r.Right, r.Top)
+        Dim box As New ESRI.ArcGIS.Geometry.EnvelopeClass()
+        box.PutCoords(a.X, a.Y, b.X, b.Y)
+        box.SpatialReference = a.SpatialReference
+        Dim map As ESRI.ArcGIS.Carto.IMap = m_app.MxDocument.FocusMap
+        For Each layer As ESRI.ArcGIS.Carto.IFeatureLayer In MapView.FeatureLayers(map)
+            Dim selection As ESRI.ArcGIS.Carto.IFeatureSelection = TryCast(layer, ESRI.ArcGIS.Carto.IFeatureSelection)
+            If selection Is Nothing Then Continue For
+            If Not addToSelection Then selection.Clear()
+            If layer.Visible AndAlso layer.Selectable AndAlso layer.FeatureClass IsNot Nothing Then
+                Dim filter As New ESRI.ArcGIS.Geodatabase.SpatialFilterClass()
+                filter.Geometry = box
+                filter.GeometryField = layer.FeatureClass.ShapeFieldName
+                Dim cursor As ESRI.ArcGIS.Geodatabase.IFeatureCursor = layer.FeatureClass.Search(filter, False)
+                Dim feature As ESRI.ArcGIS.Geodatabase.IFeature = cursor.NextFeature()
+                Do While feature IsNot Nothing
+                    selection.Add(feature)
+                    feature = cursor.NextFeature()
+                Loop
+            End If
+            selection.SelectionChanged()
+        Next
+        Dim events As ESRI.ArcGIS.Carto.ISelectionEvents = TryCast(map, ESRI.ArcGIS.Carto.ISelectionEvents)
+        If events IsNot Nothing Then events.SelectionChanged()
+        If m_app.Editor.EditState = ESRI.ArcGIS.Editor.esriEditState.esriStateEditing Then m_app.Editor.SelectionChanged()
+        m_app.RefreshWindow()
+    End Sub
+
+End Class
+
+''' <summary>Full Extent: the data view shows all features of the visible layers.</summary>
+Public Class FullExtentCommand
+    Inherits HostCommand
+
+    Public Const ID As String = "Host_FullExtent"
+
+    Public Sub New(ByVal application As MxApplication)
+        MyBase.New(application)
+    End Sub
+
+    Public Overrides ReadOnly Property Caption() As String
+        Get
+            Return "Full Extent"
+        End Get
+    End Property
+
+    Public Overrides ReadOnly Property Enabled() As Boolean
+        Get
+            Return Not m_app.MxDocument.IsLayoutView
+        End Get
+    End Property
+
+    Public Overrides Sub OnClick()
+        MapView.ZoomToFullExtent(m_app.MxDocument.FocusMap)
+        m_app.RefreshWindow()
+    End Sub
+
+End Class

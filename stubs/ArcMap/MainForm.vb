@@ -1,14 +1,167 @@
-' Stand-in for the host program: the application window.
+' Stand-in for the host program: the application window. A toolbar per toolbar of the add-in's
+' manifest (each button shows its command's caption, its enabled and checked state polled; a
+' click runs the command or makes the tool current), the host's own Editor and View menus and
+' Tools toolbar (Select Features, Full Extent), the map view and the status bar.
+Imports ESRI.ArcGIS.Carto
+Imports ESRI.ArcGIS.Editor
+Imports ESRI.ArcGIS.Geodatabase
+
 Public Class MainForm
     Inherits Form
 
     Private ReadOnly m_app As MxApplication
+    Private ReadOnly m_view As MapView
+    Private ReadOnly m_buttons As New List(Of ToolStripButton)
+    Private ReadOnly m_status As New ToolStripStatusLabel()
+    Private ReadOnly m_progress As New ToolStripProgressBar()
+    Private ReadOnly m_timer As New Timer()
+    Private ReadOnly m_startEditing As New ToolStripMenuItem("Start Editing")
+    Private ReadOnly m_saveEdits As New ToolStripMenuItem("Save Edits")
+    Private ReadOnly m_stopEditing As New ToolStripMenuItem("Stop Editing")
+    Private ReadOnly m_dataView As New ToolStripMenuItem("Data View")
+    Private ReadOnly m_layoutView As New ToolStripMenuItem("Layout View")
 
     Public Sub New(ByVal application As MxApplication)
         m_app = application
         m_app.Window = Me
-        Text = "ArcMap - " & m_app.MxDocument.Title
-        Size = New Size(1100, 750)
+        Text = m_app.MxDocument.Title & " - ArcMap"
+        Size = New Size(1200, 800)
+        KeyPreview = False
+
+        m_view = New MapView(m_app) With {.Dock = DockStyle.Fill}
+        Controls.Add(m_view)
+
+        ' Toolbars: the add-in's, then the host's own Tools toolbar; the last added docks topmost.
+        Dim bars As New List(Of ToolStrip)
+        For Each toolbar In m_app.Toolbars
+            bars.Add(MakeToolStrip(toolbar.Caption, toolbar.Items))
+        Next
+        Dim hostItems As New List(Of CommandItem)
+        For Each id In {SelectFeaturesTool.ID, FullExtentCommand.ID}
+            hostItems.Add(CType(m_app.MxDocument.CommandBars.Find(id), CommandItem))
+        Next
+        bars.Add(MakeToolStrip("Tools", hostItems))
+        bars.Reverse()
+        For Each bar In bars
+            Controls.Add(bar)
+        Next
+
+        Dim menu As New MenuStrip()
+        Dim editorMenu As New ToolStripMenuItem("Editor")
+        editorMenu.DropDownItems.AddRange({m_startEditing, m_saveEdits, m_stopEditing})
+        AddHandler m_startEditing.Click, AddressOf StartEditing_Click
+        AddHandler m_saveEdits.Click, Sub() Run(Sub() m_app.Editor.SaveEdits())
+        AddHandler m_stopEditing.Click, AddressOf StopEditing_Click
+        Dim viewMenu As New ToolStripMenuItem("View")
+        viewMenu.DropDownItems.AddRange({m_dataView, m_layoutView})
+        AddHandler m_dataView.Click, Sub() Run(Sub() m_app.MxDocument.ActiveView = CType(m_app.MxDocument.FocusMap, IActiveView))
+        AddHandler m_layoutView.Click, Sub() Run(Sub() m_app.MxDocument.ActiveView = CType(m_app.MxDocument.PageLayout, IActiveView))
+        menu.Items.AddRange({editorMenu, viewMenu})
+        Controls.Add(menu)
+        MainMenuStrip = menu
+
+        Dim status As New StatusStrip()
+        m_progress.Visible = False
+        status.Items.AddRange({m_status, m_progress})
+        Controls.Add(status)
+
+        AddHandler m_app.Changed, Sub() m_view.Invalidate()
+        AddHandler m_app.HostStatusBar.Changed, AddressOf StatusChanged
+        m_timer.Interval = 300
+        AddHandler m_timer.Tick, AddressOf PollCommands
+        m_timer.Start()
+    End Sub
+
+    Private Function MakeToolStrip(ByVal caption As String, ByVal items As IEnumerable(Of CommandItem)) As ToolStrip
+        Dim strip As New ToolStrip() With {.Text = caption, .Dock = DockStyle.Top, .LayoutStyle = ToolStripLayoutStyle.Flow}
+        strip.Items.Add(New ToolStripLabel(caption & ":") With {.Font = New Font(strip.Font, FontStyle.Bold)})
+        For Each item In items
+            Dim button As New ToolStripButton(item.Caption) With {.Tag = item, .ToolTipText = item.Command.Tooltip, .DisplayStyle = ToolStripItemDisplayStyle.Text}
+            AddHandler button.Click, AddressOf Button_Click
+            strip.Items.Add(button)
+            m_buttons.Add(button)
+        Next
+        Return strip
+    End Function
+
+    Private Sub Button_Click(ByVal sender As Object, ByVal e As EventArgs)
+        Dim item As CommandItem = CType(CType(sender, ToolStripButton).Tag, CommandItem)
+        Run(AddressOf item.Execute)
+        PollCommands(Nothing, EventArgs.Empty)
+    End Sub
+
+    ''' <summary>Runs a host action; an exception that escapes is shown, as the host shows it.</summary>
+    Private Sub Run(ByVal action As Action)
+        Try
+            action()
+        Catch ex As Exception
+            MessageBox.Show(Me, ex.ToString(), "ArcMap", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End Try
+        m_view.Invalidate()
+    End Sub
+
+    ''' <summary>The buttons' enabled and checked state, from their commands.</summary>
+    Private Sub PollCommands(ByVal sender As Object, ByVal e As EventArgs)
+        For Each button In m_buttons
+            Dim item As CommandItem = CType(button.Tag, CommandItem)
+            Dim enabled As Boolean, isChecked As Boolean
+            Try
+                enabled = item.Command.Enabled
+                isChecked = item.Command.Checked OrElse m_app.CurrentTool Is item
+            Catch ex As Exception
+                enabled = False
+            End Try
+            If button.Enabled <> enabled Then button.Enabled = enabled
+            If button.Checked <> isChecked Then button.Checked = isChecked
+            Dim caption As String = item.Caption
+            If button.Text <> caption Then button.Text = caption
+        Next
+        Dim editing As Boolean = m_app.Editor.EditState = esriEditState.esriStateEditing
+        m_startEditing.Enabled = Not editing
+        m_saveEdits.Enabled = editing
+        m_stopEditing.Enabled = editing
+        m_dataView.Checked = Not m_app.MxDocument.IsLayoutView
+        m_layoutView.Checked = m_app.MxDocument.IsLayoutView
+        Text = m_app.MxDocument.Title & If(editing, " [editing]", "") & " - ArcMap"
+    End Sub
+
+    Private Sub StatusChanged(ByVal sender As Object, ByVal e As EventArgs)
+        m_status.Text = m_app.HostStatusBar.Message(0)
+        Dim bar As StepProgressor = m_app.HostStatusBar.StepProgress
+        m_progress.Visible = bar.Visible
+        If bar.Visible Then
+            m_progress.Minimum = bar.MinRange
+            m_progress.Maximum = Math.Max(bar.MaxRange, bar.MinRange + 1)
+            m_progress.Value = Math.Max(m_progress.Minimum, Math.Min(m_progress.Maximum, bar.Position))
+        End If
+    End Sub
+
+    ''' <summary>Start Editing: the workspace of the focus map's first editable layer.</summary>
+    Private Sub StartEditing_Click(ByVal sender As Object, ByVal e As EventArgs)
+        Dim workspace As IWorkspace = Nothing
+        For Each layer In MapView.FeatureLayers(m_app.MxDocument.FocusMap)
+            Dim ds As IDataset = TryCast(layer.FeatureClass, IDataset)
+            If ds IsNot Nothing AndAlso TypeOf ds.Workspace Is IWorkspaceEdit Then
+                workspace = ds.Workspace
+                Exit For
+            End If
+        Next
+        If workspace Is Nothing Then
+            MessageBox.Show(Me, "There is no editable layer in the map.", "Start Editing")
+            Exit Sub
+        End If
+        Run(Sub() m_app.Editor.StartEditing(workspace))
+    End Sub
+
+    Private Sub StopEditing_Click(ByVal sender As Object, ByVal e As EventArgs)
+        Dim save As Boolean = False
+        If m_app.Editor.HasEdits() Then
+            Select Case MessageBox.Show(Me, "Do you want to save your edits?", "Stop Editing", MessageBoxButtons.YesNoCancel)
+                Case DialogResult.Cancel : Exit Sub
+                Case DialogResult.Yes : save = True
+            End Select
+        End If
+        Run(Sub() m_app.Editor.StopEditing(save))
     End Sub
 
 End Class

@@ -31,6 +31,8 @@ Public Class MxDocument
         Title = "Untitled"
         m_commandBars.Add(New CommandItem(application, SaveDocumentCommand.ID, New SaveDocumentCommand(application)))
         m_commandBars.Add(New CommandItem(application, SketchTool.ID, New SketchTool(application)))
+        m_commandBars.Add(New CommandItem(application, SelectFeaturesTool.ID, New SelectFeaturesTool(application)))
+        m_commandBars.Add(New CommandItem(application, FullExtentCommand.ID, New FullExtentCommand(application)))
         ' One map, shown in data view, and a letter page whose one map frame shows it.
         Dim map As New Map()
         m_maps.Add(map)
