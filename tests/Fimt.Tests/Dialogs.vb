@@ -2,8 +2,8 @@ Imports System.Windows.Forms
 
 ''' <summary>
 ''' Answers the dialogs a job opens, in the order they open: a WinForms timer finds the next
-''' visible form of the awaited kind in Application.OpenForms and hands it to its answer, which
-''' fills its controls and clicks its button. Message boxes are answered by their button's text.
+''' visible form awaited in Application.OpenForms and hands it to its answer, which fills its
+''' controls and clicks its button. Message boxes are answered by their button's text.
 ''' </summary>
 Public NotInheritable Class Dialogs
     Implements IDisposable
@@ -20,17 +20,17 @@ Public NotInheritable Class Dialogs
         m_timer.Start()
     End Sub
 
-    ''' <summary>Answers the next form of type T.</summary>
-    Public Function Answer(Of T As Form)(ByVal fill As Action(Of T)) As Dialogs
-        m_answers.Enqueue(New KeyValuePair(Of Func(Of Form, Boolean), Action(Of Form))(Function(f) TypeOf f Is T, Sub(f) fill(DirectCast(f, T))))
+    ''' <summary>Answers the next form with this title.</summary>
+    Public Function Answer(ByVal title As String, ByVal fill As Action(Of Form)) As Dialogs
+        m_answers.Enqueue(New KeyValuePair(Of Func(Of Form, Boolean), Action(Of Form))(Function(f) f.Text = title AndAlso Not IsMessageBox(f), fill))
         Return Me
     End Function
 
     ''' <summary>Answers the next message box by clicking the button with this text.</summary>
     Public Function Message(ByVal button As String) As Dialogs
-        m_answers.Enqueue(New KeyValuePair(Of Func(Of Form, Boolean), Action(Of Form))(Function(f) f.GetType().Name = "MessageBoxForm",
+        m_answers.Enqueue(New KeyValuePair(Of Func(Of Form, Boolean), Action(Of Form))(AddressOf IsMessageBox,
             Sub(f)
-                Messages.Add(String.Join(" ", AllControls(f).OfType(Of Label)().Select(Function(l) l.Text)) & f.Text & " " & MessageText(f))
+                Messages.Add(f.Text & ": " & MessageText(f))
                 AllControls(f).OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = button).PerformClick()
             End Sub))
         Return Me
@@ -45,23 +45,38 @@ Public NotInheritable Class Dialogs
 
     Private Sub OnTick(ByVal sender As Object, ByVal e As EventArgs)
         If m_answers.Count = 0 Then Return
-        Dim shown = Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible AndAlso Not m_seen.Contains(f)).ToList()
-        Dim nextAnswer = m_answers.Peek()
-        Dim form = shown.LastOrDefault(Function(f) nextAnswer.Key(f))
+        Dim awaited = m_answers.Peek()
+        Dim form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Visible AndAlso Not m_seen.Contains(f) AndAlso awaited.Key(f))
         If form Is Nothing Then Return
         m_answers.Dequeue()
         m_seen.Add(form)
-        nextAnswer.Value(form)
+        awaited.Value.Invoke(form)
+    End Sub
+
+    Private Shared Function IsMessageBox(ByVal f As Form) As Boolean
+        Return f.GetType().Name = "MessageBoxForm"
+    End Function
+
+    ''' <summary>The form's control of this name.</summary>
+    Public Shared Function Ctl(Of T As Control)(ByVal f As Form, ByVal name As String) As T
+        Return AllControls(f).OfType(Of T)().First(Function(c) c.Name = name)
+    End Function
+
+    ''' <summary>Clicks the form's button of this name.</summary>
+    Public Shared Sub Press(ByVal f As Form, ByVal name As String)
+        Ctl(Of Button)(f, name).PerformClick()
     End Sub
 
     Public Shared Function AllControls(ByVal parent As Control) As IEnumerable(Of Control)
         Return parent.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(AllControls(c)))
     End Function
 
-    ' The message box's text: the field Mono's message box keeps it in.
+    ' The message box's text, from the field the message box form keeps it in.
     Private Shared Function MessageText(ByVal f As Form) As String
-        Dim field = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-        Return If(field Is Nothing, "", CStr(field.GetValue(f)))
+        For Each field In f.GetType().GetFields(Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            If field.FieldType Is GetType(String) Then Return CStr(field.GetValue(f))
+        Next
+        Return ""
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
