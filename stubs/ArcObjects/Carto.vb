@@ -1237,7 +1237,7 @@ Namespace ESRI.ArcGIS.Carto
         ''' <summary>The fields every annotation class has: the text, its symbol and placement, and the polygon around it.</summary>
         Public ReadOnly Property RequiredFields() As IFields Implements IObjectClassDescription.RequiredFields
             Get
-                Dim f As New AnnotationFields
+                Dim f As New FieldsClass
                 f.AddField(NewField("OBJECTID", esriFieldType.esriFieldTypeOID))
                 Dim shape As FieldClass = NewField("SHAPE", esriFieldType.esriFieldTypeGeometry)
                 Dim gd As New GeometryDefClass
@@ -1278,25 +1278,6 @@ Namespace ESRI.ArcGIS.Carto
             If length > 0 Then f.Length = length
             If type = esriFieldType.esriFieldTypeOID Then f.IsNullable = False
             Return f
-        End Function
-    End Class
-
-    ''' <summary>The required fields of an annotation class; callers clone them before adding their own.</summary>
-    Public Class AnnotationFields
-        Inherits FieldsClass
-        Implements IClone
-
-        Public Function Clone() As IClone Implements IClone.Clone
-            Dim c As New AnnotationFields
-            For i As Integer = 0 To FieldCount - 1
-                Dim f As IField = Field(i)
-                c.AddField(If(TypeOf f Is FieldClass, CType(CType(f, FieldClass).Clone(), IField), f))
-            Next
-            Return c
-        End Function
-
-        Public Function IsEqual(ByVal other As IClone) As Boolean Implements IClone.IsEqual
-            Return other Is Me
         End Function
     End Class
 
