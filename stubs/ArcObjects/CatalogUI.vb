@@ -1,6 +1,7 @@
 ' Stand-in for the host's object library: ESRI.ArcGIS.CatalogUI (the catalog browse/save dialog,
 ' its filters, the coordinate-system dialog, the document's datasets), written from the add-in's
-' callers. The dialogs keep their settings here; they are shown as plain WinForms dialogs later.
+' callers. The host's catalog and coordinate-system dialogs are plain WinForms dialogs: a path or a
+' factory code typed into a text box.
 Imports System.Collections.Generic
 Imports ESRI.ArcGIS.Catalog
 Imports ESRI.ArcGIS.Geodatabase
@@ -64,11 +65,21 @@ Namespace ESRI.ArcGIS.CatalogUI
         End Property
 
         Public Function DoModalOpen(ByVal parentWindow As Integer, ByRef selection As IEnumGxObject) As Boolean Implements IGxDialog.DoModalOpen
-            Throw New NotImplementedException("GxDialog.DoModalOpen")
+            Dim path As String = PlainDialog.Ask(Title, "Path:", "", ButtonCaption)
+            If path Is Nothing Then Return False
+            Dim items As New EnumGxObject()
+            items.Add(New GxFile(path))
+            selection = items
+            Return True
         End Function
 
         Public Function DoModalSave(ByVal parentWindow As Integer) As Boolean Implements IGxDialog.DoModalSave
-            Throw New NotImplementedException("GxDialog.DoModalSave")
+            Dim path As String = PlainDialog.Ask(Title, "Path:", "", ButtonCaption)
+            If path Is Nothing Then Return False
+            Dim cut As Integer = path.TrimEnd(""c, "/"c).LastIndexOfAny({""c, "/"c})
+            m_finalLocation = New GxFile(If(cut < 0, "", path.Substring(0, cut)))
+            Name = path.Substring(cut + 1)
+            Return True
         End Function
     End Class
 
@@ -145,7 +156,38 @@ Namespace ESRI.ArcGIS.CatalogUI
                                     ByVal showZPrecision As Boolean, ByVal showMPrecision As Boolean, _
                                     ByVal showXYTolerance As Boolean, ByVal showZMTolerance As Boolean, _
                                     ByVal hWnd As Integer) As ISpatialReference Implements ISpatialReferenceDialog2.DoModalEdit
-            Throw New NotImplementedException("SpatialReferenceDialog.DoModalEdit")
+            Dim current As String = If(spatialReference Is Nothing OrElse spatialReference.FactoryCode <= 0, "", CStr(spatialReference.FactoryCode))
+            Dim code As String = PlainDialog.Ask("Spatial Reference Properties", "Factory code:", current, "OK")
+            If code Is Nothing Then Return Nothing
+            Dim factory As ISpatialReferenceFactory2 = New SpatialReferenceEnvironmentClass()
+            Try
+                Return factory.CreateProjectedCoordinateSystem(CInt(code))
+            Catch ex As ArgumentException
+                Return factory.CreateGeographicCoordinateSystem(CInt(code))
+            End Try
+        End Function
+    End Class
+
+    ''' <summary>A modal form with one text box (txtValue), OK (cmdOK) and Cancel (cmdCancel).</summary>
+    Friend NotInheritable Class PlainDialog
+
+        ''' <summary>The text entered, or Nothing when cancelled.</summary>
+        Public Shared Function Ask(ByVal title As String, ByVal prompt As String, ByVal value As String, ByVal okCaption As String) As String
+            Using form As New System.Windows.Forms.Form()
+                form.Text = title
+                form.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
+                form.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
+                form.ClientSize = New System.Drawing.Size(420, 90)
+                Dim label As New System.Windows.Forms.Label With {.Text = prompt, .Location = New System.Drawing.Point(10, 12), .AutoSize = True}
+                Dim box As New System.Windows.Forms.TextBox With {.Name = "txtValue", .Text = value, .Location = New System.Drawing.Point(100, 10), .Width = 310}
+                Dim ok As New System.Windows.Forms.Button With {.Name = "cmdOK", .Text = If(String.IsNullOrEmpty(okCaption), "OK", okCaption), .Location = New System.Drawing.Point(250, 50), .DialogResult = System.Windows.Forms.DialogResult.OK}
+                Dim cancel As New System.Windows.Forms.Button With {.Name = "cmdCancel", .Text = "Cancel", .Location = New System.Drawing.Point(335, 50), .DialogResult = System.Windows.Forms.DialogResult.Cancel}
+                form.Controls.AddRange({label, box, ok, cancel})
+                form.AcceptButton = ok
+                form.CancelButton = cancel
+                If form.ShowDialog() <> System.Windows.Forms.DialogResult.OK Then Return Nothing
+                Return box.Text.Trim()
+            End Using
         End Function
     End Class
 
