@@ -76,7 +76,7 @@ Namespace ESRI.ArcGIS.CatalogUI
         Public Function DoModalSave(ByVal parentWindow As Integer) As Boolean Implements IGxDialog.DoModalSave
             Dim path As String = PlainDialog.Ask(Title, "Path:", "", ButtonCaption)
             If path Is Nothing Then Return False
-            Dim cut As Integer = path.TrimEnd(""c, "/"c).LastIndexOfAny({""c, "/"c})
+            Dim cut As Integer = path.TrimEnd("\"c, "/"c).LastIndexOfAny({"\"c, "/"c})
             m_finalLocation = New GxFile(If(cut < 0, "", path.Substring(0, cut)))
             Name = path.Substring(cut + 1)
             Return True
