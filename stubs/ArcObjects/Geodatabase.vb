@@ -1493,7 +1493,7 @@ Namespace ESRI.ArcGIS.Geodatabase
     ' The extension object of an annotation class: its text symbols.
     ' Saved as text in the class's ExtendedProperties (GdbUtil.SymbolsToText); one object while open.
     Public Class AnnoClass
-        Implements IAnnoClass
+        Implements IAnnoClass, ESRI.ArcGIS.Carto.IAnnotationClassExtension
         Private ReadOnly mTable As Table
         Private mSymbols As ISymbolCollection
         Friend Sub New(ByVal table As Table)
@@ -1509,6 +1509,11 @@ Namespace ESRI.ArcGIS.Geodatabase
                 mTable.Data.ExtendedProperties(GdbUtil.PropAnnoSymbols) = GdbUtil.SymbolsToText(value)
                 mTable.Owner.Changed()
             End Set
+        End Property
+        Public ReadOnly Property Symbol(ByVal SymbolID As Integer) As ISymbol Implements ESRI.ArcGIS.Carto.IAnnotationClassExtension.Symbol
+            Get
+                Return CType(SymbolCollection, ISymbolCollection2).Symbol(SymbolID)
+            End Get
         End Property
     End Class
 
