@@ -1177,7 +1177,7 @@ NextLayer:
                     Catch ex As Exception
                         m_pLog.HandleErrorNET("Extension", ex.ToString)
                     Finally
-                        System.Runtime.InteropServices.Marshal.ReleaseComObject(pRow)
+                        ESRI.ArcGIS.ADF.ComReleaser.ReleaseCOMObject(pRow)
                     End Try
 
                     pRow = pCursor.NextRow
@@ -1386,7 +1386,7 @@ NextLayer:
                     Catch ex As Exception
                         m_pLog.HandleErrorNET("Extension", ex.ToString)
                     Finally
-                        System.Runtime.InteropServices.Marshal.ReleaseComObject(pRow)
+                        ESRI.ArcGIS.ADF.ComReleaser.ReleaseCOMObject(pRow)
                     End Try
 
                     pRow = pCursor.NextRow

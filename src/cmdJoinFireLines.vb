@@ -229,7 +229,7 @@ Public NotInheritable Class cmdJoinFireLines
 
                     ' The inner cursor is not managed by Genie, so it is released here on every
                     ' outer pass.
-                    System.Runtime.InteropServices.Marshal.ReleaseComObject(FeatureCursorB)
+                    ESRI.ArcGIS.ADF.ComReleaser.ReleaseCOMObject(FeatureCursorB)
 
                     FireLineFeature = FeatureCursor.NextFeature
 

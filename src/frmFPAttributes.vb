@@ -347,7 +347,7 @@ Public Class frmFPAttributes
                         lCount = lCount + 1
 
                         'release the record
-                        System.Runtime.InteropServices.Marshal.ReleaseComObject(pRow)
+                        ESRI.ArcGIS.ADF.ComReleaser.ReleaseCOMObject(pRow)
 
                         'move to the next row
                         pRow = pCursor.NextRow

@@ -73,7 +73,7 @@ Module modEditLargeFeatures
                 If fcl IsNot Nothing Then
                     ' This releases the runtime wrapper's reference to the class, so this object
                     ' no longer keeps it alive.
-                    System.Runtime.InteropServices.Marshal.ReleaseComObject(fcl)
+                    ESRI.ArcGIS.ADF.ComReleaser.ReleaseCOMObject(fcl)
                 End If
                 fcl = Nothing
             End If

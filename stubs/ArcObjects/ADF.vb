@@ -120,6 +120,14 @@ Namespace ESRI.ArcGIS.ADF
 
         Private ReadOnly m_objects As New List(Of Object)
 
+        ''' <summary>Lets go of a COM object; an object of this library is left to the garbage collector.</summary>
+        Public Shared Sub ReleaseCOMObject(ByVal o As Object)
+            If o IsNot Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(o) Then
+                Do While System.Runtime.InteropServices.Marshal.ReleaseComObject(o) > 0
+                Loop
+            End If
+        End Sub
+
         Public Sub ManageLifetime(ByVal o As Object)
             m_objects.Add(o)
         End Sub

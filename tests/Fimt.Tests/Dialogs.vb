@@ -44,13 +44,42 @@ Public NotInheritable Class Dialogs
     End Property
 
     Private Sub OnTick(ByVal sender As Object, ByVal e As EventArgs)
-        If m_answers.Count = 0 Then Return
+        If m_answers.Count = 0 Then
+            CloseUnexpected()
+            Return
+        End If
         Dim awaited = m_answers.Peek()
         Dim form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Visible AndAlso Not m_seen.Contains(f) AndAlso awaited.Key(f))
-        If form Is Nothing Then Return
+        If form Is Nothing Then
+            CloseUnexpected()
+            Return
+        End If
         m_answers.Dequeue()
         m_seen.Add(form)
-        awaited.Value.Invoke(form)
+        ' Run from the form's message loop, not inside the tick, so that the timer keeps ticking
+        ' for a dialog the answer opens in turn.
+        form.BeginInvoke(New MethodInvoker(Sub() awaited.Value.Invoke(form)))
+    End Sub
+
+    ' A form no answer awaits (an error message, say) is noted and closed after a second, so a
+    ' test fails instead of waiting for ever.
+    Private m_waiting As Integer
+
+    ''' <summary>The forms that opened with no answer awaiting them: title and text.</summary>
+    Public ReadOnly Unexpected As New List(Of String)
+
+    Private Sub CloseUnexpected()
+        Dim form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Visible AndAlso f.Modal AndAlso Not m_seen.Contains(f))
+        If form Is Nothing Then
+            m_waiting = 0
+            Return
+        End If
+        m_waiting += 1
+        If m_waiting < 20 Then Return
+        m_waiting = 0
+        m_seen.Add(form)
+        Unexpected.Add(form.Text & ": " & If(IsMessageBox(form), MessageText(form), ""))
+        form.Close()
     End Sub
 
     Private Shared Function IsMessageBox(ByVal f As Form) As Boolean

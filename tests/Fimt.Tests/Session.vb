@@ -38,7 +38,10 @@ Public Module Session
             Assert.True(cmd.Command.Enabled, className & " is not enabled")
             cmd.Execute()
             Application.DoEvents()
-            If dialogs IsNot Nothing Then Assert.True(dialogs.Done, className & ": not every dialog opened")
+            If dialogs IsNot Nothing Then
+                Assert.Empty(dialogs.Unexpected)
+                Assert.True(dialogs.Done, className & ": not every dialog opened")
+            End If
         End Using
     End Sub
 
@@ -50,5 +53,36 @@ Public Module Session
             Return reader.ReadToEnd()
         End Using
     End Function
+
+    ''' <summary>
+    ''' Creates an incident named Ridge, unit U1, number 42 through New Incident, in a new folder,
+    ''' in UTM zone 13N (NAD 1983); returns the geodatabase's path.
+    ''' </summary>
+    Public Function NewIncident(Optional ByVal fileGdb As Boolean = False) As String
+        Dim folder = IO.Path.Combine(IO.Path.GetTempPath(), "incident_" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        IO.Directory.CreateDirectory(folder)
+        Dim answers As New Dialogs()
+        answers.Answer("New Incident",
+            Sub(f)
+                Dialogs.Ctl(Of TextBox)(f, "txtIncName").Text = "Ridge"
+                Dialogs.Ctl(Of TextBox)(f, "txtIncUnitId").Text = "U1"
+                Dialogs.Ctl(Of TextBox)(f, "txtIncNumber").Text = "42"
+                Dialogs.Ctl(Of ComboBox)(f, "cbxCoordFormat").SelectedIndex = 0
+                Dialogs.Ctl(Of RadioButton)(f, If(fileGdb, "radFile", "radAccess")).Checked = True
+                Dialogs.Press(f, "cmdProjection")
+                Dialogs.Press(f, "cmdBrowse")
+                Dialogs.Press(f, "cmdOK")
+            End Sub)
+        answers.Answer("Spatial Reference Properties", Sub(f) Fill(f, "26913"))
+        answers.Answer("Incident Geodatabase Folder", Sub(f) Fill(f, folder))
+        Click("cmdNewIncident", answers)
+        Return IO.Directory.GetFileSystemEntries(folder).Single()
+    End Function
+
+    ''' <summary>Types the value into a plain dialog of the host and clicks OK.</summary>
+    Public Sub Fill(ByVal f As Form, ByVal value As String)
+        Dialogs.Ctl(Of TextBox)(f, "txtValue").Text = value
+        Dialogs.Press(f, "cmdOK")
+    End Sub
 
 End Module
