@@ -34,6 +34,7 @@ Public Module Session
     ''' </summary>
     Public Sub Click(ByVal className As String, Optional ByVal dialogs As Dialogs = Nothing)
         Using dialogs
+            Poll()
             Dim cmd = Item(className)
             Assert.True(cmd.Command.Enabled, className & " is not enabled")
             cmd.Execute()
@@ -43,6 +44,19 @@ Public Module Session
                 Assert.True(dialogs.Done, className & ": not every dialog opened")
             End If
         End Using
+    End Sub
+
+    ''' <summary>
+    ''' Asks every toolbar item whether it is enabled, as the host's window polls them (some
+    ''' commands refresh the add-in's edit-session and workspace flags as they answer).
+    ''' </summary>
+    Public Sub Poll()
+        For Each i In App.Toolbars.SelectMany(Function(t) t.Items)
+            Try
+                Dim unused = i.Command.Enabled
+            Catch ex As Exception
+            End Try
+        Next
     End Sub
 
     ''' <summary>What FimtExtension wrote to its log since the host started.</summary>

@@ -1,0 +1,105 @@
+Imports System.Windows.Forms
+Imports ArcMap
+Imports ESRI.ArcGIS.Carto
+Imports ESRI.ArcGIS.DataSourcesGDB
+Imports ESRI.ArcGIS.Display
+Imports ESRI.ArcGIS.Geodatabase
+Imports ESRI.ArcGIS.Geometry
+
+''' <summary>
+''' The editing jobs, run from the host's toolbar in an edit session on a new incident. The data
+''' view shows 800 x 600 m of UTM 13N from (500000, 4427000) on 800 x 600 pixels, so pixel (x, y)
+''' is the map point (500000 + x, 4427600 - y).
+''' </summary>
+Public Class EditingTests
+
+    Private Const X0 As Double = 500000
+    Private Const Y1 As Double = 4427600
+
+    <Fact>
+    Public Sub CreateFirePointWritesThePointAndItsLabel()
+        Edit(Sub(ws)
+                 Click("cmdAddFirePoint")
+                 Dim answers As New Dialogs()
+                 answers.Answer("Fire Point Attributes",
+                     Sub(f)
+                         Dialogs.Ctl(Of ComboBox)(f, "cmbSubType").SelectedIndex = 5   ' Helispot: asks a name
+                         Dialogs.Ctl(Of TextBox)(f, "TextBox1_PointName").Text = "H-7"
+                         Dialogs.Ctl(Of TextBox)(f, "TextBox0_PointLabel").Text = "H7"
+                         Dialogs.Press(f, "cmdOK")
+                     End Sub)
+                 Sketch(answers, {New Drawing.Point(100, 200)})
+                 Dim fp = Rows(ws, "Firepoint").Single()
+                 Assert.Equal(5, CInt(fp.Value(fp.Fields.FindField("PTType"))))
+                 Assert.Equal("H-7", fp.Value(fp.Fields.FindField("PointName")))
+                 Assert.Equal("H7", fp.Value(fp.Fields.FindField("Label")))
+                 Dim p As IPoint = CType(fp, IFeature).Shape
+                 Assert.Equal(X0 + 100, p.X, 6)
+                 Assert.Equal(Y1 - 200, p.Y, 6)
+                 Dim anno = Rows(ws, "AnnoPoints").Single()
+                 Assert.Equal("H7", anno.Value(anno.Fields.FindField("TextString")))
+             End Sub)
+    End Sub
+
+    ' ---------------------------------------------------------------- helpers
+
+    ''' <summary>
+    ''' Makes an incident, starts editing it with Edit Incident, shows the test's area in the data
+    ''' view, runs the job on the incident's workspace and stops editing, saving.
+    ''' </summary>
+    Private Shared Sub Edit(ByVal job As Action(Of IFeatureWorkspace))
+        NewIncident()
+        Click("cmdEditIncident")
+        Dim ws As IFeatureWorkspace = App.Editor.EditWorkspace
+        Assert.NotNull(ws)
+        Dim t As DisplayTransformation = CType(CType(App.MxDocument.FocusMap, IActiveView).ScreenDisplay.DisplayTransformation, DisplayTransformation)
+        t.DeviceWidth = 800 : t.DeviceHeight = 600
+        t.BoundsXMin = X0 : t.BoundsXMax = X0 + 800
+        t.BoundsYMin = Y1 - 600 : t.BoundsYMax = Y1
+        Try
+            job(ws)
+        Finally
+            App.Editor.StopEditing(True)
+            App.CurrentTool = Nothing
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Draws with the current tool as a mouse does: a left click at each pixel, then a
+    ''' double-click on the last one; answers the dialogs that open.
+    ''' </summary>
+    Private Shared Sub Sketch(ByVal dialogs As Dialogs, ByVal pixels As IEnumerable(Of Drawing.Point))
+        Using dialogs
+            Dim tool = CType(App.CurrentTool, CommandItem).Tool
+            Dim last As Drawing.Point
+            For Each p In pixels
+                tool.OnMouseDown(1, 0, p.X, p.Y)
+                tool.OnMouseUp(1, 0, p.X, p.Y)
+                last = p
+            Next
+            If pixels.Count > 1 Then
+                tool.OnMouseDown(1, 0, last.X, last.Y)
+                tool.OnDblClick()
+                tool.OnMouseUp(1, 0, last.X, last.Y)
+            End If
+            Application.DoEvents()
+            If dialogs IsNot Nothing Then
+                Assert.Empty(dialogs.Unexpected)
+                Assert.True(dialogs.Done, "not every dialog opened")
+            End If
+        End Using
+    End Sub
+
+    ''' <summary>The rows of a class or table of the incident.</summary>
+    Private Shared Function Rows(ByVal ws As IFeatureWorkspace, ByVal name As String) As List(Of IRow)
+        Dim result As New List(Of IRow)
+        Dim cursor = ws.OpenTable(name).Search(Nothing, False)
+        Dim row = cursor.NextRow()
+        While row IsNot Nothing
+            result.Add(row)
+            row = cursor.NextRow()
+        End While
+        Return result
+    End Function
+
+End Class
