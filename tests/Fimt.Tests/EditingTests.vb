@@ -41,6 +41,44 @@ Public Class EditingTests
              End Sub)
     End Sub
 
+    <Fact>
+    Public Sub CreateFirePointByLatLongInDmsNad27()
+        Edit(Sub(ws)
+                 Dim answers As New Dialogs()
+                 answers.Answer("Latitude & Longitude Input",
+                     Sub(f)
+                         Dialogs.Ctl(Of RadioButton)(f, "optCF_DMS").Checked = True
+                         Dialogs.Ctl(Of RadioButton)(f, "optNAD27").Checked = True
+                         Dialogs.Ctl(Of TextBox)(f, "txtlat").Text = "40 30 00"
+                         Dialogs.Ctl(Of TextBox)(f, "txtLong").Text = "105 30 00 W"
+                         Dialogs.Press(f, "cmdOK")
+                     End Sub)
+                 answers.Answer("Fire Point Attributes", Sub(f) Dialogs.Press(f, "cmdOK"))
+                 Click("cmdAddFirePointByLatLong", answers)
+                 ' NAD27 is turned into WGS84 by the add-in's datum shift: about 2" west here.
+                 Dim fp = Rows(ws, "Firepoint").Single()
+                 Assert.Equal(40.5, CDbl(fp.Value(fp.Fields.FindField("AutoLatitude"))), 4)
+                 Assert.Equal(-105.5006, CDbl(fp.Value(fp.Fields.FindField("AutoLongitude"))), 4)
+             End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub FirePointByLatLongRefusesALatitudeBeyond90()
+        Edit(Sub(ws)
+                 Dim answers As New Dialogs()
+                 answers.Answer("Latitude & Longitude Input",
+                     Sub(f)
+                         Dialogs.Ctl(Of RadioButton)(f, "optCF_DD").Checked = True
+                         Dialogs.Ctl(Of TextBox)(f, "txtlat").Text = "95"
+                         Dialogs.Ctl(Of TextBox)(f, "txtLong").Text = "-105"
+                         Dialogs.Press(f, "cmdOK")
+                     End Sub).Message("OK")
+                 Click("cmdAddFirePointByLatLong", answers)
+                 Assert.Contains("Invalid coordinate or coordinate format!", answers.Messages.Single())
+                 Assert.Empty(Rows(ws, "Firepoint"))
+             End Sub)
+    End Sub
+
     ' ---------------------------------------------------------------- helpers
 
     ''' <summary>
