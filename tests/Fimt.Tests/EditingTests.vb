@@ -79,6 +79,29 @@ Public Class EditingTests
              End Sub)
     End Sub
 
+    <Fact>
+    Public Sub MoveFirePointToLatLong()
+        Edit(Sub(ws)
+                 AddFirePoint(New Drawing.Point(100, 200))
+                 SelectAt(New Drawing.Point(100, 200))
+                 Dim shown As String = Nothing
+                 Dim answers As New Dialogs()
+                 answers.Answer("Latitude & Longitude Input",
+                     Sub(f)
+                         shown = Dialogs.Ctl(Of TextBox)(f, "txtlat").Text
+                         Dialogs.Ctl(Of TextBox)(f, "txtlat").Text = "40"
+                         Dialogs.Ctl(Of TextBox)(f, "txtLong").Text = "-105"
+                         Dialogs.Press(f, "cmdOK")
+                     End Sub)
+                 Click("cmdMoveFirePointToLatLong", answers)
+                 ' The dialog showed where the point was: (500100, 4427400) is about 39.9964 N.
+                 Assert.StartsWith("39.996", shown)
+                 Dim p As IPoint = CType(Rows(ws, "Firepoint").Single(), IFeature).Shape
+                 Assert.Equal(500000, p.X, 2)
+                 Assert.Equal(4427757.22, p.Y, 2)
+             End Sub)
+    End Sub
+
     ' ---------------------------------------------------------------- helpers
 
     ''' <summary>
@@ -126,6 +149,20 @@ Public Class EditingTests
                 Assert.True(dialogs.Done, "not every dialog opened")
             End If
         End Using
+    End Sub
+
+    ''' <summary>Places a fire point of the default type with Create FirePoint's sketch.</summary>
+    Private Shared Sub AddFirePoint(ByVal pixel As Drawing.Point)
+        Click("cmdAddFirePoint")
+        Sketch(New Dialogs().Answer("Fire Point Attributes", Sub(f) Dialogs.Press(f, "cmdOK")), {pixel})
+    End Sub
+
+    ''' <summary>Clicks the host's Select Features tool on the pixel.</summary>
+    Private Shared Sub SelectAt(ByVal pixel As Drawing.Point)
+        App.CurrentTool = App.MxDocument.HostCommandBars.Find(SelectFeaturesTool.ID)
+        Dim tool = CType(App.CurrentTool, CommandItem).Tool
+        tool.OnMouseDown(1, 0, pixel.X, pixel.Y)
+        tool.OnMouseUp(1, 0, pixel.X, pixel.Y)
     End Sub
 
     ''' <summary>The rows of a class or table of the incident.</summary>
