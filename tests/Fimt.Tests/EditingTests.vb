@@ -23,7 +23,7 @@ Public Class EditingTests
                  Dim answers As New Dialogs()
                  answers.Answer("Fire Point Attributes",
                      Sub(f)
-                         Dialogs.Ctl(Of ComboBox)(f, "cmbSubType").SelectedIndex = 5   ' Helispot: asks a name
+                         Choose(f, "cmbSubType", "Helispot")   ' asks a name
                          Dialogs.Ctl(Of TextBox)(f, "TextBox1_PointName").Text = "H-7"
                          Dialogs.Ctl(Of TextBox)(f, "TextBox0_PointLabel").Text = "H7"
                          Dialogs.Press(f, "cmdOK")
@@ -102,6 +102,30 @@ Public Class EditingTests
              End Sub)
     End Sub
 
+    <Fact>
+    Public Sub CreateFirelineFromTheSketch()
+        Edit(Sub(ws)
+                 Click("cmdCreateFireLine")
+                 Dim answers As New Dialogs()
+                 answers.Answer("Create Fireline",
+                     Sub(f)
+                         Choose(f, "cmbType", "Completed Hand Line")
+                         Dialogs.Ctl(Of TextBox)(f, "txtWidth").Text = "3"
+                         Dialogs.Ctl(Of TextBox)(f, "txtLabel").Text = "Line A"
+                         Dialogs.Press(f, "cmdOK")
+                     End Sub)
+                 Sketch(answers, {New Drawing.Point(100, 100), New Drawing.Point(400, 100), New Drawing.Point(400, 300)})
+                 Dim line = Rows(ws, "Fireline").Single()
+                 Assert.Equal(2, CInt(line.Value(line.Fields.FindField("FLType"))))
+                 Assert.Equal(3.0, CDbl(line.Value(line.Fields.FindField("LineWidth"))))
+                 Assert.Equal("Line A", line.Value(line.Fields.FindField("Label")))
+                 Dim shape As IPolyline = CType(line, IFeature).Shape
+                 Assert.Equal(500.0, shape.Length, 6)
+                 Assert.Equal(X0 + 100, shape.FromPoint.X, 6)
+                 Assert.Equal(Y1 - 300, shape.ToPoint.Y, 6)
+             End Sub)
+    End Sub
+
     ' ---------------------------------------------------------------- helpers
 
     ''' <summary>
@@ -163,6 +187,13 @@ Public Class EditingTests
         Dim tool = CType(App.CurrentTool, CommandItem).Tool
         tool.OnMouseDown(1, 0, pixel.X, pixel.Y)
         tool.OnMouseUp(1, 0, pixel.X, pixel.Y)
+    End Sub
+
+    ''' <summary>Picks the item of the form's combo box shown with this text.</summary>
+    Private Shared Sub Choose(ByVal f As Form, ByVal combo As String, ByVal text As String)
+        Dim box = Dialogs.Ctl(Of ComboBox)(f, combo)
+        box.SelectedIndex = box.FindStringExact(text)
+        Assert.True(box.SelectedIndex >= 0, text & " is not offered in " & combo)
     End Sub
 
     ''' <summary>The rows of a class or table of the incident.</summary>
