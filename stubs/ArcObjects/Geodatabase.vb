@@ -950,9 +950,14 @@ Namespace ESRI.ArcGIS.Geodatabase
             End Get
         End Property
 
+        ' A row from CreateRow or CreateFeature has its object id already; its first Store creates it.
+        Friend NotStored As Boolean
+
         Public Overridable Sub Store() Implements IRow.Store
-            Dim created As Boolean = mRow.RowState = DataRowState.Detached
-            If created Then mTable.AddNewRow(mRow)
+            Dim created As Boolean = mRow.RowState = DataRowState.Detached OrElse NotStored
+            NotStored = False
+            If mRow.RowState = DataRowState.Detached Then mTable.AddNewRow(mRow)
+
             ESRI.ArcGIS.Editor.EditorClass.RowEdited(Me, mTable.Owner, created, False)
             mTable.Owner.Changed()
         End Sub
@@ -980,8 +985,9 @@ Namespace ESRI.ArcGIS.Geodatabase
     Public Class Feature
         Inherits Row
         Implements IFeature, IFeatureBuffer, IFeatureChanges
-        Private ReadOnly mOriginal As IGeometry
+        Private mOriginal As IGeometry
         Private mShapeChanged As Boolean
+
 
         Friend Sub New(ByVal table As Table, ByVal row As DataRow)
             MyBase.New(table, row)
@@ -998,7 +1004,11 @@ Namespace ESRI.ArcGIS.Geodatabase
             Get
                 Dim i As Integer = ShapeIndex
                 If i < 0 OrElse mRow.RowState = DataRowState.Deleted Then Return Nothing
-                Return TryCast(mRow(i), IGeometry)
+                ' A shape given without a spatial reference is in that of its class.
+                Dim g As IGeometry = TryCast(mRow(i), IGeometry)
+                If g IsNot Nothing AndAlso g.SpatialReference Is Nothing Then g.SpatialReference = DirectCast(mTable, FeatureClass).SpatialReference
+                Return g
+
             End Get
             Set(ByVal value As IGeometry)
                 SetValue(ShapeIndex, value)
@@ -1009,6 +1019,14 @@ Namespace ESRI.ArcGIS.Geodatabase
             MyBase.SetValue(Index, value)
             If Index = ShapeIndex Then mShapeChanged = True
         End Sub
+
+        ''' <summary>Once stored (and the edit events told), the stored shape is the original one.</summary>
+        Public Overrides Sub Store()
+            MyBase.Store()
+            mOriginal = Shape
+            mShapeChanged = False
+        End Sub
+
 
         Public ReadOnly Property ShapeCopy As IGeometry Implements IFeature.ShapeCopy
             Get
@@ -1247,7 +1265,10 @@ Namespace ESRI.ArcGIS.Geodatabase
         Public Function CreateRow() As IRow Implements ITable.CreateRow
             Dim r As DataRow = Data.NewRow()
             AddNewRow(r)
-            Return WrapRow(r)
+            Dim row As Row = WrapRow(r)
+            row.NotStored = True
+            Return row
+
         End Function
         Public Function GetRow(ByVal OID As Integer) As IRow
             Dim r As DataRow = FindRow(OID)
@@ -2052,12 +2073,45 @@ Namespace ESRI.ArcGIS.Geodatabase
             mEditing = False
             If SaveEdits Then Save() Else Data.RejectChanges()
         End Sub
+        ' The rows of every table when the edit operation began, with their values (Nothing for
+        ' a row already deleted): what AbortEditOperation goes back to.
+        Private mOperation As Dictionary(Of DataRow, Object())
         Public Sub StartEditOperation() Implements IWorkspaceEdit.StartEditOperation
+            mOperation = New Dictionary(Of DataRow, Object())
+            For Each dt As DataTable In Data.Tables
+                For Each r As DataRow In dt.Rows
+                    mOperation(r) = If(r.RowState = DataRowState.Deleted, Nothing, r.ItemArray)
+                Next
+            Next
         End Sub
         Public Sub StopEditOperation() Implements IWorkspaceEdit.StopEditOperation
+            mOperation = Nothing
         End Sub
+        ''' <summary>Undoes the operation: rows added since it began go, rows deleted come back, changed values are set back.</summary>
         Public Sub AbortEditOperation()
+            If mOperation Is Nothing Then Return
+            For Each dt As DataTable In Data.Tables
+                For Each r As DataRow In dt.Rows.Cast(Of DataRow)().ToList()
+                    Dim before As Object() = Nothing
+                    If Not mOperation.TryGetValue(r, before) Then
+                        dt.Rows.Remove(r)
+                    ElseIf before IsNot Nothing Then
+                        If r.RowState = DataRowState.Deleted Then r.RejectChanges()
+                        If Not r.ItemArray.SequenceEqual(before) Then r.ItemArray = before
+                    End If
+                Next
+            Next
+            ' A row added earlier in the session and deleted in the operation has left its table.
+            For Each kv In mOperation
+                If kv.Key.RowState = DataRowState.Detached AndAlso kv.Value IsNot Nothing Then
+                    kv.Key.Table.Rows.Add(kv.Key)
+                    kv.Key.ItemArray = kv.Value
+                End If
+            Next
+            mOperation = Nothing
+            Changed()
         End Sub
+
         Public Function IsBeingEdited() As Boolean Implements IWorkspaceEdit.IsBeingEdited
             Return mEditing
         End Function

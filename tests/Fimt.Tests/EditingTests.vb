@@ -126,14 +126,56 @@ Public Class EditingTests
              End Sub)
     End Sub
 
+    <Fact>
+    Public Sub CreateFirePolygonWithAreaClassAndSector()
+        Edit(Sub(ws)
+                 Dim size As String = Nothing
+                 Click("cmdCreateFirePerimeter")
+                 Dim answers As New Dialogs()
+                 answers.Answer("Fire Perimeter Attributes",
+                     Sub(f)
+                         size = Dialogs.Ctl(Of Label)(f, "lblPolySize").Text
+                         Dialogs.Ctl(Of TextBox)(f, "txtLabel").Text = "Ridge fire"
+                         Dialogs.Press(f, "cmdOk")
+                     End Sub)
+                 ' A square of 400 m a side on the grid: 16.01 ha on the ground, 39.6 acres, class C.
+                 Sketch(answers, Square(100, 100, 400))
+                 Dim polygon = Rows(ws, "FirePolygon").Single()
+                 Assert.Equal("Ridge fire", polygon.Value(polygon.Fields.FindField("Label")))
+                 Assert.Equal(3, CInt(polygon.Value(polygon.Fields.FindField("FireClass"))))
+                 Assert.Contains("39.6", size)
+                 Assert.Equal(160000.0, CType(CType(polygon, IFeature).Shape, IArea).Area, 3)
+                 Dim sector = Rows(ws, "PerimeterSector").Single()
+                 Assert.Equal(polygon.OID, CInt(sector.Value(sector.Fields.FindField("PerimeterID"))))
+                 Assert.Equal(1600.0, CType(CType(sector, IFeature).Shape, IPolyline).Length, 6)
+             End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub CancelledFirePolygonLeavesNoFeature()
+        Edit(Sub(ws)
+                 Click("cmdCreateFirePerimeter")
+                 Sketch(New Dialogs().Answer("Fire Perimeter Attributes", Sub(f) Dialogs.Press(f, "cmdCancel")), Square(100, 100, 400))
+                 Assert.Empty(Rows(ws, "FirePolygon"))
+                 Assert.Empty(Rows(ws, "PerimeterSector"))
+             End Sub)
+    End Sub
+
     ' ---------------------------------------------------------------- helpers
 
     ''' <summary>
-    ''' Makes an incident, starts editing it with Edit Incident, shows the test's area in the data
+    ''' Makes an incident (alone in the map), starts editing it with Edit Incident, shows the test's area in the data
+
     ''' view, runs the job on the incident's workspace and stops editing, saving.
     ''' </summary>
     Private Shared Sub Edit(ByVal job As Action(Of IFeatureWorkspace))
+        ' The incidents of earlier tests lie on the same ground: they leave the map first.
+        Dim map As IMap = App.MxDocument.FocusMap
+        While map.LayerCount > 0
+            map.DeleteLayer(map.Layer(0))
+        End While
         NewIncident()
+
         Click("cmdEditIncident")
         Dim ws As IFeatureWorkspace = App.Editor.EditWorkspace
         Assert.NotNull(ws)
@@ -169,8 +211,9 @@ Public Class EditingTests
             End If
             Application.DoEvents()
             If dialogs IsNot Nothing Then
-                Assert.Empty(dialogs.Unexpected)
+                Assert.True(dialogs.Unexpected.Count = 0, String.Join(vbLf, dialogs.Unexpected))
                 Assert.True(dialogs.Done, "not every dialog opened")
+
             End If
         End Using
     End Sub
@@ -195,6 +238,11 @@ Public Class EditingTests
         box.SelectedIndex = box.FindStringExact(text)
         Assert.True(box.SelectedIndex >= 0, text & " is not offered in " & combo)
     End Sub
+
+    ''' <summary>The corners of a square of view pixels, from its upper left corner.</summary>
+    Private Shared Function Square(ByVal left As Integer, ByVal top As Integer, ByVal side As Integer) As Drawing.Point()
+        Return {New Drawing.Point(left, top), New Drawing.Point(left + side, top), New Drawing.Point(left + side, top + side), New Drawing.Point(left, top + side)}
+    End Function
 
     ''' <summary>The rows of a class or table of the incident.</summary>
     Private Shared Function Rows(ByVal ws As IFeatureWorkspace, ByVal name As String) As List(Of IRow)
