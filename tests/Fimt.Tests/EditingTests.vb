@@ -161,6 +161,33 @@ Public Class EditingTests
              End Sub)
     End Sub
 
+    <Fact>
+    Public Sub CreateIslandCutsAHoleAndAddsItsSector()
+        Edit(Sub(ws)
+                 AddPerimeter(Square(100, 100, 400))
+                 Click("cmdCreateIsland")
+                 Sketch(New Dialogs(), Square(250, 250, 100))
+                 Dim polygon = Rows(ws, "FirePolygon").Single()
+                 Assert.Equal(150000.0, CType(CType(polygon, IFeature).Shape, IArea).Area, 3)
+                 Dim island = Rows(ws, "PerimeterSector").Single(Function(s) CType(CType(s, IFeature).Shape, IPolyline).Length = 400)
+                 Assert.Equal(polygon.OID, CInt(island.Value(island.Fields.FindField("PerimeterID"))))
+                 Assert.Equal(2, Rows(ws, "PerimeterSector").Count)
+             End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub IslandNotInsideAPerimeterIsRefused()
+        Edit(Sub(ws)
+                 AddPerimeter(Square(100, 100, 400))
+                 Click("cmdCreateIsland")
+                 Dim answers = New Dialogs().Message("OK")
+                 Sketch(answers, Square(450, 250, 100))
+                 Assert.Contains("not completely inside a single perimeter", answers.Messages.Single())
+                 Assert.Equal(160000.0, CType(CType(Rows(ws, "FirePolygon").Single(), IFeature).Shape, IArea).Area, 3)
+                 Assert.Single(Rows(ws, "PerimeterSector"))
+             End Sub)
+    End Sub
+
     ' ---------------------------------------------------------------- helpers
 
     ''' <summary>
@@ -243,6 +270,12 @@ Public Class EditingTests
     Private Shared Function Square(ByVal left As Integer, ByVal top As Integer, ByVal side As Integer) As Drawing.Point()
         Return {New Drawing.Point(left, top), New Drawing.Point(left + side, top), New Drawing.Point(left + side, top + side), New Drawing.Point(left, top + side)}
     End Function
+
+    ''' <summary>Draws a fire polygon with Create Fire Polygon's sketch.</summary>
+    Private Shared Sub AddPerimeter(ByVal pixels As Drawing.Point())
+        Click("cmdCreateFirePerimeter")
+        Sketch(New Dialogs().Answer("Fire Perimeter Attributes", Sub(f) Dialogs.Press(f, "cmdOk")), pixels)
+    End Sub
 
     ''' <summary>The rows of a class or table of the incident.</summary>
     Private Shared Function Rows(ByVal ws As IFeatureWorkspace, ByVal name As String) As List(Of IRow)
