@@ -188,6 +188,21 @@ Public Class EditingTests
              End Sub)
     End Sub
 
+    <Fact>
+    Public Sub FloatingAssignmentBreakWithItsText()
+        Edit(Sub(ws)
+                 AddBreak(New Drawing.Point(300, 200), "Division", "A/B", "30")
+                 Dim brk = Rows(ws, "AssignmentBreak").Single()
+                 Assert.Equal(2, CInt(brk.Value(brk.Fields.FindField("BreakType"))))
+                 Assert.Equal(30, CInt(brk.Value(brk.Fields.FindField("Angle"))))
+                 Assert.Equal(-1, CInt(brk.Value(brk.Fields.FindField("PerimeterID"))))
+                 Dim p As IPoint = CType(brk, IFeature).Shape
+                 Assert.Equal(X0 + 300, p.X, 6)
+                 Dim anno = Rows(ws, "AnnoBreaks").Single()
+                 Assert.Equal("A/B", anno.Value(anno.Fields.FindField("TextString")))
+             End Sub)
+    End Sub
+
     ' ---------------------------------------------------------------- helpers
 
     ''' <summary>
@@ -275,6 +290,18 @@ Public Class EditingTests
     Private Shared Sub AddPerimeter(ByVal pixels As Drawing.Point())
         Click("cmdCreateFirePerimeter")
         Sketch(New Dialogs().Answer("Fire Perimeter Attributes", Sub(f) Dialogs.Press(f, "cmdOk")), pixels)
+    End Sub
+
+    ''' <summary>Places an assignment break with the Floating Assignment Break Tool's sketch.</summary>
+    Private Shared Sub AddBreak(ByVal pixel As Drawing.Point, ByVal type As String, ByVal label As String, ByVal angle As String)
+        Click("cmdAddAssignmentBreak")
+        Sketch(New Dialogs().Answer("Assignment Break",
+            Sub(f)
+                Choose(f, "cmbAssignmentBreak", type)
+                Dialogs.Ctl(Of TextBox)(f, "txtLabel").Text = label
+                Dialogs.Ctl(Of TextBox)(f, "txtAngle").Text = angle
+                Dialogs.Press(f, "cmdOK")
+            End Sub), {pixel})
     End Sub
 
     ''' <summary>The rows of a class or table of the incident.</summary>
