@@ -299,7 +299,7 @@ Public NotInheritable Class toolRemoveIsland
                     'Make sure we have just one
                     'perimeter to work with.
                     '*************************
-                    Dim boundaryGeoBag As GeometryBag
+                    Dim boundaryGeoBag As IGeometry
                     ' The filter tests the traced outline rather than the filled polygon, because
                     ' the island is a hole in the perimeter and the filled shape would never lie
                     ' within it; the outline does as long as it stays inside the perimeter and

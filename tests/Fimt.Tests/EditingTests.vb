@@ -203,6 +203,27 @@ Public Class EditingTests
              End Sub)
     End Sub
 
+    <Fact>
+    Public Sub RemoveIslandFillsTheHoleAndDropsItsSectorAndBreaks()
+        Edit(Sub(ws)
+                 AddPerimeter(Square(100, 100, 400))
+                 Click("cmdCreateIsland")
+                 Sketch(New Dialogs(), Square(250, 250, 100))
+                 Dim perimeterId = Rows(ws, "FirePolygon").Single().OID
+                 ' A break of the perimeter on the island's corner, and a floating one.
+                 AddBreak(New Drawing.Point(250, 250), "Sector", "S", "0")
+                 AddBreak(New Drawing.Point(260, 260), "Sector", "F", "0")
+                 Dim onIsland As IFeature = CType(ws, IFeatureWorkspace).OpenFeatureClass("AssignmentBreak").GetFeature(1)
+                 onIsland.Value(onIsland.Fields.FindField("PerimeterID")) = perimeterId
+                 onIsland.Store()
+                 Click("toolRemoveIsland")
+                 Sketch(New Dialogs(), Square(230, 230, 140))
+                 Assert.Equal(160000.0, CType(CType(Rows(ws, "FirePolygon").Single(), IFeature).Shape, IArea).Area, 3)
+                 Assert.Equal(1600.0, CType(CType(Rows(ws, "PerimeterSector").Single(), IFeature).Shape, IPolyline).Length, 6)
+                 Assert.Equal("F", Rows(ws, "AssignmentBreak").Single().Value(Rows(ws, "AssignmentBreak").Single().Fields.FindField("Label")))
+             End Sub)
+    End Sub
+
     ' ---------------------------------------------------------------- helpers
 
     ''' <summary>
