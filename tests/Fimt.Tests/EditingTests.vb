@@ -224,6 +224,33 @@ Public Class EditingTests
              End Sub)
     End Sub
 
+    <Fact>
+    Public Sub AssignToUnitWritesTheCheckedLevelsOnTheSelection()
+        Edit(Sub(ws)
+                 AddFirePoint(New Drawing.Point(100, 200))
+                 AddFireline({New Drawing.Point(150, 150), New Drawing.Point(250, 150)})
+                 SelectIn(New Drawing.Rectangle(50, 100, 300, 200))
+                 Dim answers As New Dialogs()
+                 answers.Answer("Assign to Units",
+                     Sub(f)
+                         Tick(f, "chkZone")
+                         Dialogs.Ctl(Of TextBox)(f, "txtZone").Text = "North"
+                         Tick(f, "chkDivision")
+                         Choose(f, "cmbDivision", "B")
+                         Choose(f, "cmbBranch", "II")
+
+                         Dialogs.Press(f, "cmdOK")
+                     End Sub)
+                 Click("cmdAssignToUnit", answers)
+
+                 For Each feature In {Rows(ws, "Firepoint").Single(), Rows(ws, "Fireline").Single()}
+                     Assert.Equal("North", feature.Value(feature.Fields.FindField("ZoneID")))
+                     Assert.Equal(2, CInt(feature.Value(feature.Fields.FindField("DivisionID"))))
+                     Assert.Equal(0, CInt(feature.Value(feature.Fields.FindField("BranchID"))))
+                 Next
+             End Sub)
+    End Sub
+
     ' ---------------------------------------------------------------- helpers
 
     ''' <summary>
@@ -323,6 +350,29 @@ Public Class EditingTests
                 Dialogs.Ctl(Of TextBox)(f, "txtAngle").Text = angle
                 Dialogs.Press(f, "cmdOK")
             End Sub), {pixel})
+    End Sub
+
+    ''' <summary>Draws a fireline of the default type with Create Fireline's sketch.</summary>
+    Private Shared Sub AddFireline(ByVal pixels As Drawing.Point())
+        Click("cmdCreateFireLine")
+        Sketch(New Dialogs().Answer("Create Fireline", Sub(f) Dialogs.Press(f, "cmdOK")), pixels)
+    End Sub
+
+    ''' <summary>Drags the host's Select Features tool over the rectangle of pixels.</summary>
+    Private Shared Sub SelectIn(ByVal r As Drawing.Rectangle)
+        App.CurrentTool = App.MxDocument.HostCommandBars.Find(SelectFeaturesTool.ID)
+        Dim tool = CType(App.CurrentTool, CommandItem).Tool
+        tool.OnMouseDown(1, 0, r.Left, r.Top)
+        tool.OnMouseMove(1, 0, r.Right, r.Bottom)
+        tool.OnMouseUp(1, 0, r.Right, r.Bottom)
+    End Sub
+
+    ''' <summary>
+    ''' Ticks the form's check box through its CheckState, as a click does (Mono's Checked setter
+    ''' raises no CheckStateChanged, which the forms listen to).
+    ''' </summary>
+    Private Shared Sub Tick(ByVal f As Form, ByVal box As String)
+        Dialogs.Ctl(Of CheckBox)(f, box).CheckState = CheckState.Checked
     End Sub
 
     ''' <summary>The rows of a class or table of the incident.</summary>
