@@ -251,6 +251,33 @@ Public Class EditingTests
              End Sub)
     End Sub
 
+    <Fact>
+    Public Sub ChangeFirelineAttributesWritesOnlyTheTickedFields()
+        Edit(Sub(ws)
+                 Click("cmdCreateFireLine")
+                 Sketch(New Dialogs().Answer("Create Fireline",
+                     Sub(f)
+                         Dialogs.Ctl(Of TextBox)(f, "txtLabel").Text = "L1"
+                         Dialogs.Press(f, "cmdOK")
+                     End Sub), {New Drawing.Point(150, 150), New Drawing.Point(250, 150)})
+                 AddFireline({New Drawing.Point(150, 250), New Drawing.Point(250, 250)})
+                 SelectIn(New Drawing.Rectangle(100, 100, 200, 200))
+                 Dim answers As New Dialogs()
+                 answers.Answer("Change FireLine Attributes",
+                     Sub(f)
+                         Tick(f, "chkLabel", False)
+                         Tick(f, "chkWidth", False)
+                         Tick(f, "chkUnits", False)
+                         Choose(f, "cmbType", "Proposed Hand Line")
+                         Dialogs.Press(f, "cmdOK")
+                     End Sub)
+                 Click("cmdChangeFireLineAttributes", answers)
+                 Dim lines = Rows(ws, "Fireline")
+                 Assert.All(lines, Sub(l) Assert.Equal(5, CInt(l.Value(l.Fields.FindField("FLType")))))
+                 Assert.Equal({"L1", ""}, lines.Select(Function(l) CStr(If(IsDBNull(l.Value(l.Fields.FindField("Label"))), "", l.Value(l.Fields.FindField("Label"))))).ToArray())
+             End Sub)
+    End Sub
+
     ' ---------------------------------------------------------------- helpers
 
     ''' <summary>
@@ -368,11 +395,11 @@ Public Class EditingTests
     End Sub
 
     ''' <summary>
-    ''' Ticks the form's check box through its CheckState, as a click does (Mono's Checked setter
+    ''' Ticks (or clears) the form's check box through its CheckState, as a click does (Mono's Checked setter
     ''' raises no CheckStateChanged, which the forms listen to).
     ''' </summary>
-    Private Shared Sub Tick(ByVal f As Form, ByVal box As String)
-        Dialogs.Ctl(Of CheckBox)(f, box).CheckState = CheckState.Checked
+    Private Shared Sub Tick(ByVal f As Form, ByVal box As String, Optional ByVal ticked As Boolean = True)
+        Dialogs.Ctl(Of CheckBox)(f, box).CheckState = If(ticked, CheckState.Checked, CheckState.Unchecked)
     End Sub
 
     ''' <summary>The rows of a class or table of the incident.</summary>
