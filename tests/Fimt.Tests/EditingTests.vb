@@ -278,6 +278,34 @@ Public Class EditingTests
              End Sub)
     End Sub
 
+    <Fact>
+    Public Sub ChangeFirePointAttributesKeepsWhatIsNotChanged()
+        Edit(Sub(ws)
+                 Click("cmdAddFirePoint")
+                 Sketch(New Dialogs().Answer("Fire Point Attributes",
+                     Sub(f)
+                         Choose(f, "cmbSubType", "Spot Fire")
+                         Dialogs.Ctl(Of TextBox)(f, "TextBox1_PointName").Text = "S1"
+                         Dialogs.Ctl(Of TextBox)(f, "TextBox0_PointLabel").Text = "Spot 1"
+                         Dialogs.Press(f, "cmdOK")
+                     End Sub), {New Drawing.Point(100, 200)})
+                 SelectAt(New Drawing.Point(100, 200))
+                 Dim answers As New Dialogs()
+                 answers.Answer("Change FirePoint Attributes",
+                     Sub(f)
+                         Dialogs.Ctl(Of TextBox)(f, "TextBox1_PointName").Text = "S2"
+                         Dialogs.Ctl(Of TextBox)(f, "TextBox2_PointAngle").Text = "90"
+                         Dialogs.Press(f, "cmdOK")
+                     End Sub)
+                 Click("cmdChangeFirePointAttributes", answers)
+                 Dim fp = Rows(ws, "Firepoint").Single()
+                 Assert.Equal("S2", fp.Value(fp.Fields.FindField("PointName")))
+                 Assert.Equal(90, CInt(fp.Value(fp.Fields.FindField("PointAngle"))))
+                 Assert.Equal("Spot 1", fp.Value(fp.Fields.FindField("Label")))
+                 Assert.Equal(1, CInt(fp.Value(fp.Fields.FindField("PTType"))))
+             End Sub)
+    End Sub
+
     ' ---------------------------------------------------------------- helpers
 
     ''' <summary>
