@@ -306,6 +306,34 @@ Public Class EditingTests
              End Sub)
     End Sub
 
+    <Fact>
+    Public Sub ChangePerimeterAttributesFromTheSelectedPolygon()
+        Edit(Sub(ws)
+                 Click("cmdCreateFirePerimeter")
+                 Sketch(New Dialogs().Answer("Fire Perimeter Attributes",
+                     Sub(f)
+                         Dialogs.Ctl(Of TextBox)(f, "txtLabel").Text = "Ridge fire"
+                         Dialogs.Press(f, "cmdOk")
+                     End Sub), Square(100, 100, 400))
+                 SelectAt(New Drawing.Point(300, 300))
+                 Dim shown As String = Nothing
+                 Dim answers As New Dialogs()
+                 answers.Answer("Fire Perimeter Attributes",
+                     Sub(f)
+                         shown = Dialogs.Ctl(Of TextBox)(f, "txtLabel").Text
+                         Dialogs.Ctl(Of TextBox)(f, "txtLabel").Text = "Ridge fire east"
+                         Dialogs.Ctl(Of TextBox)(f, "txtUnitID").Text = "ENG-3"
+                         Dialogs.Press(f, "cmdOk")
+                     End Sub)
+                 Click("cmdChangePerimAttributes", answers)
+                 Assert.Equal("Ridge fire", shown)
+                 Dim polygon = Rows(ws, "FirePolygon").Single()
+                 Assert.Equal("Ridge fire east", polygon.Value(polygon.Fields.FindField("Label")))
+                 Assert.Equal("ENG-3", polygon.Value(polygon.Fields.FindField("UnitID")))
+                 Assert.Equal(3, CInt(polygon.Value(polygon.Fields.FindField("FireClass"))))
+             End Sub)
+    End Sub
+
     ' ---------------------------------------------------------------- helpers
 
     ''' <summary>
