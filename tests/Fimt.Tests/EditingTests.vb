@@ -1,7 +1,6 @@
 Imports System.Windows.Forms
 Imports ArcMap
 Imports ESRI.ArcGIS.Carto
-Imports ESRI.ArcGIS.DataSourcesGDB
 Imports ESRI.ArcGIS.Display
 Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
@@ -210,7 +209,8 @@ Public Class EditingTests
                  Click("cmdCreateIsland")
                  Sketch(New Dialogs(), Square(250, 250, 100))
                  Dim perimeterId = Rows(ws, "FirePolygon").Single().OID
-                 ' A break of the perimeter on the island's corner, and a floating one.
+                 ' A break of the perimeter on the island's corner (its filter at toolRemoveIsland.vb:393
+                 ' names the sectors' shape field, SHAPE like the breaks'), and a floating one.
                  AddBreak(New Drawing.Point(250, 250), "Sector", "S", "0")
                  AddBreak(New Drawing.Point(260, 260), "Sector", "F", "0")
                  Dim onIsland As IFeature = CType(ws, IFeatureWorkspace).OpenFeatureClass("AssignmentBreak").GetFeature(1)
@@ -220,7 +220,8 @@ Public Class EditingTests
                  Sketch(New Dialogs(), Square(230, 230, 140))
                  Assert.Equal(160000.0, CType(CType(Rows(ws, "FirePolygon").Single(), IFeature).Shape, IArea).Area, 3)
                  Assert.Equal(1600.0, CType(CType(Rows(ws, "PerimeterSector").Single(), IFeature).Shape, IPolyline).Length, 6)
-                 Assert.Equal("F", Rows(ws, "AssignmentBreak").Single().Value(Rows(ws, "AssignmentBreak").Single().Fields.FindField("Label")))
+                 Dim kept = Rows(ws, "AssignmentBreak").Single()
+                 Assert.Equal("F", kept.Value(kept.Fields.FindField("Label")))
              End Sub)
     End Sub
 
