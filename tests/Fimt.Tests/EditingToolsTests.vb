@@ -16,10 +16,10 @@ Public Class EditingToolsTests
         Using guard = Editing()
             Dim perim = Add("FirePerimeter", Square(500000, 4427000, 1000))
             ' 1000 m x 1000 m in UTM is 1000.8 m2 x 1000 on the ground: 100.08 ha, 247.36 acres
-            ' (4046 m2 an acre), fire class E (100 to 300 acres).
+            ' (4046 m2 an acre), fire class D (100 to 300 acres).
             Assert.Equal(247.36, CDbl(Value(perim, "AutoAcres")), 2)
             Assert.Equal(100.08, CDbl(Value(perim, "AutoHectares")), 2)
-            Assert.Equal(5, CInt(Value(perim, "FireClass")))
+            Assert.Equal(4, CInt(Value(perim, "FireClass")))
             Dim pt = Add("FirePoint", XY(500000, 4427757.22))
             Assert.Equal(40.0, CDbl(Value(pt, "AutoLatitude")), 6)
             Assert.Equal(-105.0, CDbl(Value(pt, "AutoLongitude")), 6)
