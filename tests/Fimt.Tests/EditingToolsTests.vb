@@ -5,9 +5,14 @@ Imports ESRI.ArcGIS.Geometry
 
 ''' <summary>
 ''' The editing tools run from the host's toolbar inside an edit session on a new incident (UTM
-''' zone 13N): copies, joins, splits, sector merges, measures and the perimeter sync.
+''' zone 13N): copies, joins, splits, sector merges, measures and the perimeter sync. The data
+''' view shows 800 x 600 m from (500000, 4427000) on 800 x 600 pixels: pixel (x, y) is the map
+''' point (500000 + x, 4427600 - y).
 ''' </summary>
 Public Class EditingToolsTests
+
+    Private Const X0 As Double = 500000
+    Private Const Y1 As Double = 4427600
 
     ' ---------------------------------------------------------------- measures and perimeter sync
 
@@ -30,6 +35,34 @@ Public Class EditingToolsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub PerimeterEditsCarryItsSectorAlong()
+        Using guard = Editing()
+            AddPerimeter(Pt(100, 100), Pt(500, 100), Pt(500, 500), Pt(100, 500))
+            ' Moved 50 m east: the sector moves with it; the perimeter is stamped.
+            Dim perim = Features("FirePerimeter").Single()
+            Dim moved = CType(perim.ShapeCopy, ITransform2D)
+            moved.Move(50, 0)
+            Change(perim, CType(moved, IGeometry))
+            Dim sector = Features("PerimeterSector").Single()
+            Assert.Equal(X0 + 150, sector.Shape.Envelope.XMin, 6)
+            Assert.Equal(Today, CDate(Value(Features("FirePerimeter").Single(), "CaptureDate")))
+            Assert.Matches("^\d{4}$", CStr(Value(Features("FirePerimeter").Single(), "CaptureTime")))
+            ' Its north-east corner pulled 100 m north: the sector follows the new outline.
+            perim = Features("FirePerimeter").Single()
+            Dim reshaped = Segments(New PolygonClass(), {Px(150, 100), Px(550, 0), Px(550, 500), Px(150, 500), Px(150, 100)})
+            Change(perim, CType(reshaped, IGeometry))
+            Dim boundary = CType(CType(reshaped, ITopologicalOperator).Boundary, IPolyline)
+            sector = Features("PerimeterSector").Single()
+            Assert.Equal(boundary.Length, CType(sector.Shape, IPolyline).Length, 6)
+            ' Deleted: its sector goes too.
+            App.Editor.StartOperation()
+            Features("FirePerimeter").Single().Delete()
+            App.Editor.StopOperation("Delete")
+            Assert.Empty(Features("PerimeterSector"))
+        End Using
+    End Sub
+
     ' ---------------------------------------------------------------- helpers
 
     ''' <summary>
@@ -38,13 +71,18 @@ Public Class EditingToolsTests
     ''' </summary>
     Private Shared Function Editing() As Session
         StopEditing()
+        ' The incidents of earlier tests lie on the same ground: they leave the map first.
+        Dim map As IMap = App.MxDocument.FocusMap
+        While map.LayerCount > 0
+            map.DeleteLayer(map.Layer(0))
+        End While
         NewIncident()
         Click("cmdEditIncident")
         Assert.Equal(ESRI.ArcGIS.Editor.esriEditState.esriStateEditing, App.Editor.EditState)
-        ' One map unit a pixel over the incident's area, for the tools' clicks.
         Dim t = CType(App.Display.DisplayTransformation, ESRI.ArcGIS.Display.DisplayTransformation)
-        t.BoundsXMin = 499600 : t.BoundsXMax = 499600 + t.DeviceWidth
-        t.BoundsYMin = 4426700 : t.BoundsYMax = 4426700 + t.DeviceHeight
+        t.DeviceWidth = 800 : t.DeviceHeight = 600
+        t.BoundsXMin = X0 : t.BoundsXMax = X0 + 800
+        t.BoundsYMin = Y1 - 600 : t.BoundsYMax = Y1
         Return New Session()
     End Function
 
@@ -149,13 +187,43 @@ Public Class EditingToolsTests
         Return g
     End Function
 
-    ''' <summary>Clicks at a map point with the current tool, as the map view passes it a click.</summary>
-    Private Shared Sub ClickMap(ByVal p As IPoint)
-        Dim x, y As Integer
-        CType(App.Display.DisplayTransformation, ESRI.ArcGIS.Display.DisplayTransformation).FromMapPoint(p, x, y)
-        Dim tool = CType(App.CurrentTool, ArcMap.CommandItem).Tool
-        tool.OnMouseDown(1, 0, x, y)
-        tool.OnMouseUp(1, 0, x, y)
+    ''' <summary>The map point of the view's pixel.</summary>
+    Private Shared Function Px(ByVal x As Integer, ByVal y As Integer) As IPoint
+        Return XY(X0 + x, Y1 - y)
+    End Function
+
+    ''' <summary>
+    ''' Clicks the current tool at each pixel as a mouse does, then double-clicks the last one
+    ''' when asked (a sketch's end); answers the dialogs that open.
+    ''' </summary>
+    Private Shared Sub Clicks(ByVal dialogs As Dialogs, ByVal finish As Boolean, ParamArray pixels() As Drawing.Point)
+        Using dialogs
+            Dim tool = CType(App.CurrentTool, ArcMap.CommandItem).Tool
+            For Each p In pixels
+                tool.OnMouseDown(1, 0, p.X, p.Y)
+                tool.OnMouseUp(1, 0, p.X, p.Y)
+            Next
+            If finish Then
+                Dim last = pixels.Last()
+                tool.OnMouseDown(1, 0, last.X, last.Y)
+                tool.OnDblClick()
+                tool.OnMouseUp(1, 0, last.X, last.Y)
+            End If
+            Application.DoEvents()
+            Assert.True(dialogs.Unexpected.Count = 0, String.Join(vbLf, dialogs.Unexpected))
+            Assert.True(dialogs.Done, "not every dialog opened")
+        End Using
     End Sub
+
+    Private Shared Function Pt(ByVal x As Integer, ByVal y As Integer) As Drawing.Point
+        Return New Drawing.Point(x, y)
+    End Function
+
+    ''' <summary>Draws a fire polygon (and its sector) with Create Fire Polygon's sketch.</summary>
+    Private Shared Function AddPerimeter(ParamArray pixels() As Drawing.Point) As IFeature
+        Click("cmdCreateFirePerimeter")
+        Clicks(New Dialogs().Answer("Fire Perimeter Attributes", Sub(f) Dialogs.Press(f, "cmdOk")), True, pixels)
+        Return Features("FirePerimeter").Last()
+    End Function
 
 End Class
