@@ -953,11 +953,12 @@ Namespace ESRI.ArcGIS.Geodatabase
         ' A row from CreateRow or CreateFeature has its object id already; its first Store creates it.
         Friend NotStored As Boolean
 
+        ' A row buffer (CreateRowBuffer, still detached) is no row of the table: only an insert
+        ' cursor writes it, and storing it writes nothing.
         Public Overridable Sub Store() Implements IRow.Store
-            Dim created As Boolean = mRow.RowState = DataRowState.Detached OrElse NotStored
+            If mRow.RowState = DataRowState.Detached Then Return
+            Dim created As Boolean = NotStored
             NotStored = False
-            If mRow.RowState = DataRowState.Detached Then mTable.AddNewRow(mRow)
-
             ESRI.ArcGIS.Editor.EditorClass.RowEdited(Me, mTable.Owner, created, False)
             mTable.Owner.Changed()
         End Sub

@@ -63,7 +63,89 @@ Public Class EditingToolsTests
         End Using
     End Sub
 
+    ' ---------------------------------------------------------------- copies
+
+    <Fact>
+    Public Sub CopyToFirelinesFromAnotherLayerAndFromAnIncidentCopy()
+        Using guard = Editing()
+            Dim roads = OtherLayer("Roads", Path(Px(100, 100), Px(300, 100)), Path(Px(100, 200), Px(300, 200)))
+            SelectFeatures(roads, Features(roads).ToArray())
+            Dim answers As New Dialogs()
+            answers.Answer("Copy to Firelines",
+                Sub(f)
+                    Dialogs.Ctl(Of TextBox)(f, "txtLabel").Text = "Dozer"
+                    Dialogs.Press(f, "cmdOK")
+                End Sub).Message("OK")
+            Click("cmdCopyToFireLines", answers)
+            Assert.Contains("2 Feature(s) copied", answers.Messages.Single())
+            Dim lines = Features("FireLine")
+            Assert.Equal({"Dozer", "Dozer"}, lines.Select(Function(l) CStr(Value(l, "Label"))))
+            Assert.Equal(200.0, CType(lines(0).Shape, IPolyline).Length, 6)
+            ' The incident's own class in a copy of its geodatabase is in its own format: attributes go across.
+            Dim copy = FimtCopy("Fireline")
+            SelectFeatures(copy, Features(copy)(0))
+            answers = New Dialogs().Message("OK")
+            Click("cmdCopyToFireLines", answers)
+            Assert.Contains("are in FIMT Format", answers.Messages.Single())
+            Dim copied = Features("FireLine").Last()
+            Assert.Equal(3, copied.OID)
+            Assert.Equal("Dozer", Value(copied, "Label"))
+            Assert.Equal(200.0, CType(copied.Shape, IPolyline).Length, 6)
+        End Using
+    End Sub
+
     ' ---------------------------------------------------------------- helpers
+
+    ''' <summary>A layer of a class in a new personal geodatabase, in the incident's spatial reference, added to the map.</summary>
+    Private Shared Function OtherLayer(ByVal name As String, ParamArray shapes() As IGeometry) As IFeatureLayer
+        Dim dir = IO.Path.Combine(IO.Path.GetTempPath(), "other_" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        IO.Directory.CreateDirectory(dir)
+        Dim factory As IWorkspaceFactory = New ESRI.ArcGIS.DataSourcesGDB.AccessWorkspaceFactory()
+        factory.Create(dir, "other.mdb", Nothing, 0)
+        Dim ws = factory.OpenFromFile(IO.Path.Combine(dir, "other.mdb"), 0)
+        Dim sr = CType(Layer("FirePerimeter").FeatureClass, IGeoDataset).SpatialReference
+        Dim fields As IFieldsEdit = New FieldsClass()
+        Dim oid As IFieldEdit = New FieldClass()
+        oid.Name = "OBJECTID"
+        oid.Type = esriFieldType.esriFieldTypeOID
+        fields.AddField(oid)
+        Dim def As IGeometryDefEdit = New GeometryDefClass()
+        def.GeometryType = shapes(0).GeometryType
+        def.SpatialReference = sr
+        Dim shape As IFieldEdit = New FieldClass()
+        shape.Name = "SHAPE"
+        shape.Type = esriFieldType.esriFieldTypeGeometry
+        shape.GeometryDef = def
+        fields.AddField(shape)
+        Dim fc As IFeatureClass = CObj(ws).CreateFeatureClass(name, fields, Nothing, Nothing, esriFeatureType.esriFTSimple, "SHAPE", "")
+        For Each g In shapes
+            g.SpatialReference = sr
+            Dim f = fc.CreateFeature()
+            f.Shape = g
+            f.Store()
+        Next
+        Return AddLayer(fc)
+    End Function
+
+    ''' <summary>The class of a copy of the incident's geodatabase (edits saved first), as a layer added to the map.</summary>
+    Private Shared Function FimtCopy(ByVal className As String) As IFeatureLayer
+        App.Editor.SaveEdits()
+        Dim source = CType(App.Editor.EditWorkspace, IWorkspace).PathName
+        Dim dir = IO.Path.Combine(IO.Path.GetTempPath(), "copy_" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        IO.Directory.CreateDirectory(dir)
+        Dim target = IO.Path.Combine(dir, "copy.mdb")
+        IO.File.Copy(source, target)
+        Dim ws As IFeatureWorkspace = New ESRI.ArcGIS.DataSourcesGDB.AccessWorkspaceFactory().OpenFromFile(target, 0)
+        Return AddLayer(ws.OpenFeatureClass(className))
+    End Function
+
+    Private Shared Function AddLayer(ByVal fc As IFeatureClass) As IFeatureLayer
+        Dim fl As IFeatureLayer = New FeatureLayerClass()
+        fl.FeatureClass = fc
+        fl.Name = fc.AliasName
+        App.MxDocument.FocusMap.AddLayer(fl)
+        Return fl
+    End Function
 
     ''' <summary>
     ''' A new incident with an edit session started by Edit Incident; disposing the session stops
@@ -135,10 +217,14 @@ Public Class EditingToolsTests
         Return f.Value(f.Fields.FindField(field))
     End Function
 
-    ''' <summary>The features of the incident layer, in OID order.</summary>
+    ''' <summary>The features of the incident layer of this key, in OID order.</summary>
     Private Shared Function Features(ByVal key As String) As List(Of IFeature)
+        Return Features(Layer(key))
+    End Function
+
+    Private Shared Function Features(ByVal fl As IFeatureLayer) As List(Of IFeature)
         Dim result As New List(Of IFeature)
-        Dim cursor = Layer(key).FeatureClass.Search(Nothing, False)
+        Dim cursor = fl.FeatureClass.Search(Nothing, False)
         Dim f = cursor.NextFeature()
         While f IsNot Nothing
             result.Add(f)
