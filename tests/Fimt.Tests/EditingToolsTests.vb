@@ -94,6 +94,56 @@ Public Class EditingToolsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub CopyToFirePolygonAddsASectorPerRing()
+        Using guard = Editing()
+            Dim burns = OtherLayer("Burns", Square(X0 + 100, Y1 - 500, 400))
+            SelectFeatures(burns, Features(burns).Single())
+            Click("cmdCopyToFirePerimeter", New Dialogs().Answer("Fire Perimeter Attributes",
+                Sub(f)
+                    Dialogs.Ctl(Of TextBox)(f, "txtLabel").Text = "Burn 1"
+                    Dialogs.Press(f, "cmdOk")
+                End Sub))
+            Dim perim = Features("FirePerimeter").Single()
+            Assert.Equal("Burn 1", Value(perim, "Label"))
+            Assert.Equal(160000.0, CType(perim.Shape, IArea).Area, 3)
+            Dim sector = Features("PerimeterSector").Single()
+            Assert.Equal(perim.OID, CInt(Value(sector, "PerimeterID")))
+            Assert.Equal(1600.0, CType(sector.Shape, IPolyline).Length, 6)
+            ' From a copy of the incident: the polygon and its attributes come across.
+            Dim copy = FimtCopy("FirePolygon")
+            SelectFeatures(copy, Features(copy).Single())
+            Click("cmdCopyToFirePerimeter", New Dialogs().Answer("Fire Perimeter Attributes", Sub(f) Dialogs.Press(f, "cmdOk")))
+            Assert.Equal({"Burn 1", "Burn 1"}, Features("FirePerimeter").Select(Function(x) CStr(Value(x, "Label"))))
+            Assert.Equal(2, Features("PerimeterSector").Count)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CopyToFirepointsFromAnotherLayerAndFromAnIncidentCopy()
+        Using guard = Editing()
+            Dim wells = OtherLayer("Wells", Px(100, 100), Px(200, 100))
+            SelectFeatures(wells, Features(wells).ToArray())
+            Dim answers = New Dialogs().Answer("Fire Point Attributes",
+                Sub(f)
+                    Dialogs.Ctl(Of TextBox)(f, "TextBox0_PointLabel").Text = "Well"
+                    Dialogs.Press(f, "cmdOK")
+                End Sub).Message("OK")
+            Click("cmdCopyToFirePoints", answers)
+            Assert.Contains("2 feature(s) copied", answers.Messages.Single())
+            Dim points = Features("FirePoint")
+            Assert.Equal({"Well", "Well"}, points.Select(Function(x) CStr(Value(x, "Label"))))
+            Assert.Equal(X0 + 200, CType(points(1).Shape, IPoint).X, 6)
+            Dim copy = FimtCopy("Firepoint")
+            SelectFeatures(copy, Features(copy)(0))
+            answers = New Dialogs().Message("OK")
+            Click("cmdCopyToFirePoints", answers)
+            Assert.Contains("are in FIMT Format", answers.Messages.Single())
+            Assert.Equal("Well", Value(Features("FirePoint").Last(), "Label"))
+            Assert.Equal(3, Features("FirePoint").Count)
+        End Using
+    End Sub
+
     ' ---------------------------------------------------------------- helpers
 
     ''' <summary>A layer of a class in a new personal geodatabase, in the incident's spatial reference, added to the map.</summary>
