@@ -144,6 +144,38 @@ Public Class EditingToolsTests
         End Using
     End Sub
 
+    ' ---------------------------------------------------------------- joins, merges, splits
+
+    <Fact>
+    Public Sub JoinFirelinesMakesOneLineOfContiguousOnes()
+        Using guard = Editing()
+            Dim a = Add("FireLine", Path(Px(100, 100), Px(300, 100)))
+            Dim b = Add("FireLine", Path(Px(300, 100), Px(300, 300)))
+            SelectFeatures(Layer("FireLine"), a, b)
+            Click("cmdJoinFireLines", New Dialogs().Answer("Join Firelines",
+                Sub(f)
+                    Dialogs.Ctl(Of TextBox)(f, "txtLabel").Text = "Joined"
+                    Dialogs.Press(f, "cmdOK")
+                End Sub))
+            Dim joined = Features("FireLine").Single()
+            Assert.Equal("Joined", Value(joined, "Label"))
+            Assert.Equal(400.0, CType(joined.Shape, IPolyline).Length, 6)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub JoinFirelinesRefusesLinesThatDoNotMeet()
+        Using guard = Editing()
+            Dim a = Add("FireLine", Path(Px(100, 100), Px(300, 100)))
+            Dim b = Add("FireLine", Path(Px(301, 100), Px(300, 300)))
+            SelectFeatures(Layer("FireLine"), a, b)
+            Dim answers = New Dialogs().Message("OK")
+            Click("cmdJoinFireLines", answers)
+            Assert.Contains("not" & vbLf & "contiguous", answers.Messages.Single().Replace(vbCr, ""))
+            Assert.Equal(2, Features("FireLine").Count)
+        End Using
+    End Sub
+
     ' ---------------------------------------------------------------- helpers
 
     ''' <summary>A layer of a class in a new personal geodatabase, in the incident's spatial reference, added to the map.</summary>
