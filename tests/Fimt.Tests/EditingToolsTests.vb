@@ -176,6 +176,23 @@ Public Class EditingToolsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub PerimeterToLineWritesTheOutlineIntoTheChosenLayer()
+        Using guard = Editing()
+            Dim perim = Add("FirePerimeter", Square(X0 + 100, Y1 - 500, 400))
+            SelectFeatures(Layer("FirePerimeter"), perim)
+            Click("cmdPerimeterToLine", New Dialogs().Answer("Fire Perimeter to Line",
+                Sub(f)
+                    Dim list = Dialogs.Ctl(Of ListBox)(f, "lstCurrentLayers")
+                    list.SelectedIndex = list.FindStringExact(Layer("FireLine").Name)
+                    Dialogs.Press(f, "cmdOK")
+                End Sub))
+            Dim line = Features("FireLine").Single()
+            Assert.Equal(1600.0, CType(line.Shape, IPolyline).Length, 6)
+            Assert.True(CType(line.Shape, IRelationalOperator).Equals(CType(perim.Shape, ITopologicalOperator).Boundary))
+        End Using
+    End Sub
+
     ' ---------------------------------------------------------------- helpers
 
     ''' <summary>A layer of a class in a new personal geodatabase, in the incident's spatial reference, added to the map.</summary>
