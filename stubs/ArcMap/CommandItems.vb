@@ -45,14 +45,11 @@ Public Class CommandItem
         End Get
     End Property
 
-    ''' <summary>A tool becomes the current tool; a command runs its OnClick.</summary>
+    ''' <summary>A tool becomes the current tool; then its OnClick runs, as a command's does.</summary>
     Public Sub Execute() Implements ICommandItem.Execute
         If Not Command.Enabled Then Exit Sub
-        If Tool IsNot Nothing Then
-            m_app.CurrentTool = Me
-        Else
-            Command.OnClick()
-        End If
+        If Tool IsNot Nothing Then m_app.CurrentTool = Me
+        Command.OnClick()
     End Sub
 
 End Class

@@ -193,6 +193,30 @@ Public Class EditingToolsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub SplitFirelineCutsItWhereTheDrawnLineCrosses()
+        Using guard = Editing()
+            Add("FireLine", Path(Px(100, 100), Px(500, 100)), "Label", "Line A")
+            Click("toolSplitFireLines")
+            Clicks(New Dialogs().Answer("Split Fireline", Sub(f) Dialogs.Press(f, "cmdOK")), False, Pt(200, 50), Pt(200, 150))
+            Dim lengths = Features("FireLine").Select(Function(l) CType(l.Shape, IPolyline).Length).OrderBy(Function(x) x)
+            Assert.Equal({100.0, 300.0}, lengths.Select(Function(x) Math.Round(x, 6)))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SplitAssignmentLineOfOneAssignmentIsDissolvedAgain()
+        Using guard = Editing()
+            AddPerimeter(Pt(100, 100), Pt(500, 100), Pt(500, 500), Pt(100, 500))
+            Click("toolSplitSectorLine")
+            Clicks(New Dialogs().Answer("Split Assignment Line", Sub(f) Dialogs.Press(f, "cmdOK")), False, Pt(300, 50), Pt(300, 150))
+            ' Both parts keep the sector's assignment, so the dissolve joins them and no break is made.
+            Dim sector = Features("PerimeterSector").Single()
+            Assert.Equal(1600.0, CType(sector.Shape, IPolyline).Length, 6)
+            Assert.Empty(Features("AssignmentBreak"))
+        End Using
+    End Sub
+
     ' ---------------------------------------------------------------- helpers
 
     ''' <summary>A layer of a class in a new personal geodatabase, in the incident's spatial reference, added to the map.</summary>
@@ -385,6 +409,7 @@ Public Class EditingToolsTests
         Using dialogs
             Dim tool = CType(App.CurrentTool, ArcMap.CommandItem).Tool
             For Each p In pixels
+                tool.OnMouseMove(0, 0, p.X, p.Y)
                 tool.OnMouseDown(1, 0, p.X, p.Y)
                 tool.OnMouseUp(1, 0, p.X, p.Y)
             Next
