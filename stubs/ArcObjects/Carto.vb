@@ -710,7 +710,8 @@ Namespace ESRI.ArcGIS.Carto
         ' -- IDataLayer --
         Public Property DataSourceName() As IName Implements IDataLayer.DataSourceName
             Get
-                If mDataSourceName Is Nothing Then Throw New NotImplementedException("FeatureLayer.DataSourceName")
+                ' Unless set, the name object of the layer's feature class.
+                If mDataSourceName Is Nothing AndAlso FeatureClass IsNot Nothing Then Return CType(FeatureClass, IDataset).FullName
                 Return mDataSourceName
             End Get
             Set(ByVal value As IName)

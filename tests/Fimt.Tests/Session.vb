@@ -34,6 +34,11 @@ Public Module Session
     ''' </summary>
     Public Sub Click(ByVal className As String, Optional ByVal dialogs As Dialogs = Nothing)
         Using dialogs
+            ' The window polls every button's state between events, which refreshes what the
+            ' commands' Enabled getters keep in the add-in's globals.
+            For Each i In App.Toolbars.SelectMany(Function(t) t.Items)
+                Dim unused = i.Command.Enabled
+            Next
             Dim cmd = Item(className)
             Assert.True(cmd.Command.Enabled, className & " is not enabled")
             cmd.Execute()

@@ -1,0 +1,101 @@
+Imports System.Windows.Forms
+Imports ESRI.ArcGIS.Carto
+Imports ESRI.ArcGIS.DataSourcesGDB
+Imports ESRI.ArcGIS.Geodatabase
+Imports ESRI.ArcGIS.Geometry
+
+''' <summary>
+''' The jobs on an incident's features, run from the host's toolbar: history, export, metadata,
+''' symbols, labels and layout. Each test makes its own incident and edits it as the host's Editor
+''' menu does.
+''' </summary>
+Public Class IncidentDataTests
+
+    <Fact>
+    Public Sub CopyToHistoryStampsTheSnapshot()
+        Dim ws = EditIncident()
+        Try
+            AddFeature(ws, "FirePolygon", Square(500000, 4427000, 1000), "Label", "east")
+            Dim answers As New Dialogs()
+            answers.Answer("Copy To History",
+                Sub(f)
+                    Dialogs.Ctl(Of DateTimePicker)(f, "DTPDateStamp").Value = New Date(2024, 8, 3)
+                    Dialogs.Ctl(Of DateTimePicker)(f, "DTPTimeStamp").Value = New Date(2024, 8, 3, 9, 5, 0)
+                    Dialogs.Press(f, "cmdOK")
+                End Sub)
+            Click("cmdCopyToHistory", answers)
+            Dim rows = RowsOf(ws, "Hist_FirePolygon")
+            Assert.Single(rows)
+            Assert.Equal(New Date(2024, 8, 3), CDate(rows(0)("SnapshotDate")).Date)
+            Assert.Equal("0905", rows(0)("SnapshotTime"))
+            Assert.Equal("east", rows(0)("Label"))
+        Finally
+            App.Editor.StopEditing(True)
+        End Try
+    End Sub
+
+    ' ------------------------------------------------------------------ helpers
+
+    ''' <summary>A new incident with an edit session on its geodatabase, as the host's Editor menu starts it.</summary>
+    Private Shared Function EditIncident() As IFeatureWorkspace
+        Dim ws = New AccessWorkspaceFactory().OpenFromFile(NewIncident(), 0)
+        Guarded(Sub() App.Editor.StartEditing(ws))
+        Return CType(ws, IFeatureWorkspace)
+    End Function
+
+    ''' <summary>Stores a feature of the class with its shape and field values (name, value, ...).</summary>
+    Private Shared Function AddFeature(ByVal ws As IFeatureWorkspace, ByVal className As String, ByVal shape As IGeometry, ParamArray values() As Object) As IFeature
+        Dim fc = ws.OpenFeatureClass(className)
+        shape.SpatialReference = CType(fc, IGeoDataset).SpatialReference
+        Dim f = fc.CreateFeature()
+        f.Shape = shape
+        For i = 0 To values.Length - 1 Step 2
+            f.Value(f.Fields.FindField(CStr(values(i)))) = values(i + 1)
+        Next
+        Guarded(AddressOf f.Store)
+        Return f
+    End Function
+
+    ''' <summary>Runs a step of a test's setup; fails on any message box or form it opens (an error the add-in shows).</summary>
+    Private Shared Sub Guarded(ByVal work As Action)
+        Using guard As New Dialogs()
+            work()
+            Assert.Empty(guard.Unexpected)
+        End Using
+    End Sub
+
+    ''' <summary>The rows of a table as field name to value.</summary>
+    Private Shared Function RowsOf(ByVal ws As IFeatureWorkspace, ByVal table As String) As List(Of Dictionary(Of String, Object))
+        Dim result As New List(Of Dictionary(Of String, Object))
+        Dim cursor = ws.OpenTable(table).Search(Nothing, False)
+        Dim row = cursor.NextRow()
+        While row IsNot Nothing
+            Dim values As New Dictionary(Of String, Object)
+            For i = 0 To row.Fields.FieldCount - 1
+                values(row.Fields.Field(i).Name) = row.Value(i)
+            Next
+            result.Add(values)
+            row = cursor.NextRow()
+        End While
+        Return result
+    End Function
+
+    Private Shared Function XY(ByVal x As Double, ByVal y As Double) As IPoint
+        Dim p As IPoint = New PointClass()
+        p.PutCoords(x, y)
+        Return p
+    End Function
+
+    ''' <summary>A square polygon of the side, from its lower left corner.</summary>
+    Private Shared Function Square(ByVal x As Double, ByVal y As Double, ByVal side As Double) As IPolygon
+        Dim corners = {XY(x, y), XY(x, y + side), XY(x + side, y + side), XY(x + side, y)}
+        Dim ring As ISegmentCollection = New PolygonClass()
+        For i = 0 To 3
+            Dim l As ILine = New LineClass()
+            l.PutCoords(corners(i), corners((i + 1) Mod 4))
+            ring.AddSegment(l)
+        Next
+        Return CType(ring, IPolygon)
+    End Function
+
+End Class
