@@ -1,5 +1,6 @@
 Imports System.Windows.Forms
 Imports ESRI.ArcGIS.Carto
+Imports ESRI.ArcGIS.Display
 Imports ESRI.ArcGIS.DataSourcesGDB
 Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
@@ -29,6 +30,25 @@ Public Class IncidentDataTests
             Assert.Equal(New Date(2024, 8, 3), CDate(rows(0)("SnapshotDate")).Date)
             Assert.Equal("0905", rows(0)("SnapshotTime"))
             Assert.Equal("east", rows(0)("Label"))
+        Finally
+            App.Editor.StopEditing(True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DrawHistoryOrdersSnapshotsAndColoursThemFromTheRamp()
+        Dim ws = EditIncident()
+        Try
+            AddFeature(ws, "Hist_FirePolygon", Square(500000, 4427000, 2000), "SnapshotDate", New Date(2024, 8, 4), "SnapshotTime", "0800")
+            AddFeature(ws, "Hist_FirePolygon", Square(500000, 4427000, 1000), "SnapshotDate", New Date(2024, 8, 3), "SnapshotTime", "1400")
+            Click("cmdDrawHistory")
+            Assert.Equal({2, 1}, RowsOf(ws, "Hist_FirePolygon").Select(Function(r) CInt(r("DrawOrder"))))
+            Dim renderer As IClassBreaksRenderer = CType(LayerOf(ws, "Hist_FirePolygon"), IGeoFeatureLayer).Renderer
+            Assert.Equal(2, renderer.BreakCount)
+            ' The acres are those the editor's measures stamped on the 1 km square.
+            Assert.EndsWith("14:00 - 247 acres", renderer.Label(0))
+            Assert.Equal("255 255 115", ColorOf(renderer.Symbol(0)))
+            Assert.Equal("168 0 0", ColorOf(renderer.Symbol(1)))
         Finally
             App.Editor.StopEditing(True)
         End Try
@@ -78,6 +98,30 @@ Public Class IncidentDataTests
             row = cursor.NextRow()
         End While
         Return result
+    End Function
+
+    ''' <summary>The map's layer of the class in this workspace, inside group layers too.</summary>
+    Private Shared Function LayerOf(ByVal ws As IFeatureWorkspace, ByVal className As String) As IFeatureLayer
+        Dim all As New List(Of ILayer)
+        Dim map As IMap = App.MxDocument.FocusMap
+        For i = 0 To map.LayerCount - 1
+            all.Add(map.Layer(i))
+        Next
+        For i = 0 To Integer.MaxValue
+            If i >= all.Count Then Exit For
+            Dim group = TryCast(all(i), ICompositeLayer)
+            If group IsNot Nothing Then
+                For j = 0 To group.Count - 1
+                    all.Add(group.Layer(j))
+                Next
+            End If
+        Next
+        Return all.OfType(Of IFeatureLayer)().First(Function(l) l.FeatureClass IsNot Nothing AndAlso CType(l.FeatureClass, IDataset).Name = className AndAlso CType(l.FeatureClass, IDataset).Workspace Is ws)
+    End Function
+
+    Private Shared Function ColorOf(ByVal symbol As ISymbol) As String
+        Dim c As IRgbColor = CType(symbol, IFillSymbol).Color
+        Return c.Red & " " & c.Green & " " & c.Blue
     End Function
 
     Private Shared Function XY(ByVal x As Double, ByVal y As Double) As IPoint
