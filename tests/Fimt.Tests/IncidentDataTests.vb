@@ -54,6 +54,25 @@ Public Class IncidentDataTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub CopyToDataframeLoadsTheIncidentIntoAnotherMapOnly()
+        NewIncident()
+        Dim first = App.MxDocument.FocusMap
+        Dim other As IMap = New Map()
+        App.MxDocument.Maps.Add(other)
+        App.MxDocument.FocusMap = other
+        Try
+            Click("cmdCopyToDataframe")
+            Assert.Equal("Ridge::U1::42", other.Layer(0).Name)
+            Assert.Contains("FirePolygon", LayersOf(other).Select(Function(l) l.Name))
+        Finally
+            App.MxDocument.FocusMap = first
+        End Try
+        Dim answers = New Dialogs().Message("OK")
+        Click("cmdCopyToDataframe", answers)
+        Assert.Contains("already contains the current FIMT Incident", answers.Messages.Single())
+    End Sub
+
     ' ------------------------------------------------------------------ helpers
 
     ''' <summary>A new incident with an edit session on its geodatabase, as the host's Editor menu starts it.</summary>
@@ -100,23 +119,24 @@ Public Class IncidentDataTests
         Return result
     End Function
 
-    ''' <summary>The map's layer of the class in this workspace, inside group layers too.</summary>
+    ''' <summary>The focus map's layer of the class in this workspace.</summary>
     Private Shared Function LayerOf(ByVal ws As IFeatureWorkspace, ByVal className As String) As IFeatureLayer
+        Return LayersOf(App.MxDocument.FocusMap).OfType(Of IFeatureLayer)().First(Function(l) l.FeatureClass IsNot Nothing AndAlso CType(l.FeatureClass, IDataset).Name = className AndAlso CType(l.FeatureClass, IDataset).Workspace Is ws)
+    End Function
+
+    ''' <summary>The map's layers, those inside group layers too.</summary>
+    Private Shared Function LayersOf(ByVal map As IMap) As List(Of ILayer)
         Dim all As New List(Of ILayer)
-        Dim map As IMap = App.MxDocument.FocusMap
         For i = 0 To map.LayerCount - 1
             all.Add(map.Layer(i))
         Next
-        For i = 0 To Integer.MaxValue
-            If i >= all.Count Then Exit For
-            Dim group = TryCast(all(i), ICompositeLayer)
-            If group IsNot Nothing Then
-                For j = 0 To group.Count - 1
-                    all.Add(group.Layer(j))
-                Next
-            End If
-        Next
-        Return all.OfType(Of IFeatureLayer)().First(Function(l) l.FeatureClass IsNot Nothing AndAlso CType(l.FeatureClass, IDataset).Name = className AndAlso CType(l.FeatureClass, IDataset).Workspace Is ws)
+        Dim n = 0
+        While n < all.Count
+            Dim group = TryCast(all(n), ICompositeLayer)
+            If group IsNot Nothing Then all.AddRange(Enumerable.Range(0, group.Count).Select(Function(j) group.Layer(j)))
+            n += 1
+        End While
+        Return all
     End Function
 
     Private Shared Function ColorOf(ByVal symbol As ISymbol) As String
