@@ -73,7 +73,30 @@ Public Class IncidentDataTests
         Assert.Contains("already contains the current FIMT Incident", answers.Messages.Single())
     End Sub
 
+    <Fact>
+    Public Sub ExportPerimeterWritesANewPersonalGeodatabase()
+        Dim ws = EditIncident()
+        Dim folder = NewFolder()
+        Try
+            AddFeature(ws, "FirePolygon", Square(500000, 4427000, 1000), "Label", "east")
+            Dim answers = New Dialogs().Answer("Select Destination Folder", Sub(f) Fill(f, folder)).Message("OK")
+            Click("cmdExportPerimToGDB", answers)
+            Dim mdb = IO.Directory.GetFiles(folder, "*.mdb").Single()
+            Assert.Contains("_Ridge_U142_Poly_FirePolygon_", IO.Path.GetFileName(mdb))
+            Dim exported = CType(New AccessWorkspaceFactory().OpenFromFile(mdb, 0), IFeatureWorkspace)
+            Assert.Equal("east", RowsOf(exported, "FirePolygon").Single()("Label"))
+        Finally
+            App.Editor.StopEditing(True)
+        End Try
+    End Sub
+
     ' ------------------------------------------------------------------ helpers
+
+    Private Shared Function NewFolder() As String
+        Dim folder = IO.Path.Combine(IO.Path.GetTempPath(), "out_" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        IO.Directory.CreateDirectory(folder)
+        Return folder
+    End Function
 
     ''' <summary>A new incident with an edit session on its geodatabase, as the host's Editor menu starts it.</summary>
     Private Shared Function EditIncident() As IFeatureWorkspace
