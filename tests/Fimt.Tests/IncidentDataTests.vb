@@ -1,0 +1,188 @@
+Imports System.Windows.Forms
+Imports ESRI.ArcGIS.Carto
+Imports ESRI.ArcGIS.Display
+Imports ESRI.ArcGIS.DataSourcesGDB
+Imports ESRI.ArcGIS.Geodatabase
+Imports ESRI.ArcGIS.Geometry
+
+''' <summary>
+''' The jobs on an incident's features, run from the host's toolbar: history, export, metadata,
+''' symbols, labels and layout. Each test makes its own incident and edits it as the host's Editor
+''' menu does.
+''' </summary>
+Public Class IncidentDataTests
+
+    <Fact>
+    Public Sub CopyToHistoryStampsTheSnapshot()
+        Dim ws = EditIncident()
+        Try
+            AddFeature(ws, "FirePolygon", Square(500000, 4427000, 1000), "Label", "east")
+            Dim answers As New Dialogs()
+            answers.Answer("Copy To History",
+                Sub(f)
+                    Dialogs.Ctl(Of DateTimePicker)(f, "DTPDateStamp").Value = New Date(2024, 8, 3)
+                    Dialogs.Ctl(Of DateTimePicker)(f, "DTPTimeStamp").Value = New Date(2024, 8, 3, 9, 5, 0)
+                    Dialogs.Press(f, "cmdOK")
+                End Sub)
+            Click("cmdCopyToHistory", answers)
+            Dim rows = RowsOf(ws, "Hist_FirePolygon")
+            Assert.Single(rows)
+            Assert.Equal(New Date(2024, 8, 3), CDate(rows(0)("SnapshotDate")).Date)
+            Assert.Equal("0905", rows(0)("SnapshotTime"))
+            Assert.Equal("east", rows(0)("Label"))
+        Finally
+            App.Editor.StopEditing(True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DrawHistoryOrdersSnapshotsAndColoursThemFromTheRamp()
+        Dim ws = EditIncident()
+        Try
+            AddFeature(ws, "Hist_FirePolygon", Square(500000, 4427000, 2000), "SnapshotDate", New Date(2024, 8, 4), "SnapshotTime", "0800")
+            AddFeature(ws, "Hist_FirePolygon", Square(500000, 4427000, 1000), "SnapshotDate", New Date(2024, 8, 3), "SnapshotTime", "1400")
+            Click("cmdDrawHistory")
+            Assert.Equal({2, 1}, RowsOf(ws, "Hist_FirePolygon").Select(Function(r) CInt(r("DrawOrder"))))
+            Dim renderer As IClassBreaksRenderer = CType(LayerOf(ws, "Hist_FirePolygon"), IGeoFeatureLayer).Renderer
+            Assert.Equal(2, renderer.BreakCount)
+            ' The acres are those the editor's measures stamped on the 1 km square.
+            Assert.EndsWith("14:00 - 247 acres", renderer.Label(0))
+            Assert.Equal("255 255 115", ColorOf(renderer.Symbol(0)))
+            Assert.Equal("168 0 0", ColorOf(renderer.Symbol(1)))
+        Finally
+            App.Editor.StopEditing(True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub CopyToDataframeLoadsTheIncidentIntoAnotherMapOnly()
+        NewIncident()
+        Dim first = App.MxDocument.FocusMap
+        Dim other As IMap = New Map()
+        App.MxDocument.Maps.Add(other)
+        App.MxDocument.FocusMap = other
+        Try
+            Click("cmdCopyToDataframe")
+            Assert.Equal("Ridge::U1::42", other.Layer(0).Name)
+            Assert.Contains("FirePolygon", LayersOf(other).Select(Function(l) l.Name))
+        Finally
+            App.MxDocument.FocusMap = first
+        End Try
+        Dim answers = New Dialogs().Message("OK")
+        Click("cmdCopyToDataframe", answers)
+        Assert.Contains("already contains the current FIMT Incident", answers.Messages.Single())
+    End Sub
+
+    <Fact>
+    Public Sub ExportPerimeterWritesANewPersonalGeodatabase()
+        Dim ws = EditIncident()
+        Dim folder = NewFolder()
+        Try
+            AddFeature(ws, "FirePolygon", Square(500000, 4427000, 1000), "Label", "east")
+            Dim answers = New Dialogs().Answer("Select Destination Folder", Sub(f) Fill(f, folder)).Message("OK")
+            Click("cmdExportPerimToGDB", answers)
+            Dim mdb = IO.Directory.GetFiles(folder, "*.mdb").Single()
+            Assert.Contains("_Ridge_U142_Poly_FirePolygon_", IO.Path.GetFileName(mdb))
+            Dim exported = CType(New AccessWorkspaceFactory().OpenFromFile(mdb, 0), IFeatureWorkspace)
+            Assert.Equal("east", RowsOf(exported, "FirePolygon").Single()("Label"))
+        Finally
+            App.Editor.StopEditing(True)
+        End Try
+    End Sub
+
+    ' ------------------------------------------------------------------ helpers
+
+    Private Shared Function NewFolder() As String
+        Dim folder = IO.Path.Combine(IO.Path.GetTempPath(), "out_" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        IO.Directory.CreateDirectory(folder)
+        Return folder
+    End Function
+
+    ''' <summary>A new incident with an edit session on its geodatabase, as the host's Editor menu starts it.</summary>
+    Private Shared Function EditIncident() As IFeatureWorkspace
+        Dim ws = New AccessWorkspaceFactory().OpenFromFile(NewIncident(), 0)
+        Guarded(Sub() App.Editor.StartEditing(ws))
+        Return CType(ws, IFeatureWorkspace)
+    End Function
+
+    ''' <summary>Stores a feature of the class with its shape and field values (name, value, ...).</summary>
+    Private Shared Function AddFeature(ByVal ws As IFeatureWorkspace, ByVal className As String, ByVal shape As IGeometry, ParamArray values() As Object) As IFeature
+        Dim fc = ws.OpenFeatureClass(className)
+        shape.SpatialReference = CType(fc, IGeoDataset).SpatialReference
+        Dim f = fc.CreateFeature()
+        f.Shape = shape
+        For i = 0 To values.Length - 1 Step 2
+            f.Value(f.Fields.FindField(CStr(values(i)))) = values(i + 1)
+        Next
+        Guarded(AddressOf f.Store)
+        Return f
+    End Function
+
+    ''' <summary>Runs a step of a test's setup; fails on any message box or form it opens (an error the add-in shows).</summary>
+    Private Shared Sub Guarded(ByVal work As Action)
+        Using guard As New Dialogs()
+            work()
+            Assert.Empty(guard.Unexpected)
+        End Using
+    End Sub
+
+    ''' <summary>The rows of a table as field name to value.</summary>
+    Private Shared Function RowsOf(ByVal ws As IFeatureWorkspace, ByVal table As String) As List(Of Dictionary(Of String, Object))
+        Dim result As New List(Of Dictionary(Of String, Object))
+        Dim cursor = ws.OpenTable(table).Search(Nothing, False)
+        Dim row = cursor.NextRow()
+        While row IsNot Nothing
+            Dim values As New Dictionary(Of String, Object)
+            For i = 0 To row.Fields.FieldCount - 1
+                values(row.Fields.Field(i).Name) = row.Value(i)
+            Next
+            result.Add(values)
+            row = cursor.NextRow()
+        End While
+        Return result
+    End Function
+
+    ''' <summary>The focus map's layer of the class in this workspace.</summary>
+    Private Shared Function LayerOf(ByVal ws As IFeatureWorkspace, ByVal className As String) As IFeatureLayer
+        Return LayersOf(App.MxDocument.FocusMap).OfType(Of IFeatureLayer)().First(Function(l) l.FeatureClass IsNot Nothing AndAlso CType(l.FeatureClass, IDataset).Name = className AndAlso CType(l.FeatureClass, IDataset).Workspace Is ws)
+    End Function
+
+    ''' <summary>The map's layers, those inside group layers too.</summary>
+    Private Shared Function LayersOf(ByVal map As IMap) As List(Of ILayer)
+        Dim all As New List(Of ILayer)
+        For i = 0 To map.LayerCount - 1
+            all.Add(map.Layer(i))
+        Next
+        Dim n = 0
+        While n < all.Count
+            Dim group = TryCast(all(n), ICompositeLayer)
+            If group IsNot Nothing Then all.AddRange(Enumerable.Range(0, group.Count).Select(Function(j) group.Layer(j)))
+            n += 1
+        End While
+        Return all
+    End Function
+
+    Private Shared Function ColorOf(ByVal symbol As ISymbol) As String
+        Dim c As IRgbColor = CType(symbol, IFillSymbol).Color
+        Return c.Red & " " & c.Green & " " & c.Blue
+    End Function
+
+    Private Shared Function XY(ByVal x As Double, ByVal y As Double) As IPoint
+        Dim p As IPoint = New PointClass()
+        p.PutCoords(x, y)
+        Return p
+    End Function
+
+    ''' <summary>A square polygon of the side, from its lower left corner.</summary>
+    Private Shared Function Square(ByVal x As Double, ByVal y As Double, ByVal side As Double) As IPolygon
+        Dim corners = {XY(x, y), XY(x, y + side), XY(x + side, y + side), XY(x + side, y)}
+        Dim ring As ISegmentCollection = New PolygonClass()
+        For i = 0 To 3
+            Dim l As ILine = New LineClass()
+            l.PutCoords(corners(i), corners((i + 1) Mod 4))
+            ring.AddSegment(l)
+        Next
+        Return CType(ring, IPolygon)
+    End Function
+
+End Class
