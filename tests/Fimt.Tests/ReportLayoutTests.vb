@@ -1,0 +1,120 @@
+Imports System.Windows.Forms
+Imports ESRI.ArcGIS.Carto
+Imports ESRI.ArcGIS.Geodatabase
+Imports ESRI.ArcGIS.Geometry
+
+''' <summary>
+''' The report, layout and coordinate jobs, run from the host's toolbar on an incident in UTM zone
+''' 13N whose features are stored through the geodatabase in an edit session started as the host's
+''' Editor menu does.
+''' </summary>
+Public Class ReportLayoutTests
+
+    ' A 1000 m square fire west of zone 13's central meridian (105 W), near 40 N.
+    Private Const X0 As Double = 499000, Y0 As Double = 4427000
+
+    <Fact>
+    Public Sub PerimeterReportTotalsTheSectorsAndTheFireArea()
+        Using fire As New Incident()
+            Assert.Empty(fire.Unexpected)
+            Dim text = Report("cmdPerimeterReport")
+            Assert.StartsWith("FIRE PERIMETER REPORT: Ridge (U142)", text)
+            Assert.Contains("Total Area (Hectares) for all perimeters = 100.08", text)
+            Assert.Contains("Total Area (Acres) for all perimeters = 247.36", text)
+        End Using
+    End Sub
+
+    ' ---------------------------------------------------------------- helpers
+
+    ''' <summary>Clicks the report command and returns the text frmReport shows.</summary>
+    Private Shared Function Report(ByVal command As String) As String
+        Dim text As String = Nothing
+        Click(command, New Dialogs().Answer("frmReport",
+            Sub(f)
+                text = Dialogs.Ctl(Of TextBox)(f, "txtReport").Text
+                Dialogs.Press(f, "cmdOK")
+            End Sub))
+        Return text
+    End Function
+
+    Private Shared Function Layer(ByVal name As String) As IFeatureLayer
+        Dim map As IMap = App.MxDocument.FocusMap
+        Dim layers = map.Layers(Nothing, True)
+        Dim l = layers.Next()
+        While l IsNot Nothing
+            If TypeOf l Is IFeatureLayer AndAlso CType(CType(l, IFeatureLayer).FeatureClass, IDataset).Name = name Then Return CType(l, IFeatureLayer)
+            l = layers.Next()
+        End While
+        Throw New InvalidOperationException("no layer of " & name)
+    End Function
+
+    Friend Shared Function XY(ByVal x As Double, ByVal y As Double) As IPoint
+        Dim p As IPoint = New PointClass()
+        p.PutCoords(x, y)
+        Return p
+    End Function
+
+    ''' <summary>A polyline through the points, or the polygon they ring.</summary>
+    Friend Shared Function Shape(ByVal polygon As Boolean, ParamArray points() As IPoint) As IGeometry
+        Dim g As ISegmentCollection = If(polygon, CType(New PolygonClass(), ISegmentCollection), New PolylineClass())
+        Dim last = If(polygon, points.Length - 1, points.Length - 2)
+        For i = 0 To last
+            Dim l As ILine = New LineClass()
+            l.PutCoords(points(i), points((i + 1) Mod points.Length))
+            g.AddSegment(l)
+        Next
+        Return CType(g, IGeometry)
+    End Function
+
+    ''' <summary>
+    ''' A new incident with a fire: its perimeter (a 1000 m square), two perimeter sectors, two
+    ''' firelines of different types and two fire points; the edit session stays open until disposed.
+    ''' </summary>
+    Friend NotInheritable Class Incident
+        Implements IDisposable
+
+        Public ReadOnly Path As String
+        Public ReadOnly Workspace As IWorkspace
+
+        ''' <summary>The forms that opened unasked while the features were stored (error messages).</summary>
+        Public ReadOnly Unexpected As New List(Of String)
+
+        Public Sub New()
+            Path = NewIncident()
+            Dim closer As New Dialogs()
+            Workspace = CType(Layer("FirePolygon").FeatureClass, IDataset).Workspace
+            App.Editor.StartEditing(Workspace)
+            Dim c = {XY(X0, Y0), XY(X0, Y0 + 1000), XY(X0 + 1000, Y0 + 1000), XY(X0 + 1000, Y0)}
+            Add("FirePolygon", Shape(True, c))
+            Add("PerimeterSector", Shape(False, c(0), c(1), c(2)), "ZoneID", "Z1", "BranchID", 1, "DivisionID", 1, "SectorID", 0)
+            Add("PerimeterSector", Shape(False, c(2), c(3), c(0)), "ZoneID", "Z1", "BranchID", 1, "DivisionID", 2, "SectorID", 0)
+            Add("Fireline", Shape(False, c(0), XY(X0 - 500, Y0)), "ZoneID", "Z1", "FLType", 1)
+            Add("Fireline", Shape(False, c(1), XY(X0 - 800, Y0 + 1000)), "ZoneID", "Z1", "FLType", 2)
+            Add("Firepoint", XY(X0 + 500, Y0 + 500), "PointName", "Camp")
+            Add("Firepoint", XY(X0 + 200, Y0 + 800), "PointName", "Spot")
+            App.Editor.SaveEdits()
+            Application.DoEvents()
+            closer.Dispose()
+            Unexpected.AddRange(closer.Unexpected)
+        End Sub
+
+        Public Function Add(ByVal className As String, ByVal geometry As IGeometry, ParamArray values() As Object) As IFeature
+            Dim fc = Layer(className).FeatureClass
+            geometry.SpatialReference = CType(fc, IGeoDataset).SpatialReference
+            App.Editor.StartOperation()
+            Dim f = fc.CreateFeature()
+            f.Shape = geometry
+            For i = 0 To values.Length - 1 Step 2
+                f.Value(fc.FindField(CStr(values(i)))) = values(i + 1)
+            Next
+            f.Store()
+            App.Editor.StopOperation("Add")
+            Return f
+        End Function
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            App.Editor.StopEditing(True)
+        End Sub
+    End Class
+
+End Class
