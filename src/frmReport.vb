@@ -71,9 +71,9 @@ Friend Class frmReport
         Dim folder As String
         Dim name As String
 
-        Dim idx = fn.LastIndexOf("\", StringComparison.Ordinal)
-        ' Rejects a path whose last backslash is before index 5, so "C:\ab\r.txt" (index 5) passes
-        ' but "C:\r.txt" (index 2) throws.
+        Dim idx = fn.LastIndexOf(IO.Path.DirectorySeparatorChar)
+        ' Rejects a path whose last separator (a backslash on Windows) is before index 5, so
+        ' "C:\ab\r.txt" (index 5) passes but "C:\r.txt" (index 2) throws.
         If idx < 5 Then
             Throw New Exception("Invalid report location specified: " & fn)
         End If

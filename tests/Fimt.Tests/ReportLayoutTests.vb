@@ -19,8 +19,39 @@ Public Class ReportLayoutTests
             Assert.Empty(fire.Unexpected)
             Dim text = Report("cmdPerimeterReport")
             Assert.StartsWith("FIRE PERIMETER REPORT: Ridge (U142)", text)
+            Assert.Contains("Division:B -- Totals" & vbCrLf & "                   Feet:       6,564.3", text)
+            Assert.Contains("Complete Perimeter: -- Totals" & vbCrLf & "                   Feet:       13,128.6", text)
             Assert.Contains("Total Area (Hectares) for all perimeters = 100.08", text)
             Assert.Contains("Total Area (Acres) for all perimeters = 247.36", text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub FirelineReportSumsEachLineTypeAndIsCopiedAndSaved()
+        Using fire As New Incident()
+            Dim text As String = Nothing, copied As String = Nothing, proposed As String = Nothing
+            Dim folder = IO.Path.GetDirectoryName(fire.Path)
+            Click("cmdFirelineReport", New Dialogs().Answer("frmReport",
+                Sub(f)
+                    text = Dialogs.Ctl(Of TextBox)(f, "txtReport").Text
+                    Dialogs.Press(f, "cmdCopy")
+                    copied = Clipboard.GetText()
+                    Dialogs.Press(f, "cmdSave")
+                    Dialogs.Press(f, "cmdOK")
+                End Sub).Answer("Save As",
+                Sub(f)
+                    Dim name = Dialogs.AllControls(f).OfType(Of ComboBox)().First(Function(c) c.Text.EndsWith(".txt"))
+                    proposed = name.Text
+                    name.Text = IO.Path.Combine(folder, proposed)
+                    Dialogs.AllControls(f).OfType(Of Button)().First(Function(b) b.Text = "Save").PerformClick()
+                End Sub))
+            IO.File.WriteAllText(IO.Path.Combine(IO.Path.GetTempPath(), "cmdFirelineReport.txt"), text) 'DEBUG
+            Assert.Contains("Zone:Z1    Branch:Unassigned    Division:Unassigned    Sector:Unassigned", text)
+            Assert.Contains("Completed Dozer Line" & vbCrLf & "1,641.1 feet" & vbCrLf & "500.2 meters", text)
+            Assert.Contains("Completed Hand Line" & vbCrLf & "2,625.7 feet" & vbCrLf & "800.32 meters", text)
+            Assert.Equal(text, copied)
+            Assert.Matches("^\d{8}_\d{4}_Ridge_U142_FirelineReport\.txt$", proposed)
+            Assert.Equal(text, IO.File.ReadAllText(IO.Path.Combine(folder, proposed)))
         End Using
     End Sub
 
@@ -34,6 +65,7 @@ Public Class ReportLayoutTests
                 text = Dialogs.Ctl(Of TextBox)(f, "txtReport").Text
                 Dialogs.Press(f, "cmdOK")
             End Sub))
+        IO.File.WriteAllText(IO.Path.Combine(IO.Path.GetTempPath(), command & ".txt"), text) 'DEBUG
         Return text
     End Function
 
