@@ -221,7 +221,7 @@ Public NotInheritable Class cmdChangeReport
                         If IsDBNull(tmpDate) Then                       'Null Date
                             PrevDate = ""                               'Null previous date
                         Else                                            'Initialize previous date
-                            PrevDate = tmpDate.ToString("MM/dd/yyyy")   '
+                            PrevDate = Format(tmpDate, "MM/dd/yyyy")   '
                         End If                                          '
                         ' A null time becomes "0000" and null areas count as 0. Null rows still
                         ' form their own group.
@@ -262,7 +262,7 @@ Public NotInheritable Class cmdChangeReport
                         If IsDBNull(tmpDate) Then                       'Null Date
                             PrevDate = ""                               'Null previous date
                         Else                                            'Initialize previous date
-                            PrevDate = tmpDate.ToString("MM/dd/yyyy")   '
+                            PrevDate = Format(tmpDate, "MM/dd/yyyy")   '
                         End If                                          '
                         PrevTime = IIf(IsDBNull(Feat.Value(FieldID4)), "0000", Feat.Value(FieldID4))           'Initialize previous time
                         CurAcres = IIf(IsDBNull(Feat.Value(FieldID2)), 0, Feat.Value(FieldID2))               'Accumulate acres

@@ -55,7 +55,37 @@ Public Class ReportLayoutTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ChangeReportShowsTheGrowthBetweenTwoSnapshots()
+        Using fire As New Incident()
+            CopyToHistory(New Date(2024, 8, 3, 9, 5, 0))
+            fire.Add("FirePolygon", Shape(True, XY(X0 + 2000, Y0), XY(X0 + 2000, Y0 + 1000), XY(X0 + 3000, Y0 + 1000), XY(X0 + 3000, Y0)))
+            CopyToHistory(New Date(2024, 8, 4, 14, 0, 0))
+            Dim text As String = Nothing
+            Dim answers = New Dialogs().Message("Yes").Answer("frmReport",
+                Sub(f)
+                    text = Dialogs.Ctl(Of TextBox)(f, "txtReport").Text
+                    Dialogs.Press(f, "cmdOK")
+                End Sub)
+            Click("cmdChangeReport", answers)
+            IO.File.WriteAllText(IO.Path.Combine(IO.Path.GetTempPath(), "cmdChangeReport.txt"), text) 'DEBUG
+            Assert.StartsWith("PERIMETER CHANGE REPORT: Ridge (U142)", text)
+            Assert.EndsWith(vbCrLf & " 08/03/2024  0905     247.36     100.08            NA               NA" &
+                            vbCrLf & " 08/04/2024  1400     494.71     200.16        247.36           100.08", text)
+        End Using
+    End Sub
+
     ' ---------------------------------------------------------------- helpers
+
+    ''' <summary>Copies the current features to history with this date and time stamp.</summary>
+    Private Shared Sub CopyToHistory(ByVal stamp As Date)
+        Click("cmdCopyToHistory", New Dialogs().Answer("Copy To History",
+            Sub(f)
+                Dialogs.Ctl(Of DateTimePicker)(f, "DTPDateStamp").Value = stamp.Date
+                Dialogs.Ctl(Of DateTimePicker)(f, "DTPTimeStamp").Value = stamp
+                Dialogs.Press(f, "cmdOK")
+            End Sub))
+    End Sub
 
     ''' <summary>Clicks the report command and returns the text frmReport shows.</summary>
     Private Shared Function Report(ByVal command As String) As String
