@@ -1,5 +1,6 @@
 Imports System.Windows.Forms
 Imports ESRI.ArcGIS.Carto
+Imports ESRI.ArcGIS.DataSourcesGDB
 Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
 
@@ -74,6 +75,85 @@ Public Class ReportLayoutTests
                             vbCrLf & " 08/04/2024  1400     494.71     200.16        247.36           100.08", text)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub OwnershipReportSharesTheFireAreaByOwner()
+        Using fire As New Incident()
+            Dim map As IMap = App.MxDocument.FocusMap
+            Dim owners = OwnershipLayer(IO.Path.GetDirectoryName(fire.Path))
+            map.AddLayer(owners)
+            Dim text As String = Nothing
+            Try
+                Dim answers = New Dialogs().Answer("Ownership Report",
+                    Sub(f)
+                        Dialogs.Ctl(Of ComboBox)(f, "cmbLayer").SelectedItem = "Ownership"
+                        Dialogs.Ctl(Of ComboBox)(f, "cmbField").SelectedItem = "Owner"
+                        Dialogs.Ctl(Of CheckBox)(f, "chkAddToMap").Checked = True
+                        Dialogs.Press(f, "cmdBrowse")
+                        Dialogs.Press(f, "cmdOK")
+                    End Sub).Answer("Create a new feature class...", Sub(f) Fill(f, fire.Path & "/OwnersClip")).Answer("frmReport",
+                    Sub(f)
+                        text = Dialogs.Ctl(Of TextBox)(f, "txtReport").Text
+                        Dialogs.Press(f, "cmdOK")
+                    End Sub)
+                Click("cmdOwnershipReport", answers)
+            Finally
+                map.DeleteLayer(owners)
+            End Try
+            ' The clipped ownership is added to the map as asked.
+            Dim clipped = Enumerable.Range(0, map.LayerCount).Select(Function(i) map.Layer(i)).Single(Function(l) l.Name = "OwnersClip")
+            map.DeleteLayer(clipped)
+            Assert.Equal(2, CType(clipped, IFeatureLayer).FeatureClass.FeatureCount(Nothing))
+            ' A quarter of the fire is BLM's: shares of the clipped areas scaled to the perimeter's acres.
+            Assert.StartsWith("FIRE OWNERSHIP REPORT: Ridge (U142)", text)
+            Dim nl = vbNewLine
+            Assert.Contains("OWNERSHIP CODE = BLM" & nl & nl & "     ACRES = 61.84" & nl & "     HECTARES = 25.020" & nl & "     Percent Total = 25.00", text)
+            Assert.Contains("OWNERSHIP CODE = USFS" & nl & nl & "     ACRES = 185.52" & nl & "     HECTARES = 75.060" & nl & "     Percent Total = 75.00", text)
+            Assert.Contains("AREA TOTALS" & nl & nl & "     ACRES = 247.36", text)
+            Assert.Contains("Executing: Statistics", text)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' An ownership layer in its own geodatabase: BLM owns the land west of 250 m into the fire,
+    ''' USFS the rest, each well beyond the fire.
+    ''' </summary>
+    Private Shared Function OwnershipLayer(ByVal folder As String) As IFeatureLayer
+        Dim factory As IWorkspaceFactory = New AccessWorkspaceFactory()
+        factory.Create(folder, "owners.mdb", Nothing, 0)
+        Dim ws = factory.OpenFromFile(IO.Path.Combine(folder, "owners.mdb"), 0)
+        Dim utm13 As ISpatialReference = New SpatialReferenceEnvironment().CreateProjectedCoordinateSystem(26913)
+        Dim fields As IFieldsEdit = New FieldsClass()
+        Dim oid As IFieldEdit = New FieldClass()
+        oid.Name = "OBJECTID"
+        oid.Type = esriFieldType.esriFieldTypeOID
+        fields.AddField(oid)
+        Dim def As IGeometryDefEdit = New GeometryDefClass()
+        def.GeometryType = esriGeometryType.esriGeometryPolygon
+        def.SpatialReference = utm13
+        Dim shapeField As IFieldEdit = New FieldClass()
+        shapeField.Name = "SHAPE"
+        shapeField.Type = esriFieldType.esriFieldTypeGeometry
+        shapeField.GeometryDef = def
+        fields.AddField(shapeField)
+        Dim owner As IFieldEdit = New FieldClass()
+        owner.Name = "Owner"
+        owner.Type = esriFieldType.esriFieldTypeString
+        fields.AddField(owner)
+        Dim fc As IFeatureClass = CObj(ws).CreateFeatureClass("Owners", fields, Nothing, Nothing, esriFeatureType.esriFTSimple, "SHAPE", "")
+        For Each part In {New With {.Name = "BLM", .West = X0 - 1000, .East = X0 + 250}, New With {.Name = "USFS", .West = X0 + 250, .East = X0 + 2000}}
+            Dim f = fc.CreateFeature()
+            Dim square = Shape(True, XY(part.West, Y0 - 1000), XY(part.West, Y0 + 2000), XY(part.East, Y0 + 2000), XY(part.East, Y0 - 1000))
+            square.SpatialReference = utm13
+            f.Shape = square
+            f.Value(fc.FindField("Owner")) = part.Name
+            f.Store()
+        Next
+        Dim layer As IFeatureLayer = New FeatureLayer()
+        layer.FeatureClass = fc
+        layer.Name = "Ownership"
+        Return layer
+    End Function
 
     ' ---------------------------------------------------------------- helpers
 
