@@ -155,6 +155,39 @@ Public Class ReportLayoutTests
         Return layer
     End Function
 
+    <Fact>
+    Public Sub FirePointTableIsRefilledWithEachPointsCoordinates()
+        Using fire As New Incident()
+            Dim answers As Dialogs = Nothing
+            For run = 1 To 2
+                answers = New Dialogs().Message("OK")
+                Click("cmdFirePointTable", answers)
+            Next
+            Assert.Equal("Fire Point Table: 2 Points added to the FirePointCoordTable", answers.Messages.Single())
+            Dim table = CType(fire.Workspace, IFeatureWorkspace).OpenTable("FirePointCoordTable")
+            Dim rows As New List(Of IRow)
+            Dim cursor = table.Search(Nothing, False)
+            Dim row = cursor.NextRow()
+            While row IsNot Nothing
+                rows.Add(row)
+                row = cursor.NextRow()
+            End While
+            Dim camp = rows.Single(Function(r) CStr(r.Value(r.Fields.FindField("PntName"))) = "Camp")
+            Dim text = Function(name As String) CStr(camp.Value(camp.Fields.FindField(name)))
+            ' The second run replaced the first run's rows.
+            Assert.Equal(2, rows.Count)
+            ' 500 m west of zone 13's central meridian (105 W) and 257 m south of 40 N.
+            Assert.Equal(499500.0, CDbl(camp.Value(camp.Fields.FindField("XCoord"))))
+            Assert.Equal(-105.00586, CDbl(camp.Value(camp.Fields.FindField("DDX"))))
+            Assert.Equal(39.99768, CDbl(camp.Value(camp.Fields.FindField("DDY"))))
+            Assert.Equal("39° 59.861'N", text("DMY"))
+            Assert.Equal("105° 0' 21.09""W", text("DMSX"))
+            Assert.Equal("13S DE 99500 27500", text("USNG"))
+            ' MGRS in the old lettering, whose row letters in odd zones start at L.
+            Assert.Equal("13S DQ 99500 27500", text("MGRS"))
+        End Using
+    End Sub
+
     ' ---------------------------------------------------------------- helpers
 
     ''' <summary>Copies the current features to history with this date and time stamp.</summary>
