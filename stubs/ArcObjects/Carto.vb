@@ -135,7 +135,33 @@ Namespace ESRI.ArcGIS.Carto
             End Set
         End Property
 
+        ''' <summary>
+        ''' Ground distance to screen distance of the map's display at 96 pixels an inch: ground
+        ''' metres a pixel (projected units, or degrees at the equator) over 0.0254 / 96 m. Setting
+        ''' it zooms the display about its centre.
+        ''' </summary>
         Public Property MapScale As Double Implements IMap.MapScale
+            Get
+                Dim t = DirectCast(mScreenDisplay.DisplayTransformation, DisplayTransformation)
+                Return t.Resolution * MetresPerMapUnit() / (0.0254 / 96)
+            End Get
+            Set(ByVal value As Double)
+                Dim t = DirectCast(mScreenDisplay.DisplayTransformation, DisplayTransformation)
+                Dim current As Double = MapScale
+                If current <= 0 OrElse value <= 0 Then Exit Property
+                Dim f As Double = value / current
+                Dim cx As Double = (t.BoundsXMin + t.BoundsXMax) / 2, cy As Double = (t.BoundsYMin + t.BoundsYMax) / 2
+                Dim hw As Double = (t.BoundsXMax - t.BoundsXMin) / 2 * f, hh As Double = (t.BoundsYMax - t.BoundsYMin) / 2 * f
+                t.BoundsXMin = cx - hw : t.BoundsXMax = cx + hw
+                t.BoundsYMin = cy - hh : t.BoundsYMax = cy + hh
+            End Set
+        End Property
+
+        Private Function MetresPerMapUnit() As Double
+            If TypeOf mSpatialReference Is IProjectedCoordinateSystem Then Return CType(mSpatialReference, IProjectedCoordinateSystem).CoordinateUnit.MetersPerUnit
+            If TypeOf mSpatialReference Is IGeographicCoordinateSystem Then Return 2 * Math.PI * 6378137.0 / 360
+            Return 1
+        End Function
 
         ''' <summary>New layers go on top (index 0), as the host adds them.</summary>
         Public Sub AddLayer(ByVal Layer As ILayer) Implements IMap.AddLayer

@@ -188,7 +188,60 @@ Public Class ReportLayoutTests
         End Using
     End Sub
 
+    <Theory>
+    <InlineData("toolAddDateTimeToLayout", "^\d{8} \d\d:\d\d$")>
+    <InlineData("toolAddUserToLayout", "^J\. Smith$")>
+    <InlineData("toolAddDatum", "^D_North_American_1983$")>
+    <InlineData("toolAddESRIProjName", "^NAD_1983_UTM_Zone_13N$")>
+    <InlineData("toolAddProjParam", "^Map Coordinate System\r\nType: Transverse_Mercator\r\nDatum: D_North_American_1983\r\n(.*\r\n)*Central Meridian: -105\r\n(.*\r\n)*Scale Factor: 0\.9996\r\nFalse Easting: 500000\r\nFalse Northing: 0$")>
+    <InlineData("toolAddRelativeScale", "^1:24,000$")>
+    Public Sub LayoutTextToolPlacesItsTextWhereClicked(ByVal tool As String, ByVal pattern As String)
+        Using New Incident()
+            Dim doc = App.MxDocument
+            doc.FocusMap.MapScale = 24000
+            doc.ActiveView = CType(doc.PageLayout, IActiveView)
+            Try
+                Dim text = ClickLayout(tool, 200, 150)
+                IO.File.AppendAllText(IO.Path.Combine(IO.Path.GetTempPath(), "layout.txt"), tool & ": " & text.Text & vbLf) 'DEBUG
+                Assert.Matches(pattern, text.Text)
+            Finally
+                doc.ActiveView = CType(doc.FocusMap, IActiveView)
+            End Try
+        End Using
+    End Sub
+
     ' ---------------------------------------------------------------- helpers
+
+    ''' <summary>
+    ''' Makes the tool current and clicks the view at (x, y) with the left button; returns the
+    ''' one element the click added to the page, placed at the clicked point of the page.
+    ''' </summary>
+    Private Shared Function ClickLayout(ByVal tool As String, ByVal x As Integer, ByVal y As Integer) As ITextElement
+        Dim page = CType(App.MxDocument.PageLayout, IGraphicsContainer)
+        Dim before = Elements(page)
+        Dim item = Session.Item(tool)
+        Assert.True(item.Command.Enabled, tool & " is not enabled in layout view")
+        item.Execute()
+        item.Tool.OnMouseDown(1, 0, x, y)
+        Dim added = Elements(page).Except(before).Single()
+        Dim at = App.ToMapPoint(x, y)
+        Assert.Equal(at.X, added.Geometry.Envelope.XMin, 6)
+        Assert.Equal(at.Y, added.Geometry.Envelope.YMin, 6)
+        page.DeleteElement(added)
+        Return CType(added, ITextElement)
+    End Function
+
+    Private Shared Function Elements(ByVal container As IGraphicsContainer) As List(Of IElement)
+        Dim result As New List(Of IElement)
+        container.Reset()
+        Dim e = container.Next()
+        While e IsNot Nothing
+            result.Add(e)
+            e = container.Next()
+        End While
+        Return result
+    End Function
+
 
     ''' <summary>Copies the current features to history with this date and time stamp.</summary>
     Private Shared Sub CopyToHistory(ByVal stamp As Date)
@@ -255,7 +308,7 @@ Public Class ReportLayoutTests
         Public ReadOnly Unexpected As New List(Of String)
 
         Public Sub New()
-            Path = NewIncident()
+            Path = NewIncident(contact:="J. Smith")
             Dim closer As New Dialogs()
             Workspace = CType(Layer("FirePolygon").FeatureClass, IDataset).Workspace
             App.Editor.StartEditing(Workspace)
