@@ -210,6 +210,37 @@ Public Class ReportLayoutTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub NorthArrowIsPlacedWithTheRoseAndTheDeclination()
+        Using New Incident()
+            Dim doc = App.MxDocument
+            doc.ActiveView = CType(doc.PageLayout, IActiveView)
+            Try
+                Dim page = CType(doc.PageLayout, IGraphicsContainer)
+                Dim before = Elements(page)
+                Dim item = Session.Item("toolAddNorthArrow")
+                item.Execute()
+                item.Tool.OnMouseDown(1, 0, 300, 200)
+                Dim added = Elements(page).Except(before).ToList()
+                added.ForEach(Sub(e) page.DeleteElement(e))
+                Dim at = App.ToMapPoint(300, 200)
+                ' The rose and the arrow, turned by the declination, centred on the click.
+                Dim group = added.OfType(Of IGroupElement)().Single()
+                Assert.IsAssignableFrom(Of IPictureElement)(group.Element(0))
+                Dim frame = CType(group.Element(1), IMapSurroundFrame)
+                Dim arrow = CType(frame.MapSurround, INorthArrow)
+                Assert.Equal(350.5, arrow.CalibrationAngle)
+                Assert.Equal(65.0, arrow.Size)
+                Dim box = CType(frame, IElement).Geometry.Envelope
+                Assert.Equal(at.X, box.XMin + box.Width / 2, 6)
+                Assert.Equal(at.Y, box.YMin + box.Height / 2, 6)
+                Assert.Equal("Declination = 9.5", added.OfType(Of ITextElement)().Single().Text)
+            Finally
+                doc.ActiveView = CType(doc.FocusMap, IActiveView)
+            End Try
+        End Using
+    End Sub
+
     ' ---------------------------------------------------------------- helpers
 
     ''' <summary>
@@ -308,7 +339,10 @@ Public Class ReportLayoutTests
         Public ReadOnly Unexpected As New List(Of String)
 
         Public Sub New()
-            Path = NewIncident(contact:="J. Smith")
+            Path = NewIncident(more:=Sub(f)
+                                         Dialogs.Ctl(Of TextBox)(f, "txtContact").Text = "J. Smith"
+                                         Dialogs.Ctl(Of TextBox)(f, "txtMagDec").Text = "9.5"
+                                     End Sub)
             Dim closer As New Dialogs()
             Workspace = CType(Layer("FirePolygon").FeatureClass, IDataset).Workspace
             App.Editor.StartEditing(Workspace)

@@ -70,9 +70,9 @@ Public Module Session
 
     ''' <summary>
     ''' Creates an incident named Ridge, unit U1, number 42 through New Incident, in a new folder,
-    ''' in UTM zone 13N (NAD 1983), with the contact given; returns the geodatabase's path.
+    ''' in UTM zone 13N (NAD 1983), its other fields filled by more; returns the geodatabase's path.
     ''' </summary>
-    Public Function NewIncident(Optional ByVal fileGdb As Boolean = False, Optional ByVal contact As String = "") As String
+    Public Function NewIncident(Optional ByVal fileGdb As Boolean = False, Optional ByVal more As Action(Of Form) = Nothing) As String
         Dim folder = IO.Path.Combine(IO.Path.GetTempPath(), "incident_" & Guid.NewGuid().ToString("N").Substring(0, 8))
         IO.Directory.CreateDirectory(folder)
         Dim answers As New Dialogs()
@@ -81,7 +81,7 @@ Public Module Session
                 Dialogs.Ctl(Of TextBox)(f, "txtIncName").Text = "Ridge"
                 Dialogs.Ctl(Of TextBox)(f, "txtIncUnitId").Text = "U1"
                 Dialogs.Ctl(Of TextBox)(f, "txtIncNumber").Text = "42"
-                Dialogs.Ctl(Of TextBox)(f, "txtContact").Text = contact
+                If more IsNot Nothing Then more(f)
                 Dialogs.Ctl(Of ComboBox)(f, "cbxCoordFormat").SelectedIndex = 0
                 Dialogs.Ctl(Of RadioButton)(f, If(fileGdb, "radFile", "radAccess")).Checked = True
                 Dialogs.Press(f, "cmdProjection")
