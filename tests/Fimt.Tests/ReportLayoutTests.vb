@@ -177,6 +177,7 @@ Public Class ReportLayoutTests
             ' The second run replaced the first run's rows.
             Assert.Equal(2, rows.Count)
             ' 500 m west of zone 13's central meridian (105 W) and 257 m south of 40 N.
+            Assert.Equal("Camp", text("PntType"))
             Assert.Equal(499500.0, CDbl(camp.Value(camp.Fields.FindField("XCoord"))))
             Assert.Equal(-105.00586, CDbl(camp.Value(camp.Fields.FindField("DDX"))))
             Assert.Equal(39.99768, CDbl(camp.Value(camp.Fields.FindField("DDY"))))
@@ -235,6 +236,35 @@ Public Class ReportLayoutTests
                 Assert.Equal(at.X, box.XMin + box.Width / 2, 6)
                 Assert.Equal(at.Y, box.YMin + box.Height / 2, 6)
                 Assert.Equal("Declination = 9.5", added.OfType(Of ITextElement)().Single().Text)
+            Finally
+                doc.ActiveView = CType(doc.FocusMap, IActiveView)
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub FirePointTableIsPlacedOnThePageAsText()
+        Using New Incident()
+            Dim doc = App.MxDocument
+            doc.ActiveView = CType(doc.PageLayout, IActiveView)
+            Try
+                Dim table As ITextElement = Nothing
+                Using answers = New Dialogs().Answer("Add Firepoint Table",
+                    Sub(f)
+                        Dialogs.Ctl(Of CheckBox)(f, "chkName").Checked = True
+                        Dim coords = Dialogs.Ctl(Of ListBox)(f, "lstCoord")
+                        coords.SetSelected(2, True)
+                        coords.SetSelected(4, True)
+                        Dialogs.Press(f, "cmdOK")
+                    End Sub)
+                    table = ClickLayout("toolAddFirepointTab", 100, 100)
+                    Assert.True(answers.Done)
+                End Using
+                ' Sorted by type; numbers right-aligned, text left-aligned, in columns two spaces apart.
+                Assert.Equal(
+                    "TYPE       LABEL  NAME  LON_DD      LAT_DD    LON_DMS        LAT_DMS       USNG" & vbCrLf &
+                    "Spot Fire         Spot  -105.00937  40.00039  105 00 33.7 W  40 00 01.4 N  13T DE 99200 27800" & vbCrLf &
+                    "Camp              Camp  -105.00586  39.99768  105 00 21.1 W  39 59 51.7 N  13S DE 99500 27500" & vbCrLf, table.Text)
             Finally
                 doc.ActiveView = CType(doc.FocusMap, IActiveView)
             End Try
@@ -352,8 +382,8 @@ Public Class ReportLayoutTests
             Add("PerimeterSector", Shape(False, c(2), c(3), c(0)), "ZoneID", "Z1", "BranchID", 1, "DivisionID", 2, "SectorID", 0)
             Add("Fireline", Shape(False, c(0), XY(X0 - 500, Y0)), "ZoneID", "Z1", "FLType", 1)
             Add("Fireline", Shape(False, c(1), XY(X0 - 800, Y0 + 1000)), "ZoneID", "Z1", "FLType", 2)
-            Add("Firepoint", XY(X0 + 500, Y0 + 500), "PointName", "Camp")
-            Add("Firepoint", XY(X0 + 200, Y0 + 800), "PointName", "Spot")
+            Add("Firepoint", XY(X0 + 500, Y0 + 500), "PointName", "Camp", "PTType", 8)
+            Add("Firepoint", XY(X0 + 200, Y0 + 800), "PointName", "Spot", "PTType", 1)
             App.Editor.SaveEdits()
             Application.DoEvents()
             closer.Dispose()
