@@ -46,7 +46,6 @@ Public Class ReportLayoutTests
                     name.Text = IO.Path.Combine(folder, proposed)
                     Dialogs.AllControls(f).OfType(Of Button)().First(Function(b) b.Text = "Save").PerformClick()
                 End Sub))
-            IO.File.WriteAllText(IO.Path.Combine(IO.Path.GetTempPath(), "cmdFirelineReport.txt"), text) 'DEBUG
             Assert.Contains("Zone:Z1    Branch:Unassigned    Division:Unassigned    Sector:Unassigned", text)
             Assert.Contains("Completed Dozer Line" & vbCrLf & "1,641.1 feet" & vbCrLf & "500.2 meters", text)
             Assert.Contains("Completed Hand Line" & vbCrLf & "2,625.7 feet" & vbCrLf & "800.32 meters", text)
@@ -69,7 +68,6 @@ Public Class ReportLayoutTests
                     Dialogs.Press(f, "cmdOK")
                 End Sub)
             Click("cmdChangeReport", answers)
-            IO.File.WriteAllText(IO.Path.Combine(IO.Path.GetTempPath(), "cmdChangeReport.txt"), text) 'DEBUG
             Assert.StartsWith("PERIMETER CHANGE REPORT: Ridge (U142)", text)
             Assert.EndsWith(vbCrLf & " 08/03/2024  0905     247.36     100.08            NA               NA" &
                             vbCrLf & " 08/04/2024  1400     494.71     200.16        247.36           100.08", text)
@@ -203,7 +201,6 @@ Public Class ReportLayoutTests
             doc.ActiveView = CType(doc.PageLayout, IActiveView)
             Try
                 Dim text = ClickLayout(tool, 200, 150)
-                IO.File.AppendAllText(IO.Path.Combine(IO.Path.GetTempPath(), "layout.txt"), tool & ": " & text.Text & vbLf) 'DEBUG
                 Assert.Matches(pattern, text.Text)
             Finally
                 doc.ActiveView = CType(doc.FocusMap, IActiveView)
@@ -271,6 +268,57 @@ Public Class ReportLayoutTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub GetLatLonShowsTheClickedPlaceInEachFormatAndDatum()
+        Using New Incident()
+            Dim doc = App.MxDocument
+            Assert.Same(doc.FocusMap, doc.ActiveView)
+            ' Pan the map so that the view's pixel (100, 100) shows the point of the camp.
+            Dim view = CType(CType(doc.FocusMap, IActiveView).ScreenDisplay.DisplayTransformation, ESRI.ArcGIS.Display.DisplayTransformation)
+            Dim under = App.ToMapPoint(100, 100)
+            view.BoundsXMin += X0 + 500 - under.X : view.BoundsXMax += X0 + 500 - under.X
+            view.BoundsYMin += Y0 + 500 - under.Y : view.BoundsYMax += Y0 + 500 - under.Y
+            Dim item = Session.Item("toolGetLatLon")
+            item.Execute()
+            ' The form is shown owned by the host's window (hWnd), which the tests' host lacks.
+            Dim window As New Form()
+            App.Window = window
+            Dim unused = window.Handle
+            Try
+                item.Tool.OnMouseDown(1, 0, 100, 100)
+            Finally
+                App.Window = Nothing
+            End Try
+            Dim form = Application.OpenForms.Cast(Of Form)().Single(Function(f) f.Text = "Get Lon/Lat" AndAlso f.Visible)
+            Try
+                Dim shown = Function(format As Integer, nad27 As Boolean) As String
+                                Dialogs.Ctl(Of ComboBox)(form, "cbxFormat").SelectedIndex = format
+                                Dialogs.Ctl(Of RadioButton)(form, If(nad27, "Option2", "Option1")).Checked = True
+                                Return Dialogs.Ctl(Of TextBox)(form, "txtLatLon").Text
+                            End Function
+                Assert.Equal("105.00586 W   39.99768 N", shown(0, False))
+                Assert.Equal("105 0.351 W   39 59.861 N", shown(1, False))
+                Assert.Equal("105 0 21.09 W   39 59 51.66 N", shown(2, False))
+                Assert.Equal("13S DE 99500 27500", shown(3, False))
+                Assert.Equal("13S DQ 99500 27500", shown(4, False))
+                Assert.Equal("499500 E 4427500 N Zone 13N", shown(5, False))
+                ' NAD 1927 lies about 2" east here; its UTM coordinates are those of that point,
+                ' shifted once.
+                Assert.Equal("105.00528 W   39.99769 N", shown(0, True))
+                Dim place As IPoint = XY(-105.00528, 39.99769)
+                place.SpatialReference = New SpatialReferenceEnvironment().CreateGeographicCoordinateSystem(4267)
+                place.Project(New SpatialReferenceEnvironment().CreateProjectedCoordinateSystem(26713))
+                Dim utm = System.Text.RegularExpressions.Regex.Match(shown(5, True), "^(\d+) E (\d+) N Zone 13N$")
+                Assert.True(utm.Success)
+                Assert.InRange(CDbl(utm.Groups(1).Value) - place.X, -2, 2)
+                Assert.InRange(CDbl(utm.Groups(2).Value) - place.Y, -2, 2)
+            Finally
+                form.Close()
+                window.Dispose()
+            End Try
+        End Using
+    End Sub
+
     ' ---------------------------------------------------------------- helpers
 
     ''' <summary>
@@ -322,7 +370,6 @@ Public Class ReportLayoutTests
                 text = Dialogs.Ctl(Of TextBox)(f, "txtReport").Text
                 Dialogs.Press(f, "cmdOK")
             End Sub))
-        IO.File.WriteAllText(IO.Path.Combine(IO.Path.GetTempPath(), command & ".txt"), text) 'DEBUG
         Return text
     End Function
 
