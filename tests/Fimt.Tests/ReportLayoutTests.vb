@@ -319,6 +319,37 @@ Public Class ReportLayoutTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub OwnershipReportRefusesToRunWithoutAnOutputClass()
+        Using New Incident()
+            Dim answers = New Dialogs().Answer("Ownership Report",
+                Sub(f)
+                    Dialogs.Press(f, "cmdOK")
+                    Dialogs.Press(f, "cmdCancel")
+                End Sub).Message("OK")
+            Click("cmdOwnershipReport", answers)
+            Assert.Equal({"Ownership Report: Please enter an output feature class path."}, answers.Messages)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LayoutToolsWorkOnlyInLayoutViewAndGetLatLonOnlyInDataView()
+        Using New Incident()
+            Dim doc = App.MxDocument
+            Dim layoutTools = {"toolAddDateTimeToLayout", "toolAddUserToLayout", "toolAddDatum", "toolAddESRIProjName",
+                               "toolAddProjParam", "toolAddRelativeScale", "toolAddNorthArrow", "toolAddFirepointTab"}
+            Assert.All(layoutTools, Sub(t) Assert.False(Item(t).Command.Enabled, t))
+            Assert.True(Item("toolGetLatLon").Command.Enabled)
+            doc.ActiveView = CType(doc.PageLayout, IActiveView)
+            Try
+                Assert.All(layoutTools, Sub(t) Assert.True(Item(t).Command.Enabled, t))
+                Assert.False(Item("toolGetLatLon").Command.Enabled)
+            Finally
+                doc.ActiveView = CType(doc.FocusMap, IActiveView)
+            End Try
+        End Using
+    End Sub
+
     ' ---------------------------------------------------------------- helpers
 
     ''' <summary>
