@@ -27,7 +27,7 @@ Partial Public Class FimtExtension
     Private mMXApp As IMxApplication
     Private m_pMxDocument As ESRI.ArcGIS.ArcMapUI.IMxDocument
     Private m_pDocEvents As ESRI.ArcGIS.ArcMapUI.IDocumentEvents_Event
-    Private m_pActiveViewEvents As IActiveViewEvents_Event
+    Private WithEvents m_pActiveViewEvents As IActiveViewEvents_Event
     Private WithEvents mEditor As Editor
     ''' <summary>
     ''' Enabled only when CheckForFIMTSource finds every required file; any exception during startup
@@ -470,7 +470,7 @@ Partial Public Class FimtExtension
     ''' Any added item may be an incident layer, so the layer references and the spatial reference
     ''' are refreshed.
     ''' </summary>
-    Private Sub OnActiveViewEventsItemAdded(ByVal Item As Object)
+    Private Sub OnActiveViewEventsItemAdded(ByVal Item As Object) Handles m_pActiveViewEvents.ItemAdded
         'Need to check if this is a FIMT map or page layout
         Try
             m_pLog.WriteLogEntry("OnActiveviewEventsItemAdded")
@@ -485,7 +485,7 @@ Partial Public Class FimtExtension
     ''' After a deletion the layer references are refreshed. If no FIMT workspace left in the
     ''' document carries the active incident's key, the switch-incident command runs as if clicked.
     ''' </summary>
-    Private Sub OnActiveViewEventsItemDeleted(ByVal Item As Object)
+    Private Sub OnActiveViewEventsItemDeleted(ByVal Item As Object) Handles m_pActiveViewEvents.ItemDeleted
         '02301 moved from document events
         Try
             m_pLog.WriteLogEntry("IExtension: ActiveView_ItemDeleted()")
@@ -539,7 +539,7 @@ Partial Public Class FimtExtension
     ''' <summary>
     ''' Layer references belong to one map, so they are found again in the new focus map.
     ''' </summary>
-    Private Sub OnActiveViewEventsFocusMapChanged()
+    Private Sub OnActiveViewEventsFocusMapChanged() Handles m_pActiveViewEvents.FocusMapChanged
         '02301 moved this from document events
         Try
             If mIncidentWorkspace Is Nothing Then Exit Sub

@@ -42,18 +42,12 @@ Partial Public Class FimtExtension
     End Sub
 
     ''' <summary>
-    ''' Joins the focus map's item and focus map events; removing first keeps a second call for the
-    ''' same map from joining them twice.
+    ''' Joins the focus map's item and focus map events: m_pActiveViewEvents is declared WithEvents,
+    ''' so each assignment, here or in OnActiveViewChanged, moves the handlers to the new object.
     ''' </summary>
     Private Sub SetUpActiveViewEvents()
         If m_pMxDocument Is Nothing Then Exit Sub
         m_pActiveViewEvents = CType(m_pMxDocument.FocusMap, IActiveViewEvents_Event)
-        RemoveHandler m_pActiveViewEvents.ItemAdded, AddressOf OnActiveViewEventsItemAdded
-        RemoveHandler m_pActiveViewEvents.ItemDeleted, AddressOf OnActiveViewEventsItemDeleted
-        RemoveHandler m_pActiveViewEvents.FocusMapChanged, AddressOf OnActiveViewEventsFocusMapChanged
-        AddHandler m_pActiveViewEvents.ItemAdded, AddressOf OnActiveViewEventsItemAdded
-        AddHandler m_pActiveViewEvents.ItemDeleted, AddressOf OnActiveViewEventsItemDeleted
-        AddHandler m_pActiveViewEvents.FocusMapChanged, AddressOf OnActiveViewEventsFocusMapChanged
     End Sub
 
 End Class

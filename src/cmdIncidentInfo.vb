@@ -138,9 +138,9 @@ Public NotInheritable Class cmdIncidentInfo
                 Dim PathName As String, ind As Integer
                 PathName = pInciInfo.IncidentWorkspace.PathName
                 ' Example: "C:\Data\Fire.mdb" gives ind 8, path "C:\Data", name "Fire" (Mid from
-                ' 9, length 16-8-4=4) and type "mdb". This assumes at least one backslash and a
+                ' 9, length 16-8-4=4) and type "mdb". This assumes at least one path separator and a
                 ' three-letter extension.
-                ind = InStrRev(pInciInfo.IncidentWorkspace.PathName, "\")
+                ind = InStrRev(pInciInfo.IncidentWorkspace.PathName, System.IO.Path.DirectorySeparatorChar)
                 .IncGDBPath = Microsoft.VisualBasic.Left(PathName, ind - 1)
                 .IncGDBName = Mid(PathName, ind + 1, Len(PathName) - ind - 4)
                 ' This replaces the IncGDBType value set above with the path's extension.

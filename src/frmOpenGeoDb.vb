@@ -148,7 +148,8 @@ Friend Class frmOpenGeoDb
     End Sub
 
     ''' <summary>
-    ''' Only a user close counts as a cancel. Other close reasons leave the flag alone.
+    ''' Only a user close of the shown dialog counts as a cancel. Other close reasons, and the end
+    ''' of the dialog hidden by Open (which some runtimes report as UserClosing), leave the flag alone.
     ''' </summary>
     Private Sub frmOpenGeoDb_FormClosing(ByVal eventSender As Object, ByVal eventArgs As FormClosingEventArgs) Handles Me.FormClosing
 
@@ -156,7 +157,7 @@ Friend Class frmOpenGeoDb
         Dim UnloadMode As CloseReason = eventArgs.CloseReason
 
         Try
-            If UnloadMode = CloseReason.UserClosing Then
+            If UnloadMode = CloseReason.UserClosing AndAlso Me.Visible Then
                 'set the cancelled flag
                 IncCancelled = True
             End If

@@ -101,7 +101,7 @@ End Class
 ''' editor's sketch tool, File Save.
 ''' </summary>
 Public MustInherit Class HostCommand
-    Implements ICommand, ITool
+    Implements ICommand
 
     Protected ReadOnly m_app As MxApplication
 
@@ -152,6 +152,17 @@ Public MustInherit Class HostCommand
             Return Caption
         End Get
     End Property
+
+End Class
+
+''' <summary>A host command that is a tool: it becomes the current tool and gets the view's mouse and keys.</summary>
+Public MustInherit Class HostTool
+    Inherits HostCommand
+    Implements ITool
+
+    Protected Sub New(ByVal application As MxApplication)
+        MyBase.New(application)
+    End Sub
 
     Public ReadOnly Property Cursor() As Integer Implements ITool.Cursor
         Get
@@ -217,7 +228,7 @@ End Class
 ''' double-click finishes it; enabled in an edit session.
 ''' </summary>
 Public Class SketchTool
-    Inherits HostCommand
+    Inherits HostTool
 
     Public Const ID As String = "{B479F48A-199D-11D1-9646-0000F8037368}"
 
@@ -274,7 +285,7 @@ End Class
 ''' map's feature selection and, while editing, the editor's edit selection.
 ''' </summary>
 Public Class SelectFeaturesTool
-    Inherits HostCommand
+    Inherits HostTool
 
     Public Const ID As String = "Host_SelectFeatures"
 

@@ -1,6 +1,6 @@
 ' Stand-in for the host program: the application window. A toolbar per toolbar of the add-in's
 ' manifest (each button shows its command's caption, its enabled and checked state polled; a
-' click runs the command or makes the tool current), the host's own Editor and View menus and
+' click runs the command or makes the tool current), the host's own File, Editor and View menus and
 ' Tools toolbar (Select Features, Full Extent), the map view and the status bar.
 Imports ESRI.ArcGIS.Carto
 Imports ESRI.ArcGIS.Editor
@@ -47,6 +47,9 @@ Public Class MainForm
         Next
 
         Dim menu As New MenuStrip()
+        Dim fileMenu As New ToolStripMenuItem("File")
+        fileMenu.DropDownItems.Add("New", Nothing, Sub() Run(AddressOf m_app.MxDocument.CreateNew))
+        fileMenu.DropDownItems.Add("Open...", Nothing, AddressOf Open_Click)
         Dim editorMenu As New ToolStripMenuItem("Editor")
         editorMenu.DropDownItems.AddRange({m_startEditing, m_saveEdits, m_stopEditing})
         AddHandler m_startEditing.Click, AddressOf StartEditing_Click
@@ -56,7 +59,7 @@ Public Class MainForm
         viewMenu.DropDownItems.AddRange({m_dataView, m_layoutView})
         AddHandler m_dataView.Click, Sub() Run(Sub() m_app.MxDocument.ActiveView = CType(m_app.MxDocument.FocusMap, IActiveView))
         AddHandler m_layoutView.Click, Sub() Run(Sub() m_app.MxDocument.ActiveView = CType(m_app.MxDocument.PageLayout, IActiveView))
-        menu.Items.AddRange({editorMenu, viewMenu})
+        menu.Items.AddRange({fileMenu, editorMenu, viewMenu})
         Controls.Add(menu)
         MainMenuStrip = menu
 
@@ -88,6 +91,12 @@ Public Class MainForm
         Dim item As CommandItem = CType(CType(sender, ToolStripButton).Tag, CommandItem)
         Run(AddressOf item.Execute)
         PollCommands(Nothing, EventArgs.Empty)
+    End Sub
+
+    Private Sub Open_Click(ByVal sender As Object, ByVal e As EventArgs)
+        Using dialog As New OpenFileDialog With {.Filter = "ArcMap Documents (*.mxd)|*.mxd"}
+            If dialog.ShowDialog(Me) = DialogResult.OK Then Run(Sub() m_app.MxDocument.Open(dialog.FileName))
+        End Using
     End Sub
 
     ''' <summary>Runs a host action; an exception that escapes is shown, as the host shows it.</summary>

@@ -14,7 +14,7 @@ Public Class MxDocument
     Private ReadOnly m_app As MxApplication
     Private ReadOnly m_commandBars As New CommandBars()
     Private m_focusMap As IMap
-    Private ReadOnly m_maps As New Maps()
+    Private m_maps As Maps
     Private m_pageLayout As IPageLayout
     Private m_activeView As IActiveView
     Private m_font As stdole.IFontDisp = New stdole.StdFont()
@@ -33,16 +33,57 @@ Public Class MxDocument
         m_commandBars.Add(New CommandItem(application, SketchTool.ID, New SketchTool(application)))
         m_commandBars.Add(New CommandItem(application, SelectFeaturesTool.ID, New SelectFeaturesTool(application)))
         m_commandBars.Add(New CommandItem(application, FullExtentCommand.ID, New FullExtentCommand(application)))
-        ' One map, shown in data view, and a letter page whose one map frame shows it.
-        Dim map As New Map()
-        m_maps.Add(map)
-        m_focusMap = map
+        Contents(NewPage())
+    End Sub
+
+    ' One map and a letter page whose one map frame shows it.
+    Private Shared Function NewPage() As IPageLayout
         Dim layout As New PageLayout()
         Dim frameShape As New ESRI.ArcGIS.Geometry.EnvelopeClass()
         frameShape.PutCoords(0.5, 0.5, 8.0, 10.5)
-        layout.AddElement(New MapFrame With {.Map = map, .Geometry = frameShape}, 0)
+        layout.AddElement(New MapFrame With {.Map = New Map(), .Geometry = frameShape}, 0)
+        Return layout
+    End Function
+
+    ' The page and the maps its frames show; the first map is the focus map, shown in data view.
+    Private Sub Contents(ByVal layout As IPageLayout)
+        m_maps = New Maps()
+        Dim elements As ESRI.ArcGIS.Carto.IGraphicsContainer = CType(layout, ESRI.ArcGIS.Carto.IGraphicsContainer)
+        elements.Reset()
+        Dim element As ESRI.ArcGIS.Carto.IElement = elements.Next()
+        Do While element IsNot Nothing
+            If TypeOf element Is IMapFrame Then m_maps.Add(CType(element, IMapFrame).Map)
+            element = elements.Next()
+        Loop
         m_pageLayout = layout
-        m_activeView = map
+        m_focusMap = m_maps(0)
+        m_activeView = CType(m_focusMap, IActiveView)
+    End Sub
+
+    ''' <summary>File, New: the document closes and starts again empty; raises NewDocument.</summary>
+    Public Sub CreateNew()
+        RaiseEvent CloseDocument()
+        Contents(NewPage())
+        Title = "Untitled"
+        Dirty = False
+        RaiseEvent ActiveViewChanged()
+        RaiseEvent NewDocument()
+        m_app.RefreshWindow()
+    End Sub
+
+    ''' <summary>
+    ''' File, Open: the document closes and takes the page and maps of a plain .mxd read by the
+    ''' stand-in's reader (GxMap); raises OpenDocument.
+    ''' </summary>
+    Public Sub Open(ByVal path As String)
+        Dim layout As IPageLayout = New ESRI.ArcGIS.Catalog.GxMap With {.Path = path}.PageLayout
+        RaiseEvent CloseDocument()
+        Contents(layout)
+        Title = IO.Path.GetFileName(path)
+        Dirty = False
+        RaiseEvent ActiveViewChanged()
+        RaiseEvent OpenDocument()
+        m_app.RefreshWindow()
     End Sub
 
     Public Property Title() As String Implements IDocument.Title

@@ -178,7 +178,9 @@ Namespace ESRI.ArcGIS.Catalog
 
     ''' <summary>
     ''' Reads a map document: &lt;MapDocument&gt;&lt;PageLayout&gt; holding MapFrame map= xmin= ymin= xmax= ymax=
-    ''' elements (page inches) and TextElement text= x= y= elements with an optional TextSymbol.
+    ''' elements (page inches), each with its map's layers top first (GroupLayer name= holding layers,
+    ''' FeatureLayer name= workspace= class= on a geodatabase's feature class), and TextElement
+    ''' text= x= y= elements with an optional TextSymbol.
     ''' </summary>
     Friend Module MapDocumentXml
         Friend Function ReadPageLayout(ByVal path As String) As IPageLayout
@@ -194,6 +196,9 @@ Namespace ESRI.ArcGIS.Catalog
                         Dim frame As New MapFrame
                         Dim map As New MapClass
                         map.Name = StyleXml.Text(e, "map", map.Name)
+                        For Each l As XElement In e.Elements().Reverse()
+                            map.AddLayer(ReadLayer(l))
+                        Next
                         frame.Map = map
                         Dim box As IEnvelope = New Envelope
                         box.PutCoords(StyleXml.Number(e, "xmin", 0), StyleXml.Number(e, "ymin", 0), StyleXml.Number(e, "xmax", 0), StyleXml.Number(e, "ymax", 0))
@@ -213,6 +218,33 @@ Namespace ESRI.ArcGIS.Catalog
                 End Select
             Next
             Return layout
+        End Function
+
+        Private Function ReadLayer(ByVal e As XElement) As ILayer
+            Select Case e.Name.LocalName
+                Case "GroupLayer"
+                    Dim group As New GroupLayer
+                    group.Name = StyleXml.Text(e, "name")
+                    For Each l As XElement In e.Elements()
+                        group.Add(ReadLayer(l))
+                    Next
+                    Return group
+                Case "FeatureLayer"
+                    Dim path As String = StyleXml.Text(e, "workspace")
+                    Dim factory As ESRI.ArcGIS.Geodatabase.IWorkspaceFactory
+                    If path.EndsWith(".gdb", StringComparison.OrdinalIgnoreCase) Then
+                        factory = New ESRI.ArcGIS.DataSourcesGDB.FileGDBWorkspaceFactory
+                    Else
+                        factory = New ESRI.ArcGIS.DataSourcesGDB.AccessWorkspaceFactory
+                    End If
+                    Dim ws As ESRI.ArcGIS.Geodatabase.IFeatureWorkspace = CType(factory.OpenFromFile(path, 0), ESRI.ArcGIS.Geodatabase.IFeatureWorkspace)
+                    Dim layer As New FeatureLayer
+                    layer.Name = StyleXml.Text(e, "name")
+                    layer.FeatureClass = ws.OpenFeatureClass(StyleXml.Text(e, "class"))
+                    Return layer
+                Case Else
+                    Throw New NotSupportedException("Unknown map layer element: " & e.Name.LocalName)
+            End Select
         End Function
     End Module
 

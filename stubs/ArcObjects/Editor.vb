@@ -474,6 +474,13 @@ Namespace ESRI.ArcGIS.Editor
             m_snapAgents.Clear()
         End Sub
 
+        ''' <summary>The snap agents in order, as the host's snapping window lists them.</summary>
+        Public ReadOnly Property SnapAgents() As IList(Of ISnapAgent)
+            Get
+                Return m_snapAgents.AsReadOnly()
+            End Get
+        End Property
+
     End Class
 
     ''' <summary>The host's own "Create New Feature" task: the finished sketch becomes a feature of the current layer.</summary>

@@ -35,6 +35,10 @@ Public Module Session
     Public Sub Click(ByVal className As String, Optional ByVal dialogs As Dialogs = Nothing)
         Using dialogs
             Dim cmd = Item(className)
+            ' The toolbar polls every button's state, which refreshes the globals some commands read.
+            For Each i In App.Toolbars.SelectMany(Function(t) t.Items)
+                Dim unused = i.Command.Enabled
+            Next
             Assert.True(cmd.Command.Enabled, className & " is not enabled")
             cmd.Execute()
             Application.DoEvents()
@@ -55,16 +59,16 @@ Public Module Session
     End Function
 
     ''' <summary>
-    ''' Creates an incident named Ridge, unit U1, number 42 through New Incident, in a new folder,
-    ''' in UTM zone 13N (NAD 1983); returns the geodatabase's path.
+    ''' Creates an incident named Ridge (or the name given), unit U1, number 42 through New Incident,
+    ''' in a new folder, in UTM zone 13N (NAD 1983); returns the geodatabase's path.
     ''' </summary>
-    Public Function NewIncident(Optional ByVal fileGdb As Boolean = False) As String
+    Public Function NewIncident(Optional ByVal fileGdb As Boolean = False, Optional ByVal name As String = "Ridge") As String
         Dim folder = IO.Path.Combine(IO.Path.GetTempPath(), "incident_" & Guid.NewGuid().ToString("N").Substring(0, 8))
         IO.Directory.CreateDirectory(folder)
         Dim answers As New Dialogs()
         answers.Answer("New Incident",
             Sub(f)
-                Dialogs.Ctl(Of TextBox)(f, "txtIncName").Text = "Ridge"
+                Dialogs.Ctl(Of TextBox)(f, "txtIncName").Text = name
                 Dialogs.Ctl(Of TextBox)(f, "txtIncUnitId").Text = "U1"
                 Dialogs.Ctl(Of TextBox)(f, "txtIncNumber").Text = "42"
                 Dialogs.Ctl(Of ComboBox)(f, "cbxCoordFormat").SelectedIndex = 0
