@@ -43,6 +43,11 @@ Public Class IncidentSessionTests
         End Using
     End Sub
 
+    ''' <summary>A new incident of this name (unit U1, number 42), made through New Incident.</summary>
+    Private Shared Function Incident(ByVal name As String, Optional ByVal fileGdb As Boolean = False) As String
+        Return NewIncident(fileGdb, Sub(f) Dialogs.Ctl(Of TextBox)(f, "txtIncName").Text = name)
+    End Function
+
     Private Shared Function NewFolder() As String
         Dim folder = Path.Combine(Path.GetTempPath(), "incident_" & Guid.NewGuid().ToString("N").Substring(0, 8))
         Directory.CreateDirectory(folder)
@@ -51,7 +56,7 @@ Public Class IncidentSessionTests
 
     <Fact>
     Public Sub OpenedDocumentMakesItsIncidentActiveAndSnapsToFireline()
-        Dim gdb = NewIncident(name:="Mesa")
+        Dim gdb = Incident("Mesa")
         Host(AddressOf App.MxDocument.CreateNew)
         Assert.Null(Info.IncidentWorkspace)
         Assert.Equal("", Info.IncidentName)
@@ -79,7 +84,7 @@ Public Class IncidentSessionTests
 
     <Fact>
     Public Sub FocusMapChangeFindsTheLayersInTheNewMap()
-        NewIncident(name:="Knoll")
+        Incident("Knoll")
         Dim polygon = Info.LayerDict.Values.First(Function(i) i.ClassName = "FirePolygon")
         Dim first = App.MxDocument.FocusMap
         Dim other As New Map()
@@ -93,8 +98,8 @@ Public Class IncidentSessionTests
     <Fact>
     Public Sub SwitchIncidentActivatesTheChosenOne()
         Host(AddressOf App.MxDocument.CreateNew)
-        Dim alder = NewIncident(name:="Alder")
-        NewIncident(name:="Birch")
+        Dim alder = Incident("Alder")
+        Incident("Birch")
         Assert.Equal("Birch", Info.IncidentName)
         Dim listed As New List(Of String)
         Dim answers As New Dialogs()
@@ -113,8 +118,8 @@ Public Class IncidentSessionTests
     <Fact>
     Public Sub RemovingTheActiveIncidentSwitchesToTheOneLeft()
         Host(AddressOf App.MxDocument.CreateNew)
-        Dim cove = NewIncident(name:="Cove")
-        NewIncident(name:="Dell")
+        Dim cove = Incident("Cove")
+        Incident("Dell")
         Dim map = App.MxDocument.FocusMap
         Host(Sub() map.DeleteLayer(Layers().First(Function(l) l.Name = "Dell::U1::42")))
         Assert.Equal(cove, Info.IncidentWorkspace.PathName)
@@ -123,7 +128,7 @@ Public Class IncidentSessionTests
 
     <Fact>
     Public Sub OpenIncidentBrowsesToTheDatabaseAndLoadsItsLayers()
-        Dim gdb = NewIncident(fileGdb:=True, name:="Ember")
+        Dim gdb = Incident("Ember", True)
         Host(AddressOf App.MxDocument.CreateNew)
         Dim answers As New Dialogs()
         answers.Answer("Open Incident Geodatabase",
@@ -185,7 +190,7 @@ Public Class IncidentSessionTests
 
     <Fact>
     Public Sub IncidentInformationSavesChangesAndRenamesTheGroupLayer()
-        Dim gdb = NewIncident(name:="Fern")
+        Dim gdb = Incident("Fern")
         Dim sites As Integer
         Dim answers As New Dialogs()
         answers.Answer("Incident Information",

@@ -34,11 +34,8 @@ Public Module Session
     ''' </summary>
     Public Sub Click(ByVal className As String, Optional ByVal dialogs As Dialogs = Nothing)
         Using dialogs
+            Poll()
             Dim cmd = Item(className)
-            ' The toolbar polls every button's state, which refreshes the globals some commands read.
-            For Each i In App.Toolbars.SelectMany(Function(t) t.Items)
-                Dim unused = i.Command.Enabled
-            Next
             Assert.True(cmd.Command.Enabled, className & " is not enabled")
             cmd.Execute()
             Application.DoEvents()
@@ -47,6 +44,19 @@ Public Module Session
                 Assert.True(dialogs.Done, className & ": not every dialog opened")
             End If
         End Using
+    End Sub
+
+    ''' <summary>
+    ''' Asks every toolbar item whether it is enabled, as the host's window polls them (some
+    ''' commands refresh the add-in's edit-session and workspace flags as they answer).
+    ''' </summary>
+    Public Sub Poll()
+        For Each i In App.Toolbars.SelectMany(Function(t) t.Items)
+            Try
+                Dim unused = i.Command.Enabled
+            Catch ex As Exception
+            End Try
+        Next
     End Sub
 
     ''' <summary>What FimtExtension wrote to its log since the host started.</summary>
@@ -59,18 +69,19 @@ Public Module Session
     End Function
 
     ''' <summary>
-    ''' Creates an incident named Ridge (or the name given), unit U1, number 42 through New Incident,
-    ''' in a new folder, in UTM zone 13N (NAD 1983); returns the geodatabase's path.
+    ''' Creates an incident named Ridge, unit U1, number 42 through New Incident, in a new folder,
+    ''' in UTM zone 13N (NAD 1983), its other fields filled by more; returns the geodatabase's path.
     ''' </summary>
-    Public Function NewIncident(Optional ByVal fileGdb As Boolean = False, Optional ByVal name As String = "Ridge") As String
+    Public Function NewIncident(Optional ByVal fileGdb As Boolean = False, Optional ByVal more As Action(Of Form) = Nothing) As String
         Dim folder = IO.Path.Combine(IO.Path.GetTempPath(), "incident_" & Guid.NewGuid().ToString("N").Substring(0, 8))
         IO.Directory.CreateDirectory(folder)
         Dim answers As New Dialogs()
         answers.Answer("New Incident",
             Sub(f)
-                Dialogs.Ctl(Of TextBox)(f, "txtIncName").Text = name
+                Dialogs.Ctl(Of TextBox)(f, "txtIncName").Text = "Ridge"
                 Dialogs.Ctl(Of TextBox)(f, "txtIncUnitId").Text = "U1"
                 Dialogs.Ctl(Of TextBox)(f, "txtIncNumber").Text = "42"
+                If more IsNot Nothing Then more(f)
                 Dialogs.Ctl(Of ComboBox)(f, "cbxCoordFormat").SelectedIndex = 0
                 Dialogs.Ctl(Of RadioButton)(f, If(fileGdb, "radFile", "radAccess")).Checked = True
                 Dialogs.Press(f, "cmdProjection")
