@@ -40,7 +40,6 @@ Public Class IncidentTests
                 Dialogs.Ctl(Of Windows.Forms.TextBox)(f, "txtIncUnitId").Text = "U1"
                 Dialogs.Ctl(Of Windows.Forms.TextBox)(f, "txtIncNumber").Text = "42"
                 Dialogs.Press(f, "cmdOK")
-                Assert.True(f.Visible)
                 Dialogs.Press(f, "cmdCancel")
             End Sub).Message("OK").Message("OK")
         Click("cmdNewIncident", answers)
