@@ -7,6 +7,10 @@ Public Class IncidentTests
 
     <Fact>
     Public Sub NewIncidentWritesTheDatabaseAndAddsItsLayers()
+        Dim lastSr = Fimt.modResources.ResourceFolder & "LastSpatialRef.txt"
+        Dim lastFormat = Fimt.modResources.ResourceFolder & "LastCoordFormat.txt"
+        IO.File.Delete(lastSr)
+        IO.File.Delete(lastFormat)
         Dim path = NewIncident()
         Assert.EndsWith(".mdb", path)
         Dim ws As IFeatureWorkspace = New AccessWorkspaceFactory().OpenFromFile(path, 0)
@@ -23,6 +27,24 @@ Public Class IncidentTests
         Dim map As IMap = App.MxDocument.FocusMap
         Dim names = Enumerable.Range(0, map.LayerCount).Select(Function(i) map.Layer(i).Name)
         Assert.Contains("Ridge::U1::42", names)
+        Assert.Equal("26913", IO.File.ReadAllText(lastSr))
+        Assert.Equal("0", IO.File.ReadAllText(lastFormat))
+    End Sub
+
+    <Fact>
+    Public Sub NewIncidentRefusesAnEmptyRequiredField()
+        Dim answers As New Dialogs()
+        answers.Answer("New Incident",
+            Sub(f)
+                Dialogs.Ctl(Of Windows.Forms.TextBox)(f, "txtIncName").Text = ""
+                Dialogs.Ctl(Of Windows.Forms.TextBox)(f, "txtIncUnitId").Text = "U1"
+                Dialogs.Ctl(Of Windows.Forms.TextBox)(f, "txtIncNumber").Text = "42"
+                Dialogs.Press(f, "cmdOK")
+                Dialogs.Press(f, "cmdCancel")
+            End Sub).Message("OK").Message("OK")
+        Click("cmdNewIncident", answers)
+        Assert.Contains("Please enter an Incident Name.", answers.Messages(0))
+        Assert.Contains("Incident Creation Cancelled!", answers.Messages(1))
     End Sub
 
 End Class
