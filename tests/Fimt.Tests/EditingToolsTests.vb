@@ -217,6 +217,32 @@ Public Class EditingToolsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub UpdateAssignmentBreaksDissolvesSectorsAndBreaksWhereAssignmentsDiffer()
+        Using guard = Editing()
+            Dim perim = AddPerimeter(Pt(100, 100), Pt(500, 100), Pt(500, 500), Pt(100, 500))
+            ' The outline in three pieces: the first and third of division 1, the second of division 2.
+            App.Editor.StartOperation()
+            Features("PerimeterSector").Single().Delete()
+            App.Editor.StopOperation("Delete")
+            Dim pieces = {Path(Px(100, 100), Px(500, 100)), Path(Px(500, 100), Px(500, 500)), Path(Px(500, 500), Px(100, 500), Px(100, 100))}
+            For i = 0 To 2
+                Add("PerimeterSector", pieces(i), "PerimeterID", perim.OID, "ZoneID", "Unassigned", "BranchID", 0, "DivisionID", If(i = 1, 2, 1), "SectorID", 0)
+            Next
+            Click("cmdMergeSectorLines")
+            Dim sectors = Features("PerimeterSector").OrderBy(Function(f) CInt(Value(f, "DivisionID"))).ToList()
+            Assert.Equal({1, 2}, sectors.Select(Function(f) CInt(Value(f, "DivisionID"))))
+            Assert.Equal({1200.0, 400.0}, sectors.Select(Function(f) Math.Round(CType(f.Shape, IPolyline).Length, 6)))
+            ' Breaks of the division level where division 2 starts and ends, none where the pieces of 1 met.
+            Dim breaks = Features("AssignmentBreak")
+            Assert.Equal(2, breaks.Count)
+            Dim corners = breaks.Select(Function(b) CType(b.Shape, IPoint)).Select(Function(p) $"{p.X - X0:0},{Y1 - p.Y:0}").OrderBy(Function(x) x)
+            Assert.Equal({"500,100", "500,500"}, corners)
+            Assert.All(breaks, Sub(b) Assert.Equal(2, CInt(Value(b, "BreakType"))))
+            Assert.All(breaks, Sub(b) Assert.Equal(perim.OID, CInt(Value(b, "PerimeterID"))))
+        End Using
+    End Sub
+
     ' ---------------------------------------------------------------- helpers
 
     ''' <summary>A layer of a class in a new personal geodatabase, in the incident's spatial reference, added to the map.</summary>
