@@ -243,6 +243,36 @@ Public Class EditingToolsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub SplitAssignmentLineWithANewAssignmentLeavesTwoSectorsAndTheirBreaks()
+        Using guard = Editing()
+            AddPerimeter(Pt(100, 100), Pt(500, 100), Pt(500, 500), Pt(100, 500))
+            Click("toolSplitSectorLine")
+            Dim answers = New Dialogs().Answer("Split Assignment Line",
+                Sub(f)
+                    Dialogs.Press(f, "cmdChangeBlue")
+                    ' Mono re-enables the forms a modal dialog disabled only when it closes, not
+                    ' when it is hidden (as Assign to Units is); Windows does on either.
+                    f.Enabled = True
+                    Dialogs.Press(f, "cmdOK")
+                End Sub).Answer("Assign to Units",
+                Sub(f)
+                    Dialogs.Ctl(Of CheckBox)(f, "chkDivision").CheckState = CheckState.Checked
+                    Dialogs.Ctl(Of ComboBox)(f, "cmbDivision").SelectedIndex = 2
+                    Dialogs.Press(f, "cmdOK")
+                End Sub)
+            Clicks(answers, False, Pt(300, 50), Pt(300, 150))
+            Dim sectors = Features("PerimeterSector").OrderBy(Function(x) CInt(Value(x, "DivisionID"))).ToList()
+            Assert.Equal({0, 2}, sectors.Select(Function(x) CInt(Value(x, "DivisionID"))))
+            ' The blue piece runs from the cut back to where the outline was drawn from.
+            Assert.Equal({1400.0, 200.0}, sectors.Select(Function(x) Math.Round(CType(x.Shape, IPolyline).Length, 6)))
+            Dim breaks = Features("AssignmentBreak")
+            Dim corners = breaks.Select(Function(b) CType(b.Shape, IPoint)).Select(Function(p) $"{p.X - X0:0},{Y1 - p.Y:0}").OrderBy(Function(x) x)
+            Assert.Equal({"100,100", "300,100"}, corners)
+            Assert.All(breaks, Sub(x) Assert.Equal(2, CInt(Value(x, "BreakType"))))
+        End Using
+    End Sub
+
     ' ---------------------------------------------------------------- helpers
 
     ''' <summary>A layer of a class in a new personal geodatabase, in the incident's spatial reference, added to the map.</summary>
