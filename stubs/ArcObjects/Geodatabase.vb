@@ -2201,7 +2201,8 @@ Namespace ESRI.ArcGIS.Geodatabase
             SyncLock sOpen
                 Dim ws As Workspace = Nothing
                 If Not sOpen.TryGetValue(key, ws) Then
-                    ws = New Workspace(FileName, Kind, Me)
+                    ' The folder's path without the separator it may end with ("...\ShapeTemplates\").
+                    ws = New Workspace(key, Kind, Me)
                     ws.Load()
                     sOpen(key) = ws
                 End If

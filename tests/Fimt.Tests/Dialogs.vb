@@ -31,7 +31,14 @@ Public NotInheritable Class Dialogs
         m_answers.Enqueue(New KeyValuePair(Of Func(Of Form, Boolean), Action(Of Form))(AddressOf IsMessageBox,
             Sub(f)
                 Messages.Add(f.Text & ": " & MessageText(f))
-                AllControls(f).OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = button).PerformClick()
+                ' A message box without that button (an error's Yes/No, say) is noted and closed.
+                Dim answer = AllControls(f).OfType(Of Button)().FirstOrDefault(Function(b) b.Text.Replace("&", "") = button)
+                If answer Is Nothing Then
+                    Unexpected.Add(f.Text & ": " & MessageText(f))
+                    f.Close()
+                Else
+                    answer.PerformClick()
+                End If
             End Sub))
         Return Me
     End Function

@@ -90,6 +90,29 @@ Public Class IncidentDataTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub ExportToShapeWritesCodedValuesAsNamesAndCodes()
+        Dim ws = EditIncident()
+        Dim folder = NewFolder()
+        Try
+            Dim types = CType(CType(ws, IWorkspaceDomains).DomainByName("FIMTFirelineType"), ICodedValueDomain)
+            AddFeature(ws, "Fireline", Line(500000, 4427000, 501000, 4427000), "Label", "north", "FLType", types.Value(1))
+            ' The second row's label stays empty: it must not take the first row's.
+            AddFeature(ws, "Fireline", Line(500000, 4428000, 501000, 4428000))
+            Dim answers = New Dialogs().Answer("Destination Folder (choose a top-level folder)", Sub(f) Fill(f, folder)).Message("OK")
+            Click("cmdExportToShape", answers)
+            Assert.StartsWith("1 Shape files were written", answers.Messages.Single().Split({": "}, 2, StringSplitOptions.None)(1))
+            Dim name = IO.Path.GetFileNameWithoutExtension(IO.Directory.GetFiles(folder, "*_Line_Fireline_*.shp").Single())
+            Dim shapes = CType(New ESRI.ArcGIS.DataSourcesFile.ShapefileWorkspaceFactory().OpenFromFile(folder, 0), IFeatureWorkspace)
+            Dim lines = RowsOf(shapes, name)
+            Assert.Equal({"north", ""}, lines.Select(Function(r) If(IsDBNull(r("Label")), "", CStr(r("Label")).Trim())))
+            Assert.Equal(types.Name(1), lines(0)("FLType"))
+            Assert.Equal(CInt(types.Value(1)), CInt(lines(0)("FLTypeCd")))
+        Finally
+            App.Editor.StopEditing(True)
+        End Try
+    End Sub
+
     ' ------------------------------------------------------------------ helpers
 
     Private Shared Function NewFolder() As String
@@ -171,6 +194,14 @@ Public Class IncidentDataTests
         Dim p As IPoint = New PointClass()
         p.PutCoords(x, y)
         Return p
+    End Function
+
+    Private Shared Function Line(ByVal x1 As Double, ByVal y1 As Double, ByVal x2 As Double, ByVal y2 As Double) As IPolyline
+        Dim l As ILine = New LineClass()
+        l.PutCoords(XY(x1, y1), XY(x2, y2))
+        Dim result As ISegmentCollection = New PolylineClass()
+        result.AddSegment(l)
+        Return CType(result, IPolyline)
     End Function
 
     ''' <summary>A square polygon of the side, from its lower left corner.</summary>
