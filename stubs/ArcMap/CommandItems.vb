@@ -45,14 +45,11 @@ Public Class CommandItem
         End Get
     End Property
 
-    ''' <summary>A tool becomes the current tool; a command runs its OnClick.</summary>
+    ''' <summary>A tool becomes the current tool; then its OnClick runs, as a command's does.</summary>
     Public Sub Execute() Implements ICommandItem.Execute
         If Not Command.Enabled Then Exit Sub
-        If Tool IsNot Nothing Then
-            m_app.CurrentTool = Me
-        Else
-            Command.OnClick()
-        End If
+        If Tool IsNot Nothing Then m_app.CurrentTool = Me
+        Command.OnClick()
     End Sub
 
 End Class
@@ -101,7 +98,7 @@ End Class
 ''' editor's sketch tool, File Save.
 ''' </summary>
 Public MustInherit Class HostCommand
-    Implements ICommand, ITool
+    Implements ICommand
 
     Protected ReadOnly m_app As MxApplication
 
@@ -152,6 +149,17 @@ Public MustInherit Class HostCommand
             Return Caption
         End Get
     End Property
+
+End Class
+
+''' <summary>A host command that is a tool: it becomes the current tool and gets the view's mouse and keys.</summary>
+Public MustInherit Class HostTool
+    Inherits HostCommand
+    Implements ITool
+
+    Protected Sub New(ByVal application As MxApplication)
+        MyBase.New(application)
+    End Sub
 
     Public ReadOnly Property Cursor() As Integer Implements ITool.Cursor
         Get
@@ -217,7 +225,7 @@ End Class
 ''' double-click finishes it; enabled in an edit session.
 ''' </summary>
 Public Class SketchTool
-    Inherits HostCommand
+    Inherits HostTool
 
     Public Const ID As String = "{B479F48A-199D-11D1-9646-0000F8037368}"
 
@@ -274,7 +282,7 @@ End Class
 ''' map's feature selection and, while editing, the editor's edit selection.
 ''' </summary>
 Public Class SelectFeaturesTool
-    Inherits HostCommand
+    Inherits HostTool
 
     Public Const ID As String = "Host_SelectFeatures"
 

@@ -1,0 +1,439 @@
+Imports System.Windows.Forms
+Imports ESRI.ArcGIS.Carto
+Imports ESRI.ArcGIS.Geodatabase
+Imports ESRI.ArcGIS.Geometry
+
+''' <summary>
+''' The editing tools run from the host's toolbar inside an edit session on a new incident (UTM
+''' zone 13N): copies, joins, splits, sector merges, measures and the perimeter sync. The data
+''' view shows 800 x 600 m from (500000, 4427000) on 800 x 600 pixels: pixel (x, y) is the map
+''' point (500000 + x, 4427600 - y).
+''' </summary>
+Public Class EditingToolsTests
+
+    Private Const X0 As Double = 500000
+    Private Const Y1 As Double = 4427600
+
+    ' ---------------------------------------------------------------- measures and perimeter sync
+
+    <Fact>
+    Public Sub MeasuresAreFilledWhenFeaturesAreCreatedAndChanged()
+        Using guard = Editing()
+            Dim perim = Add("FirePerimeter", Square(500000, 4427000, 1000))
+            ' 1000 m x 1000 m in UTM is 1000.8 m2 x 1000 on the ground: 100.08 ha, 247.36 acres
+            ' (4046 m2 an acre), fire class D (100 to 300 acres).
+            Assert.Equal(247.36, CDbl(Value(perim, "AutoAcres")), 2)
+            Assert.Equal(100.08, CDbl(Value(perim, "AutoHectares")), 2)
+            Assert.Equal(4, CInt(Value(perim, "FireClass")))
+            Dim pt = Add("FirePoint", XY(500000, 4427757.22))
+            Assert.Equal(40.0, CDbl(Value(pt, "AutoLatitude")), 6)
+            Assert.Equal(-105.0, CDbl(Value(pt, "AutoLongitude")), 6)
+            Dim fl = Add("FireLine", Path(XY(500000, 4427000), XY(500000, 4428000)))
+            Assert.Equal(1000.4, CDbl(Value(fl, "AutoMeters")), 2)
+            Change(fl, Path(XY(500000, 4427000), XY(500000, 4427500)))
+            Assert.Equal(500.2, CDbl(Value(fl, "AutoMeters")), 2)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PerimeterEditsCarryItsSectorAlong()
+        Using guard = Editing()
+            AddPerimeter(Pt(100, 100), Pt(500, 100), Pt(500, 500), Pt(100, 500))
+            ' Moved 50 m east: the sector moves with it; the perimeter is stamped.
+            Dim perim = Features("FirePerimeter").Single()
+            Dim moved = CType(perim.ShapeCopy, ITransform2D)
+            moved.Move(50, 0)
+            Change(perim, CType(moved, IGeometry))
+            Dim sector = Features("PerimeterSector").Single()
+            Assert.Equal(X0 + 150, sector.Shape.Envelope.XMin, 6)
+            Assert.Equal(Today, CDate(Value(Features("FirePerimeter").Single(), "CaptureDate")))
+            Assert.Matches("^\d{4}$", CStr(Value(Features("FirePerimeter").Single(), "CaptureTime")))
+            ' Its north-east corner pulled 100 m north: the sector follows the new outline.
+            perim = Features("FirePerimeter").Single()
+            Dim reshaped = Segments(New PolygonClass(), {Px(150, 100), Px(550, 0), Px(550, 500), Px(150, 500), Px(150, 100)})
+            Change(perim, CType(reshaped, IGeometry))
+            Dim boundary = CType(CType(reshaped, ITopologicalOperator).Boundary, IPolyline)
+            sector = Features("PerimeterSector").Single()
+            Assert.Equal(boundary.Length, CType(sector.Shape, IPolyline).Length, 6)
+            ' Deleted: its sector goes too.
+            App.Editor.StartOperation()
+            Features("FirePerimeter").Single().Delete()
+            App.Editor.StopOperation("Delete")
+            Assert.Empty(Features("PerimeterSector"))
+        End Using
+    End Sub
+
+    ' ---------------------------------------------------------------- copies
+
+    <Fact>
+    Public Sub CopyToFirelinesFromAnotherLayerAndFromAnIncidentCopy()
+        Using guard = Editing()
+            Dim roads = OtherLayer("Roads", Path(Px(100, 100), Px(300, 100)), Path(Px(100, 200), Px(300, 200)))
+            SelectFeatures(roads, Features(roads).ToArray())
+            Dim answers As New Dialogs()
+            answers.Answer("Copy to Firelines",
+                Sub(f)
+                    Dialogs.Ctl(Of TextBox)(f, "txtLabel").Text = "Dozer"
+                    Dialogs.Press(f, "cmdOK")
+                End Sub).Message("OK")
+            Click("cmdCopyToFireLines", answers)
+            Assert.Contains("2 Feature(s) copied", answers.Messages.Single())
+            Dim lines = Features("FireLine")
+            Assert.Equal({"Dozer", "Dozer"}, lines.Select(Function(l) CStr(Value(l, "Label"))))
+            Assert.Equal(200.0, CType(lines(0).Shape, IPolyline).Length, 6)
+            ' The incident's own class in a copy of its geodatabase is in its own format: attributes go across.
+            Dim copy = FimtCopy("Fireline")
+            SelectFeatures(copy, Features(copy)(0))
+            answers = New Dialogs().Message("OK")
+            Click("cmdCopyToFireLines", answers)
+            Assert.Contains("are in FIMT Format", answers.Messages.Single())
+            Dim copied = Features("FireLine").Last()
+            Assert.Equal(3, copied.OID)
+            Assert.Equal("Dozer", Value(copied, "Label"))
+            Assert.Equal(200.0, CType(copied.Shape, IPolyline).Length, 6)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CopyToFirePolygonAddsASectorPerRing()
+        Using guard = Editing()
+            Dim burns = OtherLayer("Burns", Square(X0 + 100, Y1 - 500, 400))
+            SelectFeatures(burns, Features(burns).Single())
+            Click("cmdCopyToFirePerimeter", New Dialogs().Answer("Fire Perimeter Attributes",
+                Sub(f)
+                    Dialogs.Ctl(Of TextBox)(f, "txtLabel").Text = "Burn 1"
+                    Dialogs.Press(f, "cmdOk")
+                End Sub))
+            Dim perim = Features("FirePerimeter").Single()
+            Assert.Equal("Burn 1", Value(perim, "Label"))
+            Assert.Equal(160000.0, CType(perim.Shape, IArea).Area, 3)
+            Dim sector = Features("PerimeterSector").Single()
+            Assert.Equal(perim.OID, CInt(Value(sector, "PerimeterID")))
+            Assert.Equal(1600.0, CType(sector.Shape, IPolyline).Length, 6)
+            ' From a copy of the incident: the polygon and its attributes come across.
+            Dim copy = FimtCopy("FirePolygon")
+            SelectFeatures(copy, Features(copy).Single())
+            Click("cmdCopyToFirePerimeter", New Dialogs().Answer("Fire Perimeter Attributes", Sub(f) Dialogs.Press(f, "cmdOk")))
+            Assert.Equal({"Burn 1", "Burn 1"}, Features("FirePerimeter").Select(Function(x) CStr(Value(x, "Label"))))
+            Assert.Equal(2, Features("PerimeterSector").Count)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CopyToFirepointsFromAnotherLayerAndFromAnIncidentCopy()
+        Using guard = Editing()
+            Dim wells = OtherLayer("Wells", Px(100, 100), Px(200, 100))
+            SelectFeatures(wells, Features(wells).ToArray())
+            Dim answers = New Dialogs().Answer("Fire Point Attributes",
+                Sub(f)
+                    Dialogs.Ctl(Of TextBox)(f, "TextBox0_PointLabel").Text = "Well"
+                    Dialogs.Press(f, "cmdOK")
+                End Sub).Message("OK")
+            Click("cmdCopyToFirePoints", answers)
+            Assert.Contains("2 feature(s) copied", answers.Messages.Single())
+            Dim points = Features("FirePoint")
+            Assert.Equal({"Well", "Well"}, points.Select(Function(x) CStr(Value(x, "Label"))))
+            Assert.Equal(X0 + 200, CType(points(1).Shape, IPoint).X, 6)
+            Dim copy = FimtCopy("Firepoint")
+            SelectFeatures(copy, Features(copy)(0))
+            answers = New Dialogs().Message("OK")
+            Click("cmdCopyToFirePoints", answers)
+            Assert.Contains("are in FIMT Format", answers.Messages.Single())
+            Assert.Equal("Well", Value(Features("FirePoint").Last(), "Label"))
+            Assert.Equal(3, Features("FirePoint").Count)
+        End Using
+    End Sub
+
+    ' ---------------------------------------------------------------- joins, merges, splits
+
+    <Fact>
+    Public Sub JoinFirelinesMakesOneLineOfContiguousOnes()
+        Using guard = Editing()
+            Dim a = Add("FireLine", Path(Px(100, 100), Px(300, 100)))
+            Dim b = Add("FireLine", Path(Px(300, 100), Px(300, 300)))
+            SelectFeatures(Layer("FireLine"), a, b)
+            Click("cmdJoinFireLines", New Dialogs().Answer("Join Firelines",
+                Sub(f)
+                    Dialogs.Ctl(Of TextBox)(f, "txtLabel").Text = "Joined"
+                    Dialogs.Press(f, "cmdOK")
+                End Sub))
+            Dim joined = Features("FireLine").Single()
+            Assert.Equal("Joined", Value(joined, "Label"))
+            Assert.Equal(400.0, CType(joined.Shape, IPolyline).Length, 6)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub JoinFirelinesRefusesLinesThatDoNotMeet()
+        Using guard = Editing()
+            Dim a = Add("FireLine", Path(Px(100, 100), Px(300, 100)))
+            Dim b = Add("FireLine", Path(Px(301, 100), Px(300, 300)))
+            SelectFeatures(Layer("FireLine"), a, b)
+            Dim answers = New Dialogs().Message("OK")
+            Click("cmdJoinFireLines", answers)
+            Assert.Contains("not" & vbLf & "contiguous", answers.Messages.Single().Replace(vbCr, ""))
+            Assert.Equal(2, Features("FireLine").Count)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PerimeterToLineWritesTheOutlineIntoTheChosenLayer()
+        Using guard = Editing()
+            Dim perim = Add("FirePerimeter", Square(X0 + 100, Y1 - 500, 400))
+            SelectFeatures(Layer("FirePerimeter"), perim)
+            Click("cmdPerimeterToLine", New Dialogs().Answer("Fire Perimeter to Line",
+                Sub(f)
+                    Dim list = Dialogs.Ctl(Of ListBox)(f, "lstCurrentLayers")
+                    list.SelectedIndex = list.FindStringExact(Layer("FireLine").Name)
+                    Dialogs.Press(f, "cmdOK")
+                End Sub))
+            Dim line = Features("FireLine").Single()
+            Assert.Equal(1600.0, CType(line.Shape, IPolyline).Length, 6)
+            Assert.True(CType(line.Shape, IRelationalOperator).Equals(CType(perim.Shape, ITopologicalOperator).Boundary))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SplitFirelineCutsItWhereTheDrawnLineCrosses()
+        Using guard = Editing()
+            Add("FireLine", Path(Px(100, 100), Px(500, 100)), "Label", "Line A")
+            Click("toolSplitFireLines")
+            Clicks(New Dialogs().Answer("Split Fireline", Sub(f) Dialogs.Press(f, "cmdOK")), False, Pt(200, 50), Pt(200, 150))
+            Dim lengths = Features("FireLine").Select(Function(l) CType(l.Shape, IPolyline).Length).OrderBy(Function(x) x)
+            Assert.Equal({100.0, 300.0}, lengths.Select(Function(x) Math.Round(x, 6)))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SplitAssignmentLineOfOneAssignmentIsDissolvedAgain()
+        Using guard = Editing()
+            AddPerimeter(Pt(100, 100), Pt(500, 100), Pt(500, 500), Pt(100, 500))
+            Click("toolSplitSectorLine")
+            Clicks(New Dialogs().Answer("Split Assignment Line", Sub(f) Dialogs.Press(f, "cmdOK")), False, Pt(300, 50), Pt(300, 150))
+            ' Both parts keep the sector's assignment, so the dissolve joins them and no break is made.
+            Dim sector = Features("PerimeterSector").Single()
+            Assert.Equal(1600.0, CType(sector.Shape, IPolyline).Length, 6)
+            Assert.Empty(Features("AssignmentBreak"))
+        End Using
+    End Sub
+
+    ' ---------------------------------------------------------------- helpers
+
+    ''' <summary>A layer of a class in a new personal geodatabase, in the incident's spatial reference, added to the map.</summary>
+    Private Shared Function OtherLayer(ByVal name As String, ParamArray shapes() As IGeometry) As IFeatureLayer
+        Dim dir = IO.Path.Combine(IO.Path.GetTempPath(), "other_" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        IO.Directory.CreateDirectory(dir)
+        Dim factory As IWorkspaceFactory = New ESRI.ArcGIS.DataSourcesGDB.AccessWorkspaceFactory()
+        factory.Create(dir, "other.mdb", Nothing, 0)
+        Dim ws = factory.OpenFromFile(IO.Path.Combine(dir, "other.mdb"), 0)
+        Dim sr = CType(Layer("FirePerimeter").FeatureClass, IGeoDataset).SpatialReference
+        Dim fields As IFieldsEdit = New FieldsClass()
+        Dim oid As IFieldEdit = New FieldClass()
+        oid.Name = "OBJECTID"
+        oid.Type = esriFieldType.esriFieldTypeOID
+        fields.AddField(oid)
+        Dim def As IGeometryDefEdit = New GeometryDefClass()
+        def.GeometryType = shapes(0).GeometryType
+        def.SpatialReference = sr
+        Dim shape As IFieldEdit = New FieldClass()
+        shape.Name = "SHAPE"
+        shape.Type = esriFieldType.esriFieldTypeGeometry
+        shape.GeometryDef = def
+        fields.AddField(shape)
+        Dim fc As IFeatureClass = CObj(ws).CreateFeatureClass(name, fields, Nothing, Nothing, esriFeatureType.esriFTSimple, "SHAPE", "")
+        For Each g In shapes
+            g.SpatialReference = sr
+            Dim f = fc.CreateFeature()
+            f.Shape = g
+            f.Store()
+        Next
+        Return AddLayer(fc)
+    End Function
+
+    ''' <summary>The class of a copy of the incident's geodatabase (edits saved first), as a layer added to the map.</summary>
+    Private Shared Function FimtCopy(ByVal className As String) As IFeatureLayer
+        App.Editor.SaveEdits()
+        Dim source = CType(App.Editor.EditWorkspace, IWorkspace).PathName
+        Dim dir = IO.Path.Combine(IO.Path.GetTempPath(), "copy_" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        IO.Directory.CreateDirectory(dir)
+        Dim target = IO.Path.Combine(dir, "copy.mdb")
+        IO.File.Copy(source, target)
+        Dim ws As IFeatureWorkspace = New ESRI.ArcGIS.DataSourcesGDB.AccessWorkspaceFactory().OpenFromFile(target, 0)
+        Return AddLayer(ws.OpenFeatureClass(className))
+    End Function
+
+    Private Shared Function AddLayer(ByVal fc As IFeatureClass) As IFeatureLayer
+        Dim fl As IFeatureLayer = New FeatureLayerClass()
+        fl.FeatureClass = fc
+        fl.Name = fc.AliasName
+        App.MxDocument.FocusMap.AddLayer(fl)
+        Return fl
+    End Function
+
+    ''' <summary>
+    ''' A new incident with an edit session started by Edit Incident; disposing the session stops
+    ''' editing and fails the test when a message box opened that no answer awaited.
+    ''' </summary>
+    Private Shared Function Editing() As Session
+        StopEditing()
+        ' The incidents of earlier tests lie on the same ground: they leave the map first.
+        Dim map As IMap = App.MxDocument.FocusMap
+        While map.LayerCount > 0
+            map.DeleteLayer(map.Layer(0))
+        End While
+        NewIncident()
+        Click("cmdEditIncident")
+        Assert.Equal(ESRI.ArcGIS.Editor.esriEditState.esriStateEditing, App.Editor.EditState)
+        Dim t = CType(App.Display.DisplayTransformation, ESRI.ArcGIS.Display.DisplayTransformation)
+        t.DeviceWidth = 800 : t.DeviceHeight = 600
+        t.BoundsXMin = X0 : t.BoundsXMax = X0 + 800
+        t.BoundsYMin = Y1 - 600 : t.BoundsYMax = Y1
+        Return New Session()
+    End Function
+
+    Private NotInheritable Class Session
+        Implements IDisposable
+        Public ReadOnly Guard As New Dialogs()
+        Public Sub Dispose() Implements IDisposable.Dispose
+            Application.DoEvents()
+            Guard.Dispose()
+            StopEditing()
+            Assert.Empty(Guard.Unexpected)
+        End Sub
+    End Class
+
+    Private Shared Sub StopEditing()
+        App.Editor.StopEditing(True)
+        App.CurrentTool = Nothing
+    End Sub
+
+    ''' <summary>The incident's layer of this key.</summary>
+    Private Shared Function Layer(ByVal key As String) As IFeatureLayer
+        Return Fimt.modCom_Mx.GetFIMTLayerInfo(App, key).CurrentLayer
+    End Function
+
+    ''' <summary>Stores a new feature of the incident layer in an edit operation.</summary>
+    Private Shared Function Add(ByVal key As String, ByVal shape As IGeometry, ParamArray values() As Object) As IFeature
+        Dim fc = Layer(key).FeatureClass
+        shape.SpatialReference = CType(fc, IGeoDataset).SpatialReference
+        App.Editor.StartOperation()
+        Dim f = fc.CreateFeature()
+        f.Shape = shape
+        For i = 0 To values.Length - 1 Step 2
+            f.Value(f.Fields.FindField(CStr(values(i)))) = values(i + 1)
+        Next
+        f.Store()
+        App.Editor.StopOperation("Add")
+        Return f
+    End Function
+
+    ''' <summary>Gives the feature a new shape and stores it in an edit operation.</summary>
+    Private Shared Sub Change(ByVal f As IFeature, ByVal shape As IGeometry)
+        shape.SpatialReference = f.Shape.SpatialReference
+        App.Editor.StartOperation()
+        f.Shape = shape
+        f.Store()
+        App.Editor.StopOperation("Change")
+    End Sub
+
+    Private Shared Function Value(ByVal f As IFeature, ByVal field As String) As Object
+        Return f.Value(f.Fields.FindField(field))
+    End Function
+
+    ''' <summary>The features of the incident layer of this key, in OID order.</summary>
+    Private Shared Function Features(ByVal key As String) As List(Of IFeature)
+        Return Features(Layer(key))
+    End Function
+
+    Private Shared Function Features(ByVal fl As IFeatureLayer) As List(Of IFeature)
+        Dim result As New List(Of IFeature)
+        Dim cursor = fl.FeatureClass.Search(Nothing, False)
+        Dim f = cursor.NextFeature()
+        While f IsNot Nothing
+            result.Add(f)
+            f = cursor.NextFeature()
+        End While
+        Return result
+    End Function
+
+    ''' <summary>Selects the features as the host's Select Features tool does.</summary>
+    Private Shared Sub SelectFeatures(ByVal layer As IFeatureLayer, ParamArray features() As IFeature)
+        Dim map = App.MxDocument.FocusMap
+        For Each fl In ArcMap.MapView.FeatureLayers(map)
+            CType(fl, IFeatureSelection).Clear()
+        Next
+        Dim sel = CType(layer, IFeatureSelection)
+        For Each f In features
+            sel.Add(f)
+        Next
+        sel.SelectionChanged()
+        CType(map, ISelectionEvents).SelectionChanged()
+        App.Editor.SelectionChanged()
+    End Sub
+
+    Private Shared Function XY(ByVal x As Double, ByVal y As Double) As IPoint
+        Dim p As IPoint = New PointClass()
+        p.PutCoords(x, y)
+        Return p
+    End Function
+
+    ''' <summary>A polyline through the points.</summary>
+    Private Shared Function Path(ParamArray points() As IPoint) As IPolyline
+        Return CType(Segments(New PolylineClass(), points), IPolyline)
+    End Function
+
+    ''' <summary>A square, clockwise from its lower left corner.</summary>
+    Private Shared Function Square(ByVal x As Double, ByVal y As Double, ByVal side As Double) As IPolygon
+        Return CType(Segments(New PolygonClass(), {XY(x, y), XY(x, y + side), XY(x + side, y + side), XY(x + side, y), XY(x, y)}), IPolygon)
+    End Function
+
+    Private Shared Function Segments(ByVal g As ISegmentCollection, ByVal points() As IPoint) As ISegmentCollection
+        For i = 1 To points.Length - 1
+            Dim l As ILine = New LineClass()
+            l.PutCoords(points(i - 1), points(i))
+            g.AddSegment(l)
+        Next
+        Return g
+    End Function
+
+    ''' <summary>The map point of the view's pixel.</summary>
+    Private Shared Function Px(ByVal x As Integer, ByVal y As Integer) As IPoint
+        Return XY(X0 + x, Y1 - y)
+    End Function
+
+    ''' <summary>
+    ''' Clicks the current tool at each pixel as a mouse does, then double-clicks the last one
+    ''' when asked (a sketch's end); answers the dialogs that open.
+    ''' </summary>
+    Private Shared Sub Clicks(ByVal dialogs As Dialogs, ByVal finish As Boolean, ParamArray pixels() As Drawing.Point)
+        Using dialogs
+            Dim tool = CType(App.CurrentTool, ArcMap.CommandItem).Tool
+            For Each p In pixels
+                tool.OnMouseMove(0, 0, p.X, p.Y)
+                tool.OnMouseDown(1, 0, p.X, p.Y)
+                tool.OnMouseUp(1, 0, p.X, p.Y)
+            Next
+            If finish Then
+                Dim last = pixels.Last()
+                tool.OnMouseDown(1, 0, last.X, last.Y)
+                tool.OnDblClick()
+                tool.OnMouseUp(1, 0, last.X, last.Y)
+            End If
+            Application.DoEvents()
+            Assert.True(dialogs.Unexpected.Count = 0, String.Join(vbLf, dialogs.Unexpected))
+            Assert.True(dialogs.Done, "not every dialog opened")
+        End Using
+    End Sub
+
+    Private Shared Function Pt(ByVal x As Integer, ByVal y As Integer) As Drawing.Point
+        Return New Drawing.Point(x, y)
+    End Function
+
+    ''' <summary>Draws a fire polygon (and its sector) with Create Fire Polygon's sketch.</summary>
+    Private Shared Function AddPerimeter(ParamArray pixels() As Drawing.Point) As IFeature
+        Click("cmdCreateFirePerimeter")
+        Clicks(New Dialogs().Answer("Fire Perimeter Attributes", Sub(f) Dialogs.Press(f, "cmdOk")), True, pixels)
+        Return Features("FirePerimeter").Last()
+    End Function
+
+End Class
