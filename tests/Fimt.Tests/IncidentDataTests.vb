@@ -113,7 +113,36 @@ Public Class IncidentDataTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub UpdateFireNameStampsNewFeaturesWhileOnAndAllOnItsButton()
+        Dim ws = EditIncident()
+        Try
+            Click("cmdUpdateFireName", New Dialogs().Answer("Update Fire Name and Number", Sub(f) Toggle(f, "chkAutoUpdate", False, "btnOk")))
+            Assert.False(Item("cmdUpdateFireName").Command.Checked)
+            Dim point = AddFeature(ws, "Firepoint", XY(500000, 4427000), "Fire_Name", "Old")
+            Assert.Equal("Old", point.Value(point.Fields.FindField("Fire_Name")))
+            Dim answers = New Dialogs().Answer("Update Fire Name and Number",
+                Sub(f)
+                    Dialogs.Press(f, "cmdUpdateFireNamesNumbers")
+                    Toggle(f, "chkAutoUpdate", True, "btnOk")
+                End Sub).Message("OK")
+            Click("cmdUpdateFireName", answers)
+            Dim stamped = RowsOf(ws, "Firepoint").Single()
+            Assert.Equal({"Ridge", "42", "U1"}, {stamped("Fire_Name"), stamped("Fire_Num"), stamped("Unit_ID")})
+            Dim fireline = AddFeature(ws, "Fireline", Line(500000, 4427000, 501000, 4427000))
+            Assert.Equal("Ridge", fireline.Value(fireline.Fields.FindField("Fire_Name")))
+        Finally
+            App.Editor.StopEditing(True)
+        End Try
+    End Sub
+
     ' ------------------------------------------------------------------ helpers
+
+    ''' <summary>Sets the form's check box and presses its button.</summary>
+    Private Shared Sub Toggle(ByVal f As Form, ByVal box As String, ByVal value As Boolean, ByVal button As String)
+        Dialogs.Ctl(Of CheckBox)(f, box).Checked = value
+        Dialogs.Press(f, button)
+    End Sub
 
     Private Shared Function NewFolder() As String
         Dim folder = IO.Path.Combine(IO.Path.GetTempPath(), "out_" & Guid.NewGuid().ToString("N").Substring(0, 8))
