@@ -136,7 +136,33 @@ Public Class IncidentDataTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub UpdateLayerMetadataWritesOnEditsWhileOnAndAllLayersOnItsButton()
+        Dim ws = EditIncident()
+        Try
+            Click("cmdUpdateLayerMetadata", New Dialogs().Answer("Update Layer Metadata", Sub(f) Toggle(f, "chkAutoUpdate", False, "btnOk")))
+            AddFeature(ws, "Firepoint", XY(500000, 4427000))
+            Assert.DoesNotContain("Ridge::U1::42", MetadataOf(ws, "Firepoint"))
+            Dim answers = New Dialogs().Answer("Update Layer Metadata",
+                Sub(f)
+                    Dialogs.Press(f, "cmdUpdateMetadata")
+                    Toggle(f, "chkAutoUpdate", True, "btnOk")
+                End Sub).Message("OK")
+            Click("cmdUpdateLayerMetadata", answers)
+            Assert.EndsWith("Metadata updated for 5 layers.", answers.Messages.Single())
+            Assert.Contains("<title>Ridge::U1::42</title>", MetadataOf(ws, "Firepoint"))
+            AddFeature(ws, "Fireline", Line(500000, 4427000, 501000, 4427000), "CaptureDate", New Date(2024, 8, 3), "CaptureTime", "1430")
+            Assert.Contains("<pubtime>1430</pubtime>", MetadataOf(ws, "Fireline"))
+        Finally
+            App.Editor.StopEditing(True)
+        End Try
+    End Sub
+
     ' ------------------------------------------------------------------ helpers
+
+    Private Shared Function MetadataOf(ByVal ws As IFeatureWorkspace, ByVal className As String) As String
+        Return CType(CType(ws.OpenFeatureClass(className), IMetadata).Metadata, ESRI.ArcGIS.esriSystem.XmlPropertySet).GetXml()
+    End Function
 
     ''' <summary>Sets the form's check box and presses its button.</summary>
     Private Shared Sub Toggle(ByVal f As Form, ByVal box As String, ByVal value As Boolean, ByVal button As String)
