@@ -158,6 +158,29 @@ Public Class IncidentDataTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub EditFeatureMetadataWritesEverySelectedFeature()
+        Dim ws = EditIncident()
+        Dim layer As IFeatureSelection = Nothing
+        Try
+            layer = CType(LayerOf(ws, "Firepoint"), IFeatureSelection)
+            layer.Add(AddFeature(ws, "Firepoint", XY(500000, 4427000)))
+            layer.Add(AddFeature(ws, "Firepoint", XY(500100, 4427000)))
+            Dim answers = New Dialogs().Answer("Feature-Level Metadata",
+                Sub(f)
+                    Dialogs.Ctl(Of TextBox)(f, "txtAgency").Text = "BLM"
+                    Dialogs.Ctl(Of TextBox)(f, "txtComments").Text = "walked"
+                    Dialogs.Press(f, "OK_Button")
+                End Sub).Message("OK")
+            Click("cmdEditFeatureMetadata", answers)
+            Assert.Contains("applied to all selected features", answers.Messages.Single())
+            Assert.All(RowsOf(ws, "Firepoint"), Sub(r) Assert.Equal({"BLM", "walked"}, {r("Agency"), r("Comments")}))
+        Finally
+            If layer IsNot Nothing Then layer.Clear()
+            App.Editor.StopEditing(True)
+        End Try
+    End Sub
+
     ' ------------------------------------------------------------------ helpers
 
     Private Shared Function MetadataOf(ByVal ws As IFeatureWorkspace, ByVal className As String) As String
