@@ -181,6 +181,37 @@ Public Class IncidentDataTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub ChangeLayoutPutsTheTemplatesPageOnTheDocumentsMap()
+        NewIncident()
+        Dim doc = App.MxDocument
+        Dim before = doc.PageLayout
+        doc.ActiveView = CType(before, IActiveView)
+        Dim listed As String() = Nothing
+        Try
+            Dim answers = New Dialogs().Answer("Change Layout Template",
+                Sub(f)
+                    Dim list = Dialogs.Ctl(Of ListBox)(f, "lstFiles")
+                    listed = list.Items.Cast(Of String)().ToArray()
+                    list.SelectedItem = listed.First(Function(n) n.EndsWith("Letter Landscape"))
+                    Dialogs.Press(f, "OK_Button")
+                End Sub)
+            Click("cmdChangeLayout", answers)
+            ' The form cuts the names at the last "\"; Mono lists "...\Templates\" files as
+            ' "...\Templates\/Letter_Landscape.mxd", so here each name keeps a leading "/".
+            Assert.Equal({"Letter Landscape", "Letter Portrait"}, listed.Select(Function(n) n.TrimStart("/"c)).OrderBy(Function(n) n))
+            Dim container = CType(doc.PageLayout, IGraphicsContainer)
+            Assert.NotSame(before, doc.PageLayout)
+            container.Reset()
+            Dim frame = CType(container.Next(), IMapFrame)
+            Assert.Same(doc.FocusMap, frame.Map)
+            Assert.Equal(10.0, CType(frame, IElement).Geometry.Envelope.Width)
+        Finally
+            doc.PageLayout = before
+            doc.ActiveView = CType(doc.FocusMap, IActiveView)
+        End Try
+    End Sub
+
     ' ------------------------------------------------------------------ helpers
 
     Private Shared Function MetadataOf(ByVal ws As IFeatureWorkspace, ByVal className As String) As String
