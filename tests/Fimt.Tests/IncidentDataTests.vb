@@ -212,6 +212,34 @@ Public Class IncidentDataTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub IncidentSymbolsLoadsTheBlackAndWhiteSetScalesItAndDropsUnusedValues()
+        Dim ws = EditIncident()
+        Try
+            AddFeature(ws, "AssignmentBreak", XY(500000, 4427000), "BreakType", 2)
+            AddFeature(ws, "Firepoint", XY(500000, 4427000), "PTType", 1)
+            Dim answers = New Dialogs().Answer("Symbols and Labels",
+                Sub(f)
+                    For Each button In {"cmdBW", "cmdIncreaseMarker", "cmdIncreaseLabel", "cmdBoldText", "cmdRemUnused", "cmdClose"}
+                        Dialogs.Press(f, button)
+                    Next
+                End Sub).Message("OK")
+            Click("cmdIncidentSymbols", answers)
+            Assert.Equal("76 76 76", ColorOf(CType(CType(LayerOf(ws, "Firepoint"), IGeoFeatureLayer).Renderer, IUniqueValueRenderer).Symbol("1")))
+            Dim breaks = CType(LayerOf(ws, "AssignmentBreak"), IGeoFeatureLayer)
+            Dim renderer = CType(breaks.Renderer, IUniqueValueRenderer)
+            Assert.Equal(1, renderer.ValueCount)
+            Assert.Equal(7.7, CType(renderer.Symbol("2"), IMarkerSymbol).Size, 6)
+            Dim labels As IAnnotateLayerProperties = Nothing
+            breaks.AnnotationProperties.QueryItem(0, labels, Nothing, Nothing)
+            Dim text = CType(labels, ILabelEngineLayerProperties).Symbol
+            Assert.Equal(8.8, text.Size, 6)
+            Assert.True(text.Font.Bold)
+        Finally
+            App.Editor.StopEditing(True)
+        End Try
+    End Sub
+
     ' ------------------------------------------------------------------ helpers
 
     Private Shared Function MetadataOf(ByVal ws As IFeatureWorkspace, ByVal className As String) As String
@@ -295,7 +323,7 @@ Public Class IncidentDataTests
     End Function
 
     Private Shared Function ColorOf(ByVal symbol As ISymbol) As String
-        Dim c As IRgbColor = CType(symbol, IFillSymbol).Color
+        Dim c As IRgbColor = CObj(symbol).Color
         Return c.Red & " " & c.Green & " " & c.Blue
     End Function
 
