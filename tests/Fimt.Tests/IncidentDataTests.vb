@@ -240,6 +240,27 @@ Public Class IncidentDataTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub MultiFieldLabelStacksTheCheckedFieldsOnTheChosenLayer()
+        Dim ws = CType(New AccessWorkspaceFactory().OpenFromFile(NewIncident(), 0), IFeatureWorkspace)
+        Dim answers = New Dialogs().Answer("Label Multiple Fields",
+            Sub(f)
+                Dialogs.Ctl(Of ComboBox)(f, "cmbLayers").SelectedItem = "Firepoint"
+                Dim fields = Dialogs.Ctl(Of CheckedListBox)(f, "lstFieldNames")
+                fields.SetItemChecked(fields.Items.IndexOf("Label"), True)
+                fields.SetItemChecked(fields.Items.IndexOf("PointName"), True)
+                Dialogs.Ctl(Of CheckBox)(f, "chkIncludeFieldNames").Checked = True
+                Dialogs.Press(f, "cmdLabel")
+                Dialogs.Press(f, "cmdClose")
+            End Sub)
+        Click("cmdMultiFieldLabel", answers)
+        Dim points = CType(LayerOf(ws, "Firepoint"), IGeoFeatureLayer)
+        Dim labels As IAnnotateLayerProperties = Nothing
+        points.AnnotationProperties.QueryItem(0, labels, Nothing, Nothing)
+        Assert.Equal("""Label"" &"": "" &[Label] & vbcrlf & ""PointName"" &"": "" &[PointName]", CType(labels, ILabelEngineLayerProperties).Expression)
+        Assert.True(points.DisplayAnnotation)
+    End Sub
+
     ' ------------------------------------------------------------------ helpers
 
     Private Shared Function MetadataOf(ByVal ws As IFeatureWorkspace, ByVal className As String) As String
