@@ -90,7 +90,188 @@ Public Class IncidentDataTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub ExportToShapeWritesCodedValuesAsNamesAndCodes()
+        Dim ws = EditIncident()
+        Dim folder = NewFolder()
+        Try
+            Dim types = CType(CType(ws, IWorkspaceDomains).DomainByName("FIMTFirelineType"), ICodedValueDomain)
+            AddFeature(ws, "Fireline", Line(500000, 4427000, 501000, 4427000), "Label", "north", "FLType", types.Value(1))
+            ' The second row's label stays empty: it must not take the first row's.
+            AddFeature(ws, "Fireline", Line(500000, 4428000, 501000, 4428000))
+            Dim answers = New Dialogs().Answer("Destination Folder (choose a top-level folder)", Sub(f) Fill(f, folder)).Message("OK")
+            Click("cmdExportToShape", answers)
+            Assert.StartsWith("1 Shape files were written", answers.Messages.Single().Split({": "}, 2, StringSplitOptions.None)(1))
+            Dim name = IO.Path.GetFileNameWithoutExtension(IO.Directory.GetFiles(folder, "*_Line_Fireline_*.shp").Single())
+            Dim shapes = CType(New ESRI.ArcGIS.DataSourcesFile.ShapefileWorkspaceFactory().OpenFromFile(folder, 0), IFeatureWorkspace)
+            Dim lines = RowsOf(shapes, name)
+            Assert.Equal({"north", ""}, lines.Select(Function(r) If(IsDBNull(r("Label")), "", CStr(r("Label")).Trim())))
+            Assert.Equal(types.Name(1), lines(0)("FLType"))
+            Assert.Equal(CInt(types.Value(1)), CInt(lines(0)("FLTypeCd")))
+        Finally
+            App.Editor.StopEditing(True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub UpdateFireNameStampsNewFeaturesWhileOnAndAllOnItsButton()
+        Dim ws = EditIncident()
+        Try
+            Click("cmdUpdateFireName", New Dialogs().Answer("Update Fire Name and Number", Sub(f) Toggle(f, "chkAutoUpdate", False, "btnOk")))
+            Assert.False(Item("cmdUpdateFireName").Command.Checked)
+            Dim point = AddFeature(ws, "Firepoint", XY(500000, 4427000), "Fire_Name", "Old")
+            Assert.Equal("Old", point.Value(point.Fields.FindField("Fire_Name")))
+            Dim answers = New Dialogs().Answer("Update Fire Name and Number",
+                Sub(f)
+                    Dialogs.Press(f, "cmdUpdateFireNamesNumbers")
+                    Toggle(f, "chkAutoUpdate", True, "btnOk")
+                End Sub).Message("OK")
+            Click("cmdUpdateFireName", answers)
+            Dim stamped = RowsOf(ws, "Firepoint").Single()
+            Assert.Equal({"Ridge", "42", "U1"}, {stamped("Fire_Name"), stamped("Fire_Num"), stamped("Unit_ID")})
+            Dim fireline = AddFeature(ws, "Fireline", Line(500000, 4427000, 501000, 4427000))
+            Assert.Equal("Ridge", fireline.Value(fireline.Fields.FindField("Fire_Name")))
+        Finally
+            App.Editor.StopEditing(True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub UpdateLayerMetadataWritesOnEditsWhileOnAndAllLayersOnItsButton()
+        Dim ws = EditIncident()
+        Try
+            Click("cmdUpdateLayerMetadata", New Dialogs().Answer("Update Layer Metadata", Sub(f) Toggle(f, "chkAutoUpdate", False, "btnOk")))
+            AddFeature(ws, "Firepoint", XY(500000, 4427000))
+            Assert.DoesNotContain("Ridge::U1::42", MetadataOf(ws, "Firepoint"))
+            Dim answers = New Dialogs().Answer("Update Layer Metadata",
+                Sub(f)
+                    Dialogs.Press(f, "cmdUpdateMetadata")
+                    Toggle(f, "chkAutoUpdate", True, "btnOk")
+                End Sub).Message("OK")
+            Click("cmdUpdateLayerMetadata", answers)
+            Assert.EndsWith("Metadata updated for 5 layers.", answers.Messages.Single())
+            Assert.Contains("<title>Ridge::U1::42</title>", MetadataOf(ws, "Firepoint"))
+            AddFeature(ws, "Fireline", Line(500000, 4427000, 501000, 4427000), "CaptureDate", New Date(2024, 8, 3), "CaptureTime", "1430")
+            Assert.Contains("<pubtime>1430</pubtime>", MetadataOf(ws, "Fireline"))
+        Finally
+            App.Editor.StopEditing(True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub EditFeatureMetadataWritesEverySelectedFeature()
+        Dim ws = EditIncident()
+        Dim layer As IFeatureSelection = Nothing
+        Try
+            layer = CType(LayerOf(ws, "Firepoint"), IFeatureSelection)
+            layer.Add(AddFeature(ws, "Firepoint", XY(500000, 4427000)))
+            layer.Add(AddFeature(ws, "Firepoint", XY(500100, 4427000)))
+            Dim answers = New Dialogs().Answer("Feature-Level Metadata",
+                Sub(f)
+                    Dialogs.Ctl(Of TextBox)(f, "txtAgency").Text = "BLM"
+                    Dialogs.Ctl(Of TextBox)(f, "txtComments").Text = "walked"
+                    Dialogs.Press(f, "OK_Button")
+                End Sub).Message("OK")
+            Click("cmdEditFeatureMetadata", answers)
+            Assert.Contains("applied to all selected features", answers.Messages.Single())
+            Assert.All(RowsOf(ws, "Firepoint"), Sub(r) Assert.Equal({"BLM", "walked"}, {r("Agency"), r("Comments")}))
+        Finally
+            If layer IsNot Nothing Then layer.Clear()
+            App.Editor.StopEditing(True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ChangeLayoutPutsTheTemplatesPageOnTheDocumentsMap()
+        NewIncident()
+        Dim doc = App.MxDocument
+        Dim before = doc.PageLayout
+        doc.ActiveView = CType(before, IActiveView)
+        Dim listed As String() = Nothing
+        Try
+            Dim answers = New Dialogs().Answer("Change Layout Template",
+                Sub(f)
+                    Dim list = Dialogs.Ctl(Of ListBox)(f, "lstFiles")
+                    listed = list.Items.Cast(Of String)().ToArray()
+                    list.SelectedItem = listed.First(Function(n) n.EndsWith("Letter Landscape"))
+                    Dialogs.Press(f, "OK_Button")
+                End Sub)
+            Click("cmdChangeLayout", answers)
+            ' The form cuts the names at the last "\"; Mono lists "...\Templates\" files as
+            ' "...\Templates\/Letter_Landscape.mxd", so here each name keeps a leading "/".
+            Assert.Equal({"Letter Landscape", "Letter Portrait"}, listed.Select(Function(n) n.TrimStart("/"c)).OrderBy(Function(n) n))
+            Dim container = CType(doc.PageLayout, IGraphicsContainer)
+            Assert.NotSame(before, doc.PageLayout)
+            container.Reset()
+            Dim frame = CType(container.Next(), IMapFrame)
+            Assert.Same(doc.FocusMap, frame.Map)
+            Assert.Equal(10.0, CType(frame, IElement).Geometry.Envelope.Width)
+        Finally
+            doc.PageLayout = before
+            doc.ActiveView = CType(doc.FocusMap, IActiveView)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub IncidentSymbolsLoadsTheBlackAndWhiteSetScalesItAndDropsUnusedValues()
+        Dim ws = EditIncident()
+        Try
+            AddFeature(ws, "AssignmentBreak", XY(500000, 4427000), "BreakType", 2)
+            AddFeature(ws, "Firepoint", XY(500000, 4427000), "PTType", 1)
+            Dim answers = New Dialogs().Answer("Symbols and Labels",
+                Sub(f)
+                    For Each button In {"cmdBW", "cmdIncreaseMarker", "cmdIncreaseLabel", "cmdBoldText", "cmdRemUnused", "cmdClose"}
+                        Dialogs.Press(f, button)
+                    Next
+                End Sub).Message("OK")
+            Click("cmdIncidentSymbols", answers)
+            Assert.Equal("76 76 76", ColorOf(CType(CType(LayerOf(ws, "Firepoint"), IGeoFeatureLayer).Renderer, IUniqueValueRenderer).Symbol("1")))
+            Dim breaks = CType(LayerOf(ws, "AssignmentBreak"), IGeoFeatureLayer)
+            Dim renderer = CType(breaks.Renderer, IUniqueValueRenderer)
+            Assert.Equal(1, renderer.ValueCount)
+            Assert.Equal(7.7, CType(renderer.Symbol("2"), IMarkerSymbol).Size, 6)
+            Dim labels As IAnnotateLayerProperties = Nothing
+            breaks.AnnotationProperties.QueryItem(0, labels, Nothing, Nothing)
+            Dim text = CType(labels, ILabelEngineLayerProperties).Symbol
+            Assert.Equal(8.8, text.Size, 6)
+            Assert.True(text.Font.Bold)
+        Finally
+            App.Editor.StopEditing(True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub MultiFieldLabelStacksTheCheckedFieldsOnTheChosenLayer()
+        Dim ws = CType(New AccessWorkspaceFactory().OpenFromFile(NewIncident(), 0), IFeatureWorkspace)
+        Dim answers = New Dialogs().Answer("Label Multiple Fields",
+            Sub(f)
+                Dialogs.Ctl(Of ComboBox)(f, "cmbLayers").SelectedItem = "Firepoint"
+                Dim fields = Dialogs.Ctl(Of CheckedListBox)(f, "lstFieldNames")
+                fields.SetItemChecked(fields.Items.IndexOf("Label"), True)
+                fields.SetItemChecked(fields.Items.IndexOf("PointName"), True)
+                Dialogs.Ctl(Of CheckBox)(f, "chkIncludeFieldNames").Checked = True
+                Dialogs.Press(f, "cmdLabel")
+                Dialogs.Press(f, "cmdClose")
+            End Sub)
+        Click("cmdMultiFieldLabel", answers)
+        Dim points = CType(LayerOf(ws, "Firepoint"), IGeoFeatureLayer)
+        Dim labels As IAnnotateLayerProperties = Nothing
+        points.AnnotationProperties.QueryItem(0, labels, Nothing, Nothing)
+        Assert.Equal("""Label"" &"": "" &[Label] & vbcrlf & ""PointName"" &"": "" &[PointName]", CType(labels, ILabelEngineLayerProperties).Expression)
+        Assert.True(points.DisplayAnnotation)
+    End Sub
+
     ' ------------------------------------------------------------------ helpers
+
+    Private Shared Function MetadataOf(ByVal ws As IFeatureWorkspace, ByVal className As String) As String
+        Return CType(CType(ws.OpenFeatureClass(className), IMetadata).Metadata, ESRI.ArcGIS.esriSystem.XmlPropertySet).GetXml()
+    End Function
+
+    ''' <summary>Sets the form's check box and presses its button.</summary>
+    Private Shared Sub Toggle(ByVal f As Form, ByVal box As String, ByVal value As Boolean, ByVal button As String)
+        Dialogs.Ctl(Of CheckBox)(f, box).Checked = value
+        Dialogs.Press(f, button)
+    End Sub
 
     Private Shared Function NewFolder() As String
         Dim folder = IO.Path.Combine(IO.Path.GetTempPath(), "out_" & Guid.NewGuid().ToString("N").Substring(0, 8))
@@ -163,7 +344,7 @@ Public Class IncidentDataTests
     End Function
 
     Private Shared Function ColorOf(ByVal symbol As ISymbol) As String
-        Dim c As IRgbColor = CType(symbol, IFillSymbol).Color
+        Dim c As IRgbColor = CObj(symbol).Color
         Return c.Red & " " & c.Green & " " & c.Blue
     End Function
 
@@ -171,6 +352,14 @@ Public Class IncidentDataTests
         Dim p As IPoint = New PointClass()
         p.PutCoords(x, y)
         Return p
+    End Function
+
+    Private Shared Function Line(ByVal x1 As Double, ByVal y1 As Double, ByVal x2 As Double, ByVal y2 As Double) As IPolyline
+        Dim l As ILine = New LineClass()
+        l.PutCoords(XY(x1, y1), XY(x2, y2))
+        Dim result As ISegmentCollection = New PolylineClass()
+        result.AddSegment(l)
+        Return CType(result, IPolyline)
     End Function
 
     ''' <summary>A square polygon of the side, from its lower left corner.</summary>
