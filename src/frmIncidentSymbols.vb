@@ -114,8 +114,7 @@ Friend Class frmIncidentSymbols
                         If pFClass.FeatureType = esriFeatureType.esriFTSimple Then
                             If Not pFLayer Is Nothing Then
                                 Dim ListBoxIndex As Integer
-                                ' GetCheckedLayers later looks items up by this display name, so
-                                ' the layer name must equal its dictionary key.
+                                ' GetCheckedLayers later finds the entry whose layer has this name.
                                 ListBoxIndex = lstLayerNames.Items.Add(pFLayer.Name)
                                 lstLayerNames.SetItemChecked(ListBoxIndex, True)
                             End If
@@ -473,10 +472,10 @@ Friend Class frmIncidentSymbols
                 LayerInfo = Nothing
                 layerName = lstLayerNames.Items(LyrIndex)
                 If lstLayerNames.GetItemChecked(LyrIndex) Then
-                    ' A historical item passes this test only when its full list name, Hist_ part
-                    ' included, is itself a dictionary key. Its symbols are then taken from the
-                    ' entry under the stripped name below.
-                    If mLayerDict.ContainsKey(layerName) Then
+                    ' Items are layer names (class aliases) and the dictionary is keyed by LayerKey,
+                    ' so the item is turned into the key of the entry that holds a layer of its name.
+                    layerName = (From item In mLayerDict Where (item.Value.CurrentLayer IsNot Nothing AndAlso item.Value.CurrentLayer.Name = layerName) OrElse (item.Value.CurrentHistLayer IsNot Nothing AndAlso item.Value.CurrentHistLayer.Name = layerName) Select item.Key).FirstOrDefault()
+                    If layerName IsNot Nothing AndAlso mLayerDict.ContainsKey(layerName) Then
                         ListBoxIndex = LyrIndex
                         If InStr(lstLayerNames.Items(LyrIndex).ToString, "Hist_", CompareMethod.Text) < 1 Then
                             LayerInfo = mLayerDict(layerName)
@@ -496,9 +495,6 @@ Friend Class frmIncidentSymbols
                             If HistLayerKey = "Fireline" Then
                                 HistLayerKey = "FireLine"
                             End If
-                            ' A missing key throws here. The catch returns Nothing, so one
-                            ' unmatched historical item leaves every checked layer unchanged for
-                            ' that click.
                             LayerInfo = mLayerDict(HistLayerKey)
                             If LayerInfo IsNot Nothing Then
                                 If LayerInfo.CurrentHistLayer IsNot Nothing Then

@@ -280,6 +280,8 @@ Public NotInheritable Class cmdMultiFieldLabel
                         ' Layers are looked up in the focus map by class name within the incident
                         ' workspace, not taken from the cached CurrentLayer.
                         pFeatureLayer = FindFIMTLayer(My.ArcMap.Document.FocusMap, clsFimt.ClassName, pIIncidentInfo.IncidentWorkspace)
+                        ' The combo also lists the history layers, found under the history class.
+                        If IsNothing(pFeatureLayer) OrElse pFeatureLayer.Name <> sCurrentLayerName Then pFeatureLayer = FindFIMTLayer(My.ArcMap.Document.FocusMap, clsFimt.HistoryClassName, pIIncidentInfo.IncidentWorkspace)
                         'not sure if ths is correct, just hedging
                         If IsNothing(pFeatureLayer) = False Then
                             ' Layers are matched by display name, so when two entries share a name
@@ -293,7 +295,7 @@ Public NotInheritable Class cmdMultiFieldLabel
                 End While
             End If
 
-            If bFoundLayer = False And IsNothing(pFeatureLayer) = True Then
+            If bFoundLayer = False Or IsNothing(pFeatureLayer) = True Then
                 MsgBox("did not find layer")
                 Exit Sub
             End If

@@ -225,7 +225,9 @@ Public Class IncidentDataTests
                     Next
                 End Sub).Message("OK")
             Click("cmdIncidentSymbols", answers)
-            Assert.Equal("76 76 76", ColorOf(CType(CType(LayerOf(ws, "Firepoint"), IGeoFeatureLayer).Renderer, IUniqueValueRenderer).Symbol("1")))
+            Dim spot = CType(CType(LayerOf(ws, "Firepoint"), IGeoFeatureLayer).Renderer, IUniqueValueRenderer).Symbol("1")
+            Assert.Equal("76 76 76", ColorOf(spot))
+            Assert.Equal(11.0, CType(spot, IMarkerSymbol).Size, 6)
             Dim breaks = CType(LayerOf(ws, "AssignmentBreak"), IGeoFeatureLayer)
             Dim renderer = CType(breaks.Renderer, IUniqueValueRenderer)
             Assert.Equal(1, renderer.ValueCount)
@@ -259,6 +261,25 @@ Public Class IncidentDataTests
         points.AnnotationProperties.QueryItem(0, labels, Nothing, Nothing)
         Assert.Equal("""Label"" &"": "" &[Label] & vbcrlf & ""PointName"" &"": "" &[PointName]", CType(labels, ILabelEngineLayerProperties).Expression)
         Assert.True(points.DisplayAnnotation)
+    End Sub
+
+    <Fact>
+    Public Sub MultiFieldLabelOnAHistoryLayerLabelsThatLayerOnly()
+        Dim ws = CType(New AccessWorkspaceFactory().OpenFromFile(NewIncident(), 0), IFeatureWorkspace)
+        Dim answers = New Dialogs().Answer("Label Multiple Fields",
+            Sub(f)
+                Dialogs.Ctl(Of ComboBox)(f, "cmbLayers").SelectedItem = "Hist_Firepoint"
+                Dim fields = Dialogs.Ctl(Of CheckedListBox)(f, "lstFieldNames")
+                fields.SetItemChecked(fields.Items.IndexOf("PointName"), True)
+                Dialogs.Press(f, "cmdLabel")
+                Dialogs.Press(f, "cmdClose")
+            End Sub)
+        Click("cmdMultiFieldLabel", answers)
+        Dim labels As IAnnotateLayerProperties = Nothing
+        CType(LayerOf(ws, "Hist_Firepoint"), IGeoFeatureLayer).AnnotationProperties.QueryItem(0, labels, Nothing, Nothing)
+        Assert.Equal("[PointName]", CType(labels, ILabelEngineLayerProperties).Expression)
+        CType(LayerOf(ws, "Firepoint"), IGeoFeatureLayer).AnnotationProperties.QueryItem(0, labels, Nothing, Nothing)
+        Assert.NotEqual("[PointName]", CType(labels, ILabelEngineLayerProperties).Expression)
     End Sub
 
     ' ------------------------------------------------------------------ helpers

@@ -236,4 +236,14 @@ Public Class IncidentSessionTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ShowExtensionLogHandsTheWrittenLogToTheSystem()
+        ' The log exists, so ShowLog hands its path to Process.Start. Mono opens no document by
+        ' its type (it runs the file itself and is refused), so the command shows its error box.
+        Dim answers = New Dialogs().Message("OK")
+        Click("cmdShowExtLog", answers)
+        Assert.StartsWith("Show Log: Show Log Error", answers.Messages.Single())
+        Assert.Contains("Process.Start", answers.Messages.Single())
+    End Sub
+
 End Class
