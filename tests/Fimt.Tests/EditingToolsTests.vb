@@ -334,9 +334,12 @@ Public Class EditingToolsTests
         StopEditing()
         ' The incidents of earlier tests lie on the same ground: they leave the map first.
         Dim map As IMap = App.MxDocument.FocusMap
-        While map.LayerCount > 0
-            map.DeleteLayer(map.Layer(0))
-        End While
+        ' Removing the active incident runs Switch Incident, whose dialog is closed unanswered.
+        Using switch As New Dialogs()
+            While map.LayerCount > 0
+                map.DeleteLayer(map.Layer(0))
+            End While
+        End Using
         NewIncident()
         Click("cmdEditIncident")
         Assert.Equal(ESRI.ArcGIS.Editor.esriEditState.esriStateEditing, App.Editor.EditState)
