@@ -7,6 +7,8 @@ Public Class IncidentTests
 
     <Fact>
     Public Sub NewIncidentWritesTheDatabaseAndAddsItsLayers()
+        ' The host's start sets the add-in's resource folder, so it comes first.
+        Dim unused = App
         Dim lastSr = Fimt.modResources.ResourceFolder & "LastSpatialRef.txt"
         Dim lastFormat = Fimt.modResources.ResourceFolder & "LastCoordFormat.txt"
         IO.File.Delete(lastSr)
