@@ -462,16 +462,4 @@ Public Class EditingTests
         Dialogs.Ctl(Of CheckBox)(f, box).CheckState = If(ticked, CheckState.Checked, CheckState.Unchecked)
     End Sub
 
-    ''' <summary>The rows of a class or table of the incident.</summary>
-    Private Shared Function Rows(ByVal ws As IFeatureWorkspace, ByVal name As String) As List(Of IRow)
-        Dim result As New List(Of IRow)
-        Dim cursor = ws.OpenTable(name).Search(Nothing, False)
-        Dim row = cursor.NextRow()
-        While row IsNot Nothing
-            result.Add(row)
-            row = cursor.NextRow()
-        End While
-        Return result
-    End Function
-
 End Class

@@ -28,9 +28,9 @@ Public Class EditingToolsTests
             Dim pt = Add("FirePoint", XY(500000, 4427757.22))
             Assert.Equal(40.0, CDbl(Value(pt, "AutoLatitude")), 6)
             Assert.Equal(-105.0, CDbl(Value(pt, "AutoLongitude")), 6)
-            Dim fl = Add("FireLine", Path(XY(500000, 4427000), XY(500000, 4428000)))
+            Dim fl = Add("FireLine", Shape(False, XY(500000, 4427000), XY(500000, 4428000)))
             Assert.Equal(1000.4, CDbl(Value(fl, "AutoMeters")), 2)
-            Change(fl, Path(XY(500000, 4427000), XY(500000, 4427500)))
+            Change(fl, Shape(False, XY(500000, 4427000), XY(500000, 4427500)))
             Assert.Equal(500.2, CDbl(Value(fl, "AutoMeters")), 2)
         End Using
     End Sub
@@ -50,7 +50,7 @@ Public Class EditingToolsTests
             Assert.Matches("^\d{4}$", CStr(Value(Features("FirePerimeter").Single(), "CaptureTime")))
             ' Its north-east corner pulled 100 m north: the sector follows the new outline.
             perim = Features("FirePerimeter").Single()
-            Dim reshaped = Segments(New PolygonClass(), {Px(150, 100), Px(550, 0), Px(550, 500), Px(150, 500), Px(150, 100)})
+            Dim reshaped = Shape(True, Px(150, 100), Px(550, 0), Px(550, 500), Px(150, 500))
             Change(perim, CType(reshaped, IGeometry))
             Dim boundary = CType(CType(reshaped, ITopologicalOperator).Boundary, IPolyline)
             sector = Features("PerimeterSector").Single()
@@ -68,7 +68,7 @@ Public Class EditingToolsTests
     <Fact>
     Public Sub CopyToFirelinesFromAnotherLayerAndFromAnIncidentCopy()
         Using guard = Editing()
-            Dim roads = OtherLayer("Roads", Path(Px(100, 100), Px(300, 100)), Path(Px(100, 200), Px(300, 200)))
+            Dim roads = OtherLayer("Roads", Shape(False, Px(100, 100), Px(300, 100)), Shape(False, Px(100, 200), Px(300, 200)))
             SelectFeatures(roads, Features(roads).ToArray())
             Dim answers As New Dialogs()
             answers.Answer("Copy to Firelines",
@@ -149,8 +149,8 @@ Public Class EditingToolsTests
     <Fact>
     Public Sub JoinFirelinesMakesOneLineOfContiguousOnes()
         Using guard = Editing()
-            Dim a = Add("FireLine", Path(Px(100, 100), Px(300, 100)))
-            Dim b = Add("FireLine", Path(Px(300, 100), Px(300, 300)))
+            Dim a = Add("FireLine", Shape(False, Px(100, 100), Px(300, 100)))
+            Dim b = Add("FireLine", Shape(False, Px(300, 100), Px(300, 300)))
             SelectFeatures(Layer("FireLine"), a, b)
             Click("cmdJoinFireLines", New Dialogs().Answer("Join Firelines",
                 Sub(f)
@@ -166,8 +166,8 @@ Public Class EditingToolsTests
     <Fact>
     Public Sub JoinFirelinesRefusesLinesThatDoNotMeet()
         Using guard = Editing()
-            Dim a = Add("FireLine", Path(Px(100, 100), Px(300, 100)))
-            Dim b = Add("FireLine", Path(Px(301, 100), Px(300, 300)))
+            Dim a = Add("FireLine", Shape(False, Px(100, 100), Px(300, 100)))
+            Dim b = Add("FireLine", Shape(False, Px(301, 100), Px(300, 300)))
             SelectFeatures(Layer("FireLine"), a, b)
             Dim answers = New Dialogs().Message("OK")
             Click("cmdJoinFireLines", answers)
@@ -196,7 +196,7 @@ Public Class EditingToolsTests
     <Fact>
     Public Sub SplitFirelineCutsItWhereTheDrawnLineCrosses()
         Using guard = Editing()
-            Add("FireLine", Path(Px(100, 100), Px(500, 100)), "Label", "Line A")
+            Add("FireLine", Shape(False, Px(100, 100), Px(500, 100)), "Label", "Line A")
             Click("toolSplitFireLines")
             Clicks(New Dialogs().Answer("Split Fireline", Sub(f) Dialogs.Press(f, "cmdOK")), False, Pt(200, 50), Pt(200, 150))
             Dim lengths = Features("FireLine").Select(Function(l) CType(l.Shape, IPolyline).Length).OrderBy(Function(x) x)
@@ -225,7 +225,7 @@ Public Class EditingToolsTests
             App.Editor.StartOperation()
             Features("PerimeterSector").Single().Delete()
             App.Editor.StopOperation("Delete")
-            Dim pieces = {Path(Px(100, 100), Px(500, 100)), Path(Px(500, 100), Px(500, 500)), Path(Px(500, 500), Px(100, 500), Px(100, 100))}
+            Dim pieces = {Shape(False, Px(100, 100), Px(500, 100)), Shape(False, Px(500, 100), Px(500, 500)), Shape(False, Px(500, 500), Px(100, 500), Px(100, 100))}
             For i = 0 To 2
                 Add("PerimeterSector", pieces(i), "PerimeterID", perim.OID, "ZoneID", "Unassigned", "BranchID", 0, "DivisionID", If(i = 1, 2, 1), "SectorID", 0)
             Next
@@ -429,31 +429,6 @@ Public Class EditingToolsTests
         CType(map, ISelectionEvents).SelectionChanged()
         App.Editor.SelectionChanged()
     End Sub
-
-    Private Shared Function XY(ByVal x As Double, ByVal y As Double) As IPoint
-        Dim p As IPoint = New PointClass()
-        p.PutCoords(x, y)
-        Return p
-    End Function
-
-    ''' <summary>A polyline through the points.</summary>
-    Private Shared Function Path(ParamArray points() As IPoint) As IPolyline
-        Return CType(Segments(New PolylineClass(), points), IPolyline)
-    End Function
-
-    ''' <summary>A square, clockwise from its lower left corner.</summary>
-    Private Shared Function Square(ByVal x As Double, ByVal y As Double, ByVal side As Double) As IPolygon
-        Return CType(Segments(New PolygonClass(), {XY(x, y), XY(x, y + side), XY(x + side, y + side), XY(x + side, y), XY(x, y)}), IPolygon)
-    End Function
-
-    Private Shared Function Segments(ByVal g As ISegmentCollection, ByVal points() As IPoint) As ISegmentCollection
-        For i = 1 To points.Length - 1
-            Dim l As ILine = New LineClass()
-            l.PutCoords(points(i - 1), points(i))
-            g.AddSegment(l)
-        Next
-        Return g
-    End Function
 
     ''' <summary>The map point of the view's pixel.</summary>
     Private Shared Function Px(ByVal x As Integer, ByVal y As Integer) As IPoint

@@ -64,7 +64,7 @@ Public Class IncidentDataTests
         Try
             Click("cmdCopyToDataframe")
             Assert.Equal("Ridge::U1::42", other.Layer(0).Name)
-            Assert.Contains("FirePolygon", LayersOf(other).Select(Function(l) l.Name))
+            Assert.Contains("FirePolygon", Layers(other).Select(Function(l) l.Name))
         Finally
             App.MxDocument.FocusMap = first
         End Try
@@ -96,9 +96,9 @@ Public Class IncidentDataTests
         Dim folder = NewFolder()
         Try
             Dim types = CType(CType(ws, IWorkspaceDomains).DomainByName("FIMTFirelineType"), ICodedValueDomain)
-            AddFeature(ws, "Fireline", Line(500000, 4427000, 501000, 4427000), "Label", "north", "FLType", types.Value(1))
+            AddFeature(ws, "Fireline", Shape(False, XY(500000, 4427000), XY(501000, 4427000)), "Label", "north", "FLType", types.Value(1))
             ' The second row's label stays empty: it must not take the first row's.
-            AddFeature(ws, "Fireline", Line(500000, 4428000, 501000, 4428000))
+            AddFeature(ws, "Fireline", Shape(False, XY(500000, 4428000), XY(501000, 4428000)))
             Dim answers = New Dialogs().Answer("Destination Folder (choose a top-level folder)", Sub(f) Fill(f, folder)).Message("OK")
             Click("cmdExportToShape", answers)
             Assert.StartsWith("1 Shape files were written", answers.Messages.Single().Split({": "}, 2, StringSplitOptions.None)(1))
@@ -129,7 +129,7 @@ Public Class IncidentDataTests
             Click("cmdUpdateFireName", answers)
             Dim stamped = RowsOf(ws, "Firepoint").Single()
             Assert.Equal({"Ridge", "42", "U1"}, {stamped("Fire_Name"), stamped("Fire_Num"), stamped("Unit_ID")})
-            Dim fireline = AddFeature(ws, "Fireline", Line(500000, 4427000, 501000, 4427000))
+            Dim fireline = AddFeature(ws, "Fireline", Shape(False, XY(500000, 4427000), XY(501000, 4427000)))
             Assert.Equal("Ridge", fireline.Value(fireline.Fields.FindField("Fire_Name")))
         Finally
             App.Editor.StopEditing(True)
@@ -151,7 +151,7 @@ Public Class IncidentDataTests
             Click("cmdUpdateLayerMetadata", answers)
             Assert.EndsWith("Metadata updated for 5 layers.", answers.Messages.Single())
             Assert.Contains("<title>Ridge::U1::42</title>", MetadataOf(ws, "Firepoint"))
-            AddFeature(ws, "Fireline", Line(500000, 4427000, 501000, 4427000), "CaptureDate", New Date(2024, 8, 3), "CaptureTime", "1430")
+            AddFeature(ws, "Fireline", Shape(False, XY(500000, 4427000), XY(501000, 4427000)), "CaptureDate", New Date(2024, 8, 3), "CaptureTime", "1430")
             Assert.Contains("<pubtime>1430</pubtime>", MetadataOf(ws, "Fireline"))
         Finally
             App.Editor.StopEditing(True)
@@ -294,12 +294,6 @@ Public Class IncidentDataTests
         Dialogs.Press(f, button)
     End Sub
 
-    Private Shared Function NewFolder() As String
-        Dim folder = IO.Path.Combine(IO.Path.GetTempPath(), "out_" & Guid.NewGuid().ToString("N").Substring(0, 8))
-        IO.Directory.CreateDirectory(folder)
-        Return folder
-    End Function
-
     ''' <summary>A new incident with an edit session on its geodatabase, as the host's Editor menu starts it.</summary>
     Private Shared Function EditIncident() As IFeatureWorkspace
         Dim ws = New AccessWorkspaceFactory().OpenFromFile(NewIncident(), 0)
@@ -320,79 +314,19 @@ Public Class IncidentDataTests
         Return f
     End Function
 
-    ''' <summary>Runs a step of a test's setup; fails on any message box or form it opens (an error the add-in shows).</summary>
-    Private Shared Sub Guarded(ByVal work As Action)
-        Using guard As New Dialogs()
-            work()
-            Assert.Empty(guard.Unexpected)
-        End Using
-    End Sub
-
     ''' <summary>The rows of a table as field name to value.</summary>
     Private Shared Function RowsOf(ByVal ws As IFeatureWorkspace, ByVal table As String) As List(Of Dictionary(Of String, Object))
-        Dim result As New List(Of Dictionary(Of String, Object))
-        Dim cursor = ws.OpenTable(table).Search(Nothing, False)
-        Dim row = cursor.NextRow()
-        While row IsNot Nothing
-            Dim values As New Dictionary(Of String, Object)
-            For i = 0 To row.Fields.FieldCount - 1
-                values(row.Fields.Field(i).Name) = row.Value(i)
-            Next
-            result.Add(values)
-            row = cursor.NextRow()
-        End While
-        Return result
+        Return Rows(ws, table).Select(Function(row) Enumerable.Range(0, row.Fields.FieldCount).ToDictionary(Function(i) row.Fields.Field(i).Name, Function(i) row.Value(i))).ToList()
     End Function
 
     ''' <summary>The focus map's layer of the class in this workspace.</summary>
     Private Shared Function LayerOf(ByVal ws As IFeatureWorkspace, ByVal className As String) As IFeatureLayer
-        Return LayersOf(App.MxDocument.FocusMap).OfType(Of IFeatureLayer)().First(Function(l) l.FeatureClass IsNot Nothing AndAlso CType(l.FeatureClass, IDataset).Name = className AndAlso CType(l.FeatureClass, IDataset).Workspace Is ws)
-    End Function
-
-    ''' <summary>The map's layers, those inside group layers too.</summary>
-    Private Shared Function LayersOf(ByVal map As IMap) As List(Of ILayer)
-        Dim all As New List(Of ILayer)
-        For i = 0 To map.LayerCount - 1
-            all.Add(map.Layer(i))
-        Next
-        Dim n = 0
-        While n < all.Count
-            Dim group = TryCast(all(n), ICompositeLayer)
-            If group IsNot Nothing Then all.AddRange(Enumerable.Range(0, group.Count).Select(Function(j) group.Layer(j)))
-            n += 1
-        End While
-        Return all
+        Return Layers().OfType(Of IFeatureLayer)().First(Function(l) l.FeatureClass IsNot Nothing AndAlso CType(l.FeatureClass, IDataset).Name = className AndAlso CType(l.FeatureClass, IDataset).Workspace Is ws)
     End Function
 
     Private Shared Function ColorOf(ByVal symbol As ISymbol) As String
         Dim c As IRgbColor = CObj(symbol).Color
         Return c.Red & " " & c.Green & " " & c.Blue
-    End Function
-
-    Private Shared Function XY(ByVal x As Double, ByVal y As Double) As IPoint
-        Dim p As IPoint = New PointClass()
-        p.PutCoords(x, y)
-        Return p
-    End Function
-
-    Private Shared Function Line(ByVal x1 As Double, ByVal y1 As Double, ByVal x2 As Double, ByVal y2 As Double) As IPolyline
-        Dim l As ILine = New LineClass()
-        l.PutCoords(XY(x1, y1), XY(x2, y2))
-        Dim result As ISegmentCollection = New PolylineClass()
-        result.AddSegment(l)
-        Return CType(result, IPolyline)
-    End Function
-
-    ''' <summary>A square polygon of the side, from its lower left corner.</summary>
-    Private Shared Function Square(ByVal x As Double, ByVal y As Double, ByVal side As Double) As IPolygon
-        Dim corners = {XY(x, y), XY(x, y + side), XY(x + side, y + side), XY(x + side, y)}
-        Dim ring As ISegmentCollection = New PolygonClass()
-        For i = 0 To 3
-            Dim l As ILine = New LineClass()
-            l.PutCoords(corners(i), corners((i + 1) Mod 4))
-            ring.AddSegment(l)
-        Next
-        Return CType(ring, IPolygon)
     End Function
 
 End Class

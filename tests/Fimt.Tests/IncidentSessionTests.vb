@@ -16,17 +16,6 @@ Public Class IncidentSessionTests
         End Get
     End Property
 
-    Private Shared Function Layers() As List(Of ILayer)
-        Dim found As New List(Of ILayer)
-        Dim all As IEnumLayer = App.MxDocument.FocusMap.Layers(Nothing, True)
-        Dim layer As ILayer = all.Next()
-        While layer IsNot Nothing
-            found.Add(layer)
-            layer = all.Next()
-        End While
-        Return found
-    End Function
-
     ''' <summary>The FIMT_IncidentInfo properties as written in the geodatabase's file.</summary>
     Private Shared Function SavedProps(ByVal gdbPath As String) As Dictionary(Of String, String)
         Dim ds As New DataSet()
@@ -34,30 +23,15 @@ Public Class IncidentSessionTests
         Return ds.Tables("FIMT_IncidentInfo").Rows.Cast(Of DataRow)().ToDictionary(Function(r) CStr(r("Property")), Function(r) If(IsDBNull(r("Prop_Value")), "", CStr(r("Prop_Value"))))
     End Function
 
-    ''' <summary>Runs a host action (the File menu, the table of contents), failing on any dialog it opens.</summary>
-    Private Shared Sub Host(ByVal action As Action)
-        Using watch As New Dialogs()
-            action()
-            Application.DoEvents()
-            Assert.Empty(watch.Unexpected)
-        End Using
-    End Sub
-
     ''' <summary>A new incident of this name (unit U1, number 42), made through New Incident.</summary>
     Private Shared Function Incident(ByVal name As String, Optional ByVal fileGdb As Boolean = False) As String
         Return NewIncident(fileGdb, Sub(f) Dialogs.Ctl(Of TextBox)(f, "txtIncName").Text = name)
     End Function
 
-    Private Shared Function NewFolder() As String
-        Dim folder = Path.Combine(Path.GetTempPath(), "incident_" & Guid.NewGuid().ToString("N").Substring(0, 8))
-        Directory.CreateDirectory(folder)
-        Return folder
-    End Function
-
     <Fact>
     Public Sub OpenedDocumentMakesItsIncidentActiveAndSnapsToFireline()
         Dim gdb = Incident("Mesa")
-        Host(AddressOf App.MxDocument.CreateNew)
+        Guarded(AddressOf App.MxDocument.CreateNew)
         Assert.Null(Info.IncidentWorkspace)
         Assert.Equal("", Info.IncidentName)
 
@@ -66,19 +40,19 @@ Public Class IncidentSessionTests
             "<GroupLayer name=""Mesa::U1::42""><FeatureLayer name=""Fireline"" workspace=""" & gdb & """ class=""FireLine"" />" &
             "<FeatureLayer name=""Fire Polygon"" workspace=""" & gdb & """ class=""FirePolygon"" /></GroupLayer>" &
             "</MapFrame></PageLayout></MapDocument>")
-        Host(Sub() App.MxDocument.Open(mxd))
+        Guarded(Sub() App.MxDocument.Open(mxd))
         Assert.Equal(gdb, Info.IncidentWorkspace.PathName)
         Assert.Equal("Mesa", Info.IncidentName)
         Dim fireline = CType(Layers().First(Function(l) l.Name = "Fireline"), IFeatureLayer)
         Assert.Same(fireline, Info.LayerDict.Values.First(Function(i) i.ClassName = "FireLine").CurrentLayer)
 
-        Host(Sub() App.Editor.StartEditing(Info.IncidentWorkspace))
+        Guarded(Sub() App.Editor.StartEditing(Info.IncidentWorkspace))
         Try
-            Host(Sub() App.Editor.SetCurrentLayer(fireline, 0))
+            Guarded(Sub() App.Editor.SetCurrentLayer(fireline, 0))
             Assert.Same(fireline.FeatureClass, CType(App.Editor.SnapAgents(0), ESRI.ArcGIS.Editor.IFeatureSnapAgent).FeatureClass)
             Assert.IsType(Of ESRI.ArcGIS.Editor.AnchorSnap)(App.Editor.SnapAgents(1))
         Finally
-            Host(Sub() App.Editor.StopEditing(False))
+            Guarded(Sub() App.Editor.StopEditing(False))
         End Try
     End Sub
 
@@ -89,15 +63,15 @@ Public Class IncidentSessionTests
         Dim first = App.MxDocument.FocusMap
         Dim other As New Map()
         App.MxDocument.Maps.Add(other)
-        Host(Sub() App.MxDocument.FocusMap = other)
+        Guarded(Sub() App.MxDocument.FocusMap = other)
         Assert.Null(polygon.CurrentLayer)
-        Host(Sub() App.MxDocument.FocusMap = first)
+        Guarded(Sub() App.MxDocument.FocusMap = first)
         Assert.NotNull(polygon.CurrentLayer)
     End Sub
 
     <Fact>
     Public Sub SwitchIncidentActivatesTheChosenOne()
-        Host(AddressOf App.MxDocument.CreateNew)
+        Guarded(AddressOf App.MxDocument.CreateNew)
         Dim alder = Incident("Alder")
         Incident("Birch")
         Assert.Equal("Birch", Info.IncidentName)
@@ -117,11 +91,11 @@ Public Class IncidentSessionTests
 
     <Fact>
     Public Sub RemovingTheActiveIncidentSwitchesToTheOneLeft()
-        Host(AddressOf App.MxDocument.CreateNew)
+        Guarded(AddressOf App.MxDocument.CreateNew)
         Dim cove = Incident("Cove")
         Incident("Dell")
         Dim map = App.MxDocument.FocusMap
-        Host(Sub() map.DeleteLayer(Layers().First(Function(l) l.Name = "Dell::U1::42")))
+        Guarded(Sub() map.DeleteLayer(Layers().First(Function(l) l.Name = "Dell::U1::42")))
         Assert.Equal(cove, Info.IncidentWorkspace.PathName)
         Assert.Equal("Cove", Info.IncidentName)
     End Sub
@@ -129,7 +103,7 @@ Public Class IncidentSessionTests
     <Fact>
     Public Sub OpenIncidentBrowsesToTheDatabaseAndLoadsItsLayers()
         Dim gdb = Incident("Ember", True)
-        Host(AddressOf App.MxDocument.CreateNew)
+        Guarded(AddressOf App.MxDocument.CreateNew)
         Dim answers As New Dialogs()
         answers.Answer("Open Incident Geodatabase",
             Sub(f)
@@ -162,7 +136,7 @@ Public Class IncidentSessionTests
         Try
             Assert.Same(Info.IncidentWorkspace, App.Editor.EditWorkspace)
         Finally
-            Host(Sub() App.Editor.StopEditing(False))
+            Guarded(Sub() App.Editor.StopEditing(False))
         End Try
     End Sub
 
@@ -174,7 +148,7 @@ Public Class IncidentSessionTests
         Try
             Dim table = CType(Info.IncidentWorkspace, IFeatureWorkspace).OpenTable("FIMT_IncidentInfo")
             Dim filter As New QueryFilter With {.WhereClause = "Property = 'EMAIL'"}
-            Host(Sub()
+            Guarded(Sub()
                      App.Editor.StartOperation()
                      table.Search(filter, False).NextRow().Delete()
                      App.Editor.StopOperation("Delete")
@@ -182,7 +156,7 @@ Public Class IncidentSessionTests
             answers.Message("Yes")
             Click("cmdStopEditIncident", answers)
         Finally
-            Host(Sub() App.Editor.StopEditing(False))
+            Guarded(Sub() App.Editor.StopEditing(False))
         End Try
         Assert.Contains("Save Incident edits?", answers.Messages.Single())
         Assert.False(SavedProps(gdb).ContainsKey("EMAIL"))

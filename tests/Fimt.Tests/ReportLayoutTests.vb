@@ -405,32 +405,7 @@ Public Class ReportLayoutTests
     End Function
 
     Private Shared Function Layer(ByVal name As String) As IFeatureLayer
-        Dim map As IMap = App.MxDocument.FocusMap
-        Dim layers = map.Layers(Nothing, True)
-        Dim l = layers.Next()
-        While l IsNot Nothing
-            If TypeOf l Is IFeatureLayer AndAlso CType(CType(l, IFeatureLayer).FeatureClass, IDataset).Name = name Then Return CType(l, IFeatureLayer)
-            l = layers.Next()
-        End While
-        Throw New InvalidOperationException("no layer of " & name)
-    End Function
-
-    Friend Shared Function XY(ByVal x As Double, ByVal y As Double) As IPoint
-        Dim p As IPoint = New PointClass()
-        p.PutCoords(x, y)
-        Return p
-    End Function
-
-    ''' <summary>A polyline through the points, or the polygon they ring.</summary>
-    Friend Shared Function Shape(ByVal polygon As Boolean, ParamArray points() As IPoint) As IGeometry
-        Dim g As ISegmentCollection = If(polygon, CType(New PolygonClass(), ISegmentCollection), New PolylineClass())
-        Dim last = If(polygon, points.Length - 1, points.Length - 2)
-        For i = 0 To last
-            Dim l As ILine = New LineClass()
-            l.PutCoords(points(i), points((i + 1) Mod points.Length))
-            g.AddSegment(l)
-        Next
-        Return CType(g, IGeometry)
+        Return Layers().OfType(Of IFeatureLayer)().First(Function(l) CType(l.FeatureClass, IDataset).Name = name)
     End Function
 
     ''' <summary>

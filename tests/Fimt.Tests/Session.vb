@@ -1,5 +1,8 @@
 Imports System.Windows.Forms
 Imports ArcMap
+Imports ESRI.ArcGIS.Carto
+Imports ESRI.ArcGIS.Geodatabase
+Imports ESRI.ArcGIS.Geometry
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
@@ -73,8 +76,7 @@ Public Module Session
     ''' in UTM zone 13N (NAD 1983), its other fields filled by more; returns the geodatabase's path.
     ''' </summary>
     Public Function NewIncident(Optional ByVal fileGdb As Boolean = False, Optional ByVal more As Action(Of Form) = Nothing) As String
-        Dim folder = IO.Path.Combine(IO.Path.GetTempPath(), "incident_" & Guid.NewGuid().ToString("N").Substring(0, 8))
-        IO.Directory.CreateDirectory(folder)
+        Dim folder = NewFolder()
         Dim answers As New Dialogs()
         answers.Answer("New Incident",
             Sub(f)
@@ -99,5 +101,71 @@ Public Module Session
         Dialogs.Ctl(Of TextBox)(f, "txtValue").Text = value
         Dialogs.Press(f, "cmdOK")
     End Sub
+
+    ''' <summary>A new folder in the temp folder.</summary>
+    Public Function NewFolder() As String
+        Dim folder = IO.Path.Combine(IO.Path.GetTempPath(), "incident_" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        IO.Directory.CreateDirectory(folder)
+        Return folder
+    End Function
+
+    ''' <summary>
+    ''' Runs a host action or a step of a test's setup, failing on any message box or form it opens
+    ''' (an error the add-in shows).
+    ''' </summary>
+    Public Sub Guarded(ByVal action As Action)
+        Using watch As New Dialogs()
+            action()
+            Application.DoEvents()
+            Assert.Empty(watch.Unexpected)
+        End Using
+    End Sub
+
+    ''' <summary>The map's layers (the focus map's by default), those inside group layers too.</summary>
+    Public Function Layers(Optional ByVal map As IMap = Nothing) As List(Of ILayer)
+        Dim found As New List(Of ILayer)
+        Dim all As IEnumLayer = If(map, App.MxDocument.FocusMap).Layers(Nothing, True)
+        Dim layer As ILayer = all.Next()
+        While layer IsNot Nothing
+            found.Add(layer)
+            layer = all.Next()
+        End While
+        Return found
+    End Function
+
+    ''' <summary>The rows of a class or table of the workspace.</summary>
+    Public Function Rows(ByVal ws As IFeatureWorkspace, ByVal name As String) As List(Of IRow)
+        Dim result As New List(Of IRow)
+        Dim cursor = ws.OpenTable(name).Search(Nothing, False)
+        Dim row = cursor.NextRow()
+        While row IsNot Nothing
+            result.Add(row)
+            row = cursor.NextRow()
+        End While
+        Return result
+    End Function
+
+    Public Function XY(ByVal x As Double, ByVal y As Double) As IPoint
+        Dim p As IPoint = New PointClass()
+        p.PutCoords(x, y)
+        Return p
+    End Function
+
+    ''' <summary>A polyline through the points, or the polygon they ring.</summary>
+    Public Function Shape(ByVal polygon As Boolean, ParamArray points() As IPoint) As IGeometry
+        Dim g As ISegmentCollection = If(polygon, CType(New PolygonClass(), ISegmentCollection), New PolylineClass())
+        Dim last = If(polygon, points.Length - 1, points.Length - 2)
+        For i = 0 To last
+            Dim l As ILine = New LineClass()
+            l.PutCoords(points(i), points((i + 1) Mod points.Length))
+            g.AddSegment(l)
+        Next
+        Return CType(g, IGeometry)
+    End Function
+
+    ''' <summary>A square polygon of the side, clockwise from its lower left corner.</summary>
+    Public Function Square(ByVal x As Double, ByVal y As Double, ByVal side As Double) As IPolygon
+        Return CType(Shape(True, XY(x, y), XY(x, y + side), XY(x + side, y + side), XY(x + side, y)), IPolygon)
+    End Function
 
 End Module
