@@ -111,6 +111,7 @@ Public Class MainForm
 
     ''' <summary>The buttons' enabled and checked state, from their commands.</summary>
     Private Sub PollCommands(ByVal sender As Object, ByVal e As EventArgs)
+        EnableForms()
         For Each button In m_buttons
             Dim item As CommandItem = CType(button.Tag, CommandItem)
             Dim enabled As Boolean, isChecked As Boolean
@@ -132,6 +133,21 @@ Public Class MainForm
         m_dataView.Checked = Not m_app.MxDocument.IsLayoutView
         m_layoutView.Checked = m_app.MxDocument.IsLayoutView
         Text = m_app.MxDocument.Title & If(editing, " [editing]", "") & " - ArcMap"
+    End Sub
+
+    ''' <summary>
+    ''' Mono enables the forms that a modal dialog disabled again only when the dialog closes, not
+    ''' when it is hidden (as the add-in's dialogs end); the host re-enables them on either. Once no
+    ''' visible modal dialog is enabled, the topmost one is enabled again, else every visible form.
+    ''' </summary>
+    Private Shared Sub EnableForms()
+        Dim shown As List(Of Form) = Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible).ToList()
+        Dim dialogs As List(Of Form) = shown.Where(Function(f) f.Modal).ToList()
+        If dialogs.Any(Function(f) f.Enabled) Then Exit Sub
+        If dialogs.Count > 0 Then shown = {dialogs.Last()}.ToList()
+        For Each f In shown
+            If Not f.Enabled Then f.Enabled = True
+        Next
     End Sub
 
     Private Sub StatusChanged(ByVal sender As Object, ByVal e As EventArgs)

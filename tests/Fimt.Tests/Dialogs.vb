@@ -98,9 +98,15 @@ Public NotInheritable Class Dialogs
         Return AllControls(f).OfType(Of T)().First(Function(c) c.Name = name)
     End Function
 
-    ''' <summary>Clicks the form's button of this name.</summary>
+    ''' <summary>Clicks the form's button of this name, once the host has enabled it (a poll of 300 ms).</summary>
     Public Shared Sub Press(ByVal f As Form, ByVal name As String)
-        Ctl(Of Button)(f, name).PerformClick()
+        Dim b = Ctl(Of Button)(f, name)
+        Dim waited = Diagnostics.Stopwatch.StartNew()
+        While Not b.Enabled AndAlso waited.ElapsedMilliseconds < 2000
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+        b.PerformClick()
     End Sub
 
     Public Shared Function AllControls(ByVal parent As Control) As IEnumerable(Of Control)

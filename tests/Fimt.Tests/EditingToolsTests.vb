@@ -251,9 +251,6 @@ Public Class EditingToolsTests
             Dim answers = New Dialogs().Answer("Split Assignment Line",
                 Sub(f)
                     Dialogs.Press(f, "cmdChangeBlue")
-                    ' Mono re-enables the forms a modal dialog disabled only when it closes, not
-                    ' when it is hidden (as Assign to Units is); Windows does on either.
-                    f.Enabled = True
                     Dialogs.Press(f, "cmdOK")
                 End Sub).Answer("Assign to Units",
                 Sub(f)

@@ -31,6 +31,11 @@ Public Class IncidentTests
         Assert.Contains("Ridge::U1::42", names)
         Assert.Equal("26913", IO.File.ReadAllText(lastSr))
         Assert.Equal("0", IO.File.ReadAllText(lastFormat))
+        ' The host's window takes clicks again after the dialog's OK: a second command runs from its button.
+        Click("cmdEditIncident")
+        Assert.True(App.Window.Enabled)
+        Assert.Equal(ESRI.ArcGIS.Editor.esriEditState.esriStateEditing, App.Editor.EditState)
+        App.Editor.StopEditing(False)
     End Sub
 
     <Fact>

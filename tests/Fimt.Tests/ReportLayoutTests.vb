@@ -280,15 +280,7 @@ Public Class ReportLayoutTests
             view.BoundsYMin += Y0 + 500 - under.Y : view.BoundsYMax += Y0 + 500 - under.Y
             Dim item = Session.Item("toolGetLatLon")
             item.Execute()
-            ' The form is shown owned by the host's window (hWnd), which the tests' host lacks.
-            Dim window As New Form()
-            App.Window = window
-            Dim unused = window.Handle
-            Try
-                item.Tool.OnMouseDown(1, 0, 100, 100)
-            Finally
-                App.Window = Nothing
-            End Try
+            item.Tool.OnMouseDown(1, 0, 100, 100)
             Dim form = Application.OpenForms.Cast(Of Form)().Single(Function(f) f.Text = "Get Lon/Lat" AndAlso f.Visible)
             Try
                 Dim shown = Function(format As Integer, nad27 As Boolean) As String
@@ -314,7 +306,6 @@ Public Class ReportLayoutTests
                 Assert.InRange(CDbl(utm.Groups(2).Value) - place.Y, -2, 2)
             Finally
                 form.Close()
-                window.Dispose()
             End Try
         End Using
     End Sub

@@ -1,3 +1,4 @@
+Imports System.Diagnostics
 Imports System.Windows.Forms
 Imports ArcMap
 Imports ESRI.ArcGIS.Carto
@@ -17,7 +18,9 @@ Public Module Session
     Private ReadOnly s_app As New Lazy(Of MxApplication)(
         Function()
             s_logStart = If(IO.File.Exists(s_logFile), New IO.FileInfo(s_logFile).Length, 0)
-            Return Host.Start()
+            Dim started = Host.Start()
+            Call New MainForm(started).Show()
+            Return started
         End Function)
 
     Public ReadOnly Property App As MxApplication
@@ -31,16 +34,27 @@ Public Module Session
         Return App.Toolbars.SelectMany(Function(t) t.Items).First(Function(i) CStr(i.ID.Value) = "Fimt_" & className)
     End Function
 
+    ''' <summary>The host's window's toolbar button of an add-in command or tool, by its class name.</summary>
+    Public Function ToolbarButton(ByVal className As String) As ToolStripButton
+        Return Dialogs.AllControls(App.Window).OfType(Of ToolStrip)().SelectMany(Function(s) s.Items.OfType(Of ToolStripButton)()).First(Function(b) b.Tag Is Item(className))
+    End Function
+
     ''' <summary>
-    ''' Clicks the command as its toolbar button does, answering its dialogs as they open; fails
+    ''' Clicks the command's toolbar button in the host's window, answering its dialogs as they open; fails
     ''' when a dialog that was to be answered never opened.
     ''' </summary>
     Public Sub Click(ByVal className As String, Optional ByVal dialogs As Dialogs = Nothing)
         Using dialogs
             Poll()
-            Dim cmd = Item(className)
-            Assert.True(cmd.Command.Enabled, className & " is not enabled")
-            cmd.Execute()
+            Assert.True(Item(className).Command.Enabled, className & " is not enabled")
+            ' The window polls its buttons' state every 300 ms.
+            Dim polled = Stopwatch.StartNew()
+            While Not ToolbarButton(className).Enabled AndAlso polled.ElapsedMilliseconds < 2000
+                Application.DoEvents()
+                Threading.Thread.Sleep(20)
+            End While
+            Assert.True(ToolbarButton(className).Enabled, className & ": the host's window or button is disabled")
+            ToolbarButton(className).PerformClick()
             Application.DoEvents()
             If dialogs IsNot Nothing Then
                 Assert.Empty(dialogs.Unexpected)
