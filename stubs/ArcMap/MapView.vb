@@ -21,12 +21,19 @@ Public Class MapView
         m_app = application
         SetStyle(ControlStyles.AllPaintingInWmPaint Or ControlStyles.UserPaint Or ControlStyles.OptimizedDoubleBuffer Or ControlStyles.Selectable, True)
         BackColor = Color.White
+        ShowPage()
+        AddHandler m_app.MxDocument.ActiveViewChanged, AddressOf ShowPage
+        AddHandler CType(m_app.MxDocument.FocusMap, IActiveViewEvents_Event).ItemAdded, AddressOf OnItemAdded
+    End Sub
+
+    ''' <summary>The document's page layout, the first one and each it takes, shows the whole page in this view.</summary>
+    Private Sub ShowPage()
         Dim layout As DisplayTransformation = Transformation(CType(m_app.MxDocument.PageLayout, IActiveView))
         If layout IsNot Nothing Then
             layout.BoundsXMin = -0.25 : layout.BoundsYMin = -0.25
             layout.BoundsXMax = PageWidth + 0.25 : layout.BoundsYMax = PageHeight + 0.25
+            layout.DeviceWidth = Math.Max(ClientSize.Width, 1) : layout.DeviceHeight = Math.Max(ClientSize.Height, 1)
         End If
-        AddHandler CType(m_app.MxDocument.FocusMap, IActiveViewEvents_Event).ItemAdded, AddressOf OnItemAdded
     End Sub
 
     Private Shared Function Transformation(ByVal view As IActiveView) As DisplayTransformation

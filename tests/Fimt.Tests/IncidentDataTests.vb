@@ -206,6 +206,8 @@ Public Class IncidentDataTests
             Dim frame = CType(container.Next(), IMapFrame)
             Assert.Same(doc.FocusMap, frame.Map)
             Assert.Equal(10.0, CType(frame, IElement).Geometry.Envelope.Width)
+            ' The host's layout view shows the new page as it showed the first.
+            Assert.Equal(PageShown(before), PageShown(doc.PageLayout))
         Finally
             doc.PageLayout = before
             doc.ActiveView = CType(doc.FocusMap, IActiveView)
@@ -283,6 +285,12 @@ Public Class IncidentDataTests
     End Sub
 
     ' ------------------------------------------------------------------ helpers
+
+    ''' <summary>The page area a page layout's display shows, and the view's size in pixels.</summary>
+    Private Shared Function PageShown(ByVal layout As IPageLayout) As String
+        Dim t = CType(CType(layout, IActiveView).ScreenDisplay.DisplayTransformation, DisplayTransformation)
+        Return String.Join(" ", t.BoundsXMin, t.BoundsYMin, t.BoundsXMax, t.BoundsYMax, t.DeviceWidth, t.DeviceHeight)
+    End Function
 
     Private Shared Function MetadataOf(ByVal ws As IFeatureWorkspace, ByVal className As String) As String
         Return CType(CType(ws.OpenFeatureClass(className), IMetadata).Metadata, ESRI.ArcGIS.esriSystem.XmlPropertySet).GetXml()
