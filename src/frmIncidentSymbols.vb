@@ -17,9 +17,9 @@ Friend Class frmIncidentSymbols
     Private Event ApplyColor(ByRef UseColor As Boolean, ByRef Points As Boolean, ByRef Lines As Boolean, ByRef Perimeter As Boolean)
     Private Event ApplySymbolProps(ByRef dMarkerSize As Double, ByRef dTextSize As Double, ByRef bBold As Boolean, ByRef Points As Boolean, ByRef Lines As Boolean, ByRef Perimeter As Boolean)
     ''' <summary>
-    ''' Running product of every Larger and Smaller factor applied to markers, kept so Reset can
-    ''' divide it back out. It is one value for the whole dialog, so Reset restores a layer only if
-    ''' that layer was checked for every earlier change.
+    ''' Running product of every Larger and Smaller factor applied to markers since the last symbol
+    ''' set was loaded, kept so Reset can divide it back out. It is one value for the whole dialog,
+    ''' so Reset restores a layer only if that layer was checked for every earlier change.
     ''' </summary>
     Private _markerMultiplier As Double = 1.0
     Private Property MarkerMultiplier() As Double
@@ -737,6 +737,7 @@ Friend Class frmIncidentSymbols
                 LoadLayerSymbols(layerInfo, layerInfo.CurrentLayer, UseColor, UseNoHaloVersion)
                 LoadLayerSymbols(layerInfo, layerInfo.CurrentHistLayer, UseColor, UseNoHaloVersion)
             End While
+            MarkerMultiplier = 1.0 : LineMultiplier = 1.0 : LabelMultiplier = 1.0
         Catch ex As Exception
             LogError(ex.ToString)
         End Try

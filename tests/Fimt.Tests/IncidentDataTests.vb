@@ -245,6 +245,25 @@ Public Class IncidentDataTests
     End Sub
 
     <Fact>
+    Public Sub IncidentSymbolsResetAfterASetKeepsTheSetsSizes()
+        Dim ws = CType(New AccessWorkspaceFactory().OpenFromFile(NewIncident(), 0), IFeatureWorkspace)
+        Dim shown As String = Nothing
+        Dim answers = New Dialogs().Answer("Symbols and Labels",
+            Sub(f)
+                Dialogs.Press(f, "cmdIncreaseMarker")
+                Dialogs.Press(f, "cmdNoHaloColor")
+                shown = Dialogs.Ctl(Of Label)(f, "lblMarkerSize").Text
+                Dialogs.Press(f, "cmdResetMarker")
+                Dialogs.Press(f, "cmdClose")
+            End Sub)
+        Click("cmdIncidentSymbols", answers)
+        Dim renderer = CType(CType(LayerOf(ws, "Firepoint"), IGeoFeatureLayer).Renderer, IUniqueValueRenderer)
+        ' FirePointNoHalo.lyr's own sizes: 10 for value 1, 8 for the others.
+        Assert.Equal({10.0, 8.0}, {CType(renderer.Symbol("1"), IMarkerSymbol).Size, CType(renderer.Symbol("2"), IMarkerSymbol).Size})
+        Assert.Equal("Marker Size: 100%", shown.Replace(" %", "%"))
+    End Sub
+
+    <Fact>
     Public Sub MultiFieldLabelStacksTheCheckedFieldsOnTheChosenLayer()
         Dim ws = CType(New AccessWorkspaceFactory().OpenFromFile(NewIncident(), 0), IFeatureWorkspace)
         Dim answers = New Dialogs().Answer("Label Multiple Fields",
