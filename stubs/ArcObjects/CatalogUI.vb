@@ -65,7 +65,7 @@ Namespace ESRI.ArcGIS.CatalogUI
         End Property
 
         Public Function DoModalOpen(ByVal parentWindow As Integer, ByRef selection As IEnumGxObject) As Boolean Implements IGxDialog.DoModalOpen
-            Dim path As String = PlainDialog.Ask(Title, "Path:", "", ButtonCaption)
+            Dim path As String = PlainDialog.Ask(Title, "Path:", "", ButtonCaption, True)
             If path Is Nothing Then Return False
             Dim items As New EnumGxObject()
             items.Add(New GxFile(path))
@@ -171,8 +171,11 @@ Namespace ESRI.ArcGIS.CatalogUI
     ''' <summary>A modal form with one text box (txtValue), OK (cmdOK) and Cancel (cmdCancel).</summary>
     Friend NotInheritable Class PlainDialog
 
-        ''' <summary>The text entered, or Nothing when cancelled.</summary>
-        Public Shared Function Ask(ByVal title As String, ByVal prompt As String, ByVal value As String, ByVal okCaption As String) As String
+        ''' <summary>
+        ''' The text entered, or Nothing when cancelled. With mustExist, OK on a path that is not there
+        ''' says so in a message box and the form stays open.
+        ''' </summary>
+        Public Shared Function Ask(ByVal title As String, ByVal prompt As String, ByVal value As String, ByVal okCaption As String, Optional ByVal mustExist As Boolean = False) As String
             Using form As New System.Windows.Forms.Form()
                 form.Text = title
                 form.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
@@ -185,6 +188,13 @@ Namespace ESRI.ArcGIS.CatalogUI
                 form.Controls.AddRange({label, box, ok, cancel})
                 form.AcceptButton = ok
                 form.CancelButton = cancel
+                AddHandler form.FormClosing,
+                    Sub(sender, e)
+                        Dim path As String = box.Text.Trim()
+                        If Not mustExist OrElse form.DialogResult <> System.Windows.Forms.DialogResult.OK OrElse IO.File.Exists(path) OrElse IO.Directory.Exists(path) Then Exit Sub
+                        System.Windows.Forms.MessageBox.Show(form, path & " does not exist.", title)
+                        e.Cancel = True
+                    End Sub
                 If form.ShowDialog() <> System.Windows.Forms.DialogResult.OK Then Return Nothing
                 Return box.Text.Trim()
             End Using
