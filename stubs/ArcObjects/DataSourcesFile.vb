@@ -140,7 +140,7 @@ Namespace ESRI.ArcGIS.DataSourcesFile
                     writer.Geometry = If(g Is Nothing, Nothing, GeometryOps.ToNts(g))
                     For i As Integer = 0 To cols.Count - 1
                         Dim v As Object = r(cols(i))
-                        writer.Fields(i).Value = If(TypeOf v Is DBNull, Nothing, ToDbfValue(v, fields(i)))
+                        writer.Fields(i).Value = If(TypeOf v Is DBNull, If(TypeOf fields(i) Is DbfCharacterField, "", Nothing), ToDbfValue(v, fields(i)))
                     Next
                     writer.Write()
                 Next
