@@ -206,6 +206,8 @@ Public Class IncidentDataTests
             Dim frame = CType(container.Next(), IMapFrame)
             Assert.Same(doc.FocusMap, frame.Map)
             Assert.Equal(10.0, CType(frame, IElement).Geometry.Envelope.Width)
+            ' The host's layout view shows the new page as it showed the first.
+            Assert.Equal(PageShown(before), PageShown(doc.PageLayout))
         Finally
             doc.PageLayout = before
             doc.ActiveView = CType(doc.FocusMap, IActiveView)
@@ -240,6 +242,25 @@ Public Class IncidentDataTests
         Finally
             App.Editor.StopEditing(True)
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub IncidentSymbolsResetAfterASetKeepsTheSetsSizes()
+        Dim ws = CType(New AccessWorkspaceFactory().OpenFromFile(NewIncident(), 0), IFeatureWorkspace)
+        Dim shown As String = Nothing
+        Dim answers = New Dialogs().Answer("Symbols and Labels",
+            Sub(f)
+                Dialogs.Press(f, "cmdIncreaseMarker")
+                Dialogs.Press(f, "cmdNoHaloColor")
+                shown = Dialogs.Ctl(Of Label)(f, "lblMarkerSize").Text
+                Dialogs.Press(f, "cmdResetMarker")
+                Dialogs.Press(f, "cmdClose")
+            End Sub)
+        Click("cmdIncidentSymbols", answers)
+        Dim renderer = CType(CType(LayerOf(ws, "Firepoint"), IGeoFeatureLayer).Renderer, IUniqueValueRenderer)
+        ' FirePointNoHalo.lyr's own sizes: 10 for value 1, 8 for the others.
+        Assert.Equal({10.0, 8.0}, {CType(renderer.Symbol("1"), IMarkerSymbol).Size, CType(renderer.Symbol("2"), IMarkerSymbol).Size})
+        Assert.Equal("Marker Size: 100%", shown.Replace(" %", "%"))
     End Sub
 
     <Fact>
@@ -283,6 +304,12 @@ Public Class IncidentDataTests
     End Sub
 
     ' ------------------------------------------------------------------ helpers
+
+    ''' <summary>The page area a page layout's display shows, and the view's size in pixels.</summary>
+    Private Shared Function PageShown(ByVal layout As IPageLayout) As String
+        Dim t = CType(CType(layout, IActiveView).ScreenDisplay.DisplayTransformation, DisplayTransformation)
+        Return String.Join(" ", t.BoundsXMin, t.BoundsYMin, t.BoundsXMax, t.BoundsYMax, t.DeviceWidth, t.DeviceHeight)
+    End Function
 
     Private Shared Function MetadataOf(ByVal ws As IFeatureWorkspace, ByVal className As String) As String
         Return CType(CType(ws.OpenFeatureClass(className), IMetadata).Metadata, ESRI.ArcGIS.esriSystem.XmlPropertySet).GetXml()
