@@ -647,7 +647,7 @@ Module modCopySelFeatures
                     GetFIMTFieldValue = DBNull.Value
                 End If
                 Exit Function
-            ElseIf pOutField.Type = esriFieldType.esriFieldTypeInteger Then
+            ElseIf pOutField.Type = esriFieldType.esriFieldTypeInteger Or pOutField.Type = esriFieldType.esriFieldTypeSmallInteger Then
 
                 If fvTempVal Is DBNull.Value Then
                     GetFIMTFieldValue = DBNull.Value

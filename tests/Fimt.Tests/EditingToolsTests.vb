@@ -95,6 +95,19 @@ Public Class EditingToolsTests
     End Sub
 
     <Fact>
+    Public Sub CopyToFirelinesInFimtFormatKeepsCodedFields()
+        Using guard = Editing()
+            Add("FireLine", Shape(False, Px(100, 100), Px(300, 100)), "FLType", 1, "DivisionID", 2)
+            Dim copy = FimtCopy("Fireline")
+            SelectFeatures(copy, Features(copy).Single())
+            Click("cmdCopyToFireLines", New Dialogs().Message("OK"))
+            Dim copied = Features("FireLine").Last()
+            Assert.Equal(1, CInt(Value(copied, "FLType")))
+            Assert.Equal(2, CInt(Value(copied, "DivisionID")))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub CopyToFirePolygonAddsASectorPerRing()
         Using guard = Editing()
             Dim burns = OtherLayer("Burns", Square(X0 + 100, Y1 - 500, 400))
