@@ -34,10 +34,10 @@ Partial Friend Class frmFIMTInfo
 
     Private Sub frmFIMTInfo_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
         Try
-            ' Load runs when the form is first shown, so a saved projection here replaces any
-            ' value assigned earlier through IncSpatRef.
+            ' Load runs when the form is first shown: a new incident starts from the saved
+            ' projection, an existing one keeps the value assigned through IncSpatRef.
             Dim insr As ISpatialReference = GetLastSpatialReference()
-            If insr IsNot Nothing Then
+            If insr IsNot Nothing AndAlso mMode = FIMTINFOMODE.FIMTINFOMODE_NEW Then
                 SetSpatialReference(insr)
             End If
             dialog = New GxDialogClass()

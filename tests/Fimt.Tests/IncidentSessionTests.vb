@@ -184,6 +184,25 @@ Public Class IncidentSessionTests
         Assert.False(App.MxDocument.Dirty)
     End Sub
 
+    <Fact>
+    Public Sub IncidentInformationShowsTheIncidentsOwnProjection()
+        Guarded(AddressOf App.MxDocument.CreateNew)
+        Incident("Gulch")
+        NewIncident(more:=Sub(f) Dialogs.Ctl(Of TextBox)(f, "txtIncName").Text = "Heath", code:="26912")
+        Click("cmdSwitchIncident", New Dialogs().Answer("Switch Incidents",
+            Sub(f)
+                Dialogs.Ctl(Of ListBox)(f, "lstIncidentNames").SelectedItem = "Gulch::U1::42"
+                Dialogs.Press(f, "cmdChange")
+            End Sub))
+        Dim shown As String = Nothing
+        Click("cmdIncidentInfo", New Dialogs().Answer("Incident Information",
+            Sub(f)
+                shown = Dialogs.Ctl(Of Label)(f, "lblProjection").Text
+                Dialogs.Press(f, "cmdCancel")
+            End Sub))
+        Assert.Equal("NAD_1983_UTM_Zone_13N", shown.Trim())
+    End Sub
+
     <Theory>
     <InlineData(False, False, ".mdb")>
     <InlineData(True, False, ".gdb/gdb.xml")>

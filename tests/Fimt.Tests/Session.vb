@@ -87,9 +87,10 @@ Public Module Session
 
     ''' <summary>
     ''' Creates an incident named Ridge, unit U1, number 42 through New Incident, in a new folder,
-    ''' in UTM zone 13N (NAD 1983), its other fields filled by more; returns the geodatabase's path.
+    ''' in UTM zone 13N (NAD 1983) or the projection of another factory code, its other fields filled
+    ''' by more; returns the geodatabase's path.
     ''' </summary>
-    Public Function NewIncident(Optional ByVal fileGdb As Boolean = False, Optional ByVal more As Action(Of Form) = Nothing) As String
+    Public Function NewIncident(Optional ByVal fileGdb As Boolean = False, Optional ByVal more As Action(Of Form) = Nothing, Optional ByVal code As String = "26913") As String
         Dim folder = NewFolder()
         Dim answers As New Dialogs()
         answers.Answer("New Incident",
@@ -104,7 +105,7 @@ Public Module Session
                 Dialogs.Press(f, "cmdBrowse")
                 Dialogs.Press(f, "cmdOK")
             End Sub)
-        answers.Answer("Spatial Reference Properties", Sub(f) Fill(f, "26913"))
+        answers.Answer("Spatial Reference Properties", Sub(f) Fill(f, code))
         answers.Answer("Incident Geodatabase Folder", Sub(f) Fill(f, folder))
         Click("cmdNewIncident", answers)
         Return IO.Directory.GetFileSystemEntries(folder).Single()
