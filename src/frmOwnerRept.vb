@@ -93,12 +93,12 @@ Friend Class frmOwnerRept
     '=========================================================================
     Private Sub cmdOK_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdOK.Click
 
-        ' The "<SELECT ONE>" sentinel must match the text set in Load and SelectedIndexChanged.
-        ' The comparison is case-insensitive under Option Compare Text.
-        If cmbLayer.Text = "<SELECT ONE>" Then
+        ' Both lists are drop-down lists, which keep no text but an item's: the "<SELECT ONE>"
+        ' set in Load and SelectedIndexChanged leaves nothing selected.
+        If cmbLayer.SelectedIndex = -1 Then
             MsgBox("Please choose an ownership layer.", MsgBoxStyle.Exclamation, "Ownership Report")
             Exit Sub
-        ElseIf cmbField.Text = "<SELECT ONE>" Then
+        ElseIf cmbField.SelectedIndex = -1 Then
             MsgBox("Please choose an summary field.", MsgBoxStyle.Exclamation, "Ownership Report")
             Exit Sub
         ElseIf Len(txtPath.Text) = 0 Then

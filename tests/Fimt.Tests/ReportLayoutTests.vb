@@ -312,14 +312,39 @@ Public Class ReportLayoutTests
 
     <Fact>
     Public Sub OwnershipReportRefusesToRunWithoutAnOutputClass()
-        Using New Incident()
+        Using fire As New Incident()
+            Dim map As IMap = App.MxDocument.FocusMap
+            Dim owners = OwnershipLayer(IO.Path.GetDirectoryName(fire.Path))
+            map.AddLayer(owners)
             Dim answers = New Dialogs().Answer("Ownership Report",
                 Sub(f)
+                    Dialogs.Ctl(Of ComboBox)(f, "cmbLayer").SelectedItem = "Ownership"
+                    Dialogs.Ctl(Of ComboBox)(f, "cmbField").SelectedItem = "Owner"
                     Dialogs.Press(f, "cmdOK")
                     Dialogs.Press(f, "cmdCancel")
                 End Sub).Message("OK")
-            Click("cmdOwnershipReport", answers)
+            Try
+                Click("cmdOwnershipReport", answers)
+            Finally
+                map.DeleteLayer(owners)
+            End Try
             Assert.Equal({"Ownership Report: Please enter an output feature class path."}, answers.Messages)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub OwnershipReportAsksForALayerWhenNoneIsChosen()
+        Using fire As New Incident()
+            Dim output = fire.Path & "/OwnersClip"
+            Dim answers = New Dialogs().Answer("Ownership Report",
+                Sub(f)
+                    Dialogs.Press(f, "cmdBrowse")
+                    Dialogs.Press(f, "cmdOK")
+                    Dialogs.Press(f, "cmdCancel")
+                End Sub).Answer("Create a new feature class...", Sub(f) Fill(f, output)).Message("OK")
+            Click("cmdOwnershipReport", answers)
+            Assert.Equal({"Ownership Report: Please choose an ownership layer."}, answers.Messages)
+            Assert.DoesNotContain("OwnersClip", IO.File.ReadAllText(fire.Path))
         End Using
     End Sub
 
