@@ -2,7 +2,12 @@
 ' manifest (each button shows its command's caption, its enabled and checked state polled; a
 ' click runs the command or makes the tool current), the host's own File, Editor and View menus and
 ' Tools toolbar (Select Features, Full Extent), the map view and the status bar.
+Imports System.Text.RegularExpressions
 Imports ESRI.ArcGIS.Carto
+Imports ESRI.ArcGIS.Catalog
+Imports ESRI.ArcGIS.CatalogUI
+Imports ESRI.ArcGIS.DataSourcesFile
+Imports ESRI.ArcGIS.DataSourcesGDB
 Imports ESRI.ArcGIS.Editor
 Imports ESRI.ArcGIS.Geodatabase
 
@@ -50,6 +55,7 @@ Public Class MainForm
         Dim fileMenu As New ToolStripMenuItem("File")
         fileMenu.DropDownItems.Add("New", Nothing, Sub() Run(AddressOf m_app.MxDocument.CreateNew))
         fileMenu.DropDownItems.Add("Open...", Nothing, AddressOf Open_Click)
+        fileMenu.DropDownItems.Add("Add Data...", Nothing, AddressOf AddData_Click)
         Dim editorMenu As New ToolStripMenuItem("Editor")
         editorMenu.DropDownItems.AddRange({m_startEditing, m_saveEdits, m_stopEditing})
         AddHandler m_startEditing.Click, AddressOf StartEditing_Click
@@ -97,6 +103,33 @@ Public Class MainForm
         Using dialog As New OpenFileDialog With {.Filter = "ArcMap Documents (*.mxd)|*.mxd"}
             If dialog.ShowDialog(Me) = DialogResult.OK Then Run(Sub() m_app.MxDocument.Open(dialog.FileName))
         End Using
+    End Sub
+
+    ''' <summary>
+    ''' File, Add Data: a shapefile (.shp) or a feature class of a personal (.mdb) or file (.gdb)
+    ''' geodatabase, by its path, added to the focus map as a feature layer (the map raises ItemAdded).
+    ''' </summary>
+    Private Sub AddData_Click(ByVal sender As Object, ByVal e As EventArgs)
+        Dim dialog As IGxDialog = New GxDialog With {.Title = "Add Data", .ButtonCaption = "Add"}
+        Dim picked As IEnumGxObject = Nothing
+        If Not dialog.DoModalOpen(0, picked) Then Exit Sub
+        Run(Sub() AddData(picked.Next().FullName))
+    End Sub
+
+    Private Sub AddData(ByVal path As String)
+        Dim gdb = Regex.Match(path, "^(.+?\.(mdb|gdb))[\\/](?:.+[\\/])?([^\\/]+)$", RegexOptions.IgnoreCase)
+        Dim featureClass As IFeatureClass
+        If gdb.Success Then
+            Dim factory As IWorkspaceFactory = If(gdb.Groups(2).Value.ToLower() = "mdb", New AccessWorkspaceFactory(), CType(New FileGDBWorkspaceFactory(), IWorkspaceFactory))
+            featureClass = CType(factory.OpenFromFile(gdb.Groups(1).Value, 0), IFeatureWorkspace).OpenFeatureClass(gdb.Groups(3).Value)
+        Else
+            Dim folder As IWorkspace = New ShapefileWorkspaceFactory().OpenFromFile(IO.Path.GetDirectoryName(path), 0)
+            featureClass = CType(folder, IFeatureWorkspace).OpenFeatureClass(IO.Path.GetFileNameWithoutExtension(path))
+        End If
+        Dim layer As IFeatureLayer = New FeatureLayerClass()
+        layer.FeatureClass = featureClass
+        layer.Name = featureClass.AliasName
+        m_app.MxDocument.FocusMap.AddLayer(layer)
     End Sub
 
     ''' <summary>Runs a host action; an exception that escapes is shown, as the host shows it.</summary>

@@ -1,6 +1,6 @@
 Imports System.Windows.Forms
 Imports ESRI.ArcGIS.Carto
-Imports ESRI.ArcGIS.DataSourcesGDB
+Imports ESRI.ArcGIS.DataSourcesFile
 Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
 
@@ -78,8 +78,9 @@ Public Class ReportLayoutTests
     Public Sub OwnershipReportSharesTheFireAreaByOwner()
         Using fire As New Incident()
             Dim map As IMap = App.MxDocument.FocusMap
-            Dim owners = OwnershipLayer(IO.Path.GetDirectoryName(fire.Path))
-            map.AddLayer(owners)
+            Dim shapefile = OwnershipShapefile(IO.Path.GetDirectoryName(fire.Path))
+            Menu("File", "Add Data...", New Dialogs().Answer("Add Data", Sub(f) Fill(f, shapefile)))
+            Dim owners = Layers().Single(Function(l) l.Name = "Ownership")
             Dim text As String = Nothing
             Try
                 Dim answers = New Dialogs().Answer("Ownership Report",
@@ -113,17 +114,17 @@ Public Class ReportLayoutTests
     End Sub
 
     ''' <summary>
-    ''' An ownership layer in its own geodatabase: BLM owns the land west of 250 m into the fire,
-    ''' USFS the rest, each well beyond the fire.
+    ''' An ownership shapefile in its own folder: BLM owns the land west of 250 m into the fire,
+    ''' USFS the rest, each well beyond the fire. Returns the .shp's path.
     ''' </summary>
-    Private Shared Function OwnershipLayer(ByVal folder As String) As IFeatureLayer
-        Dim factory As IWorkspaceFactory = New AccessWorkspaceFactory()
-        factory.Create(folder, "owners.mdb", Nothing, 0)
-        Dim ws = factory.OpenFromFile(IO.Path.Combine(folder, "owners.mdb"), 0)
+    Private Shared Function OwnershipShapefile(ByVal folder As String) As String
+        Dim factory As IWorkspaceFactory = New ShapefileWorkspaceFactory()
+        factory.Create(folder, "owners", Nothing, 0)
+        Dim ws = factory.OpenFromFile(IO.Path.Combine(folder, "owners"), 0)
         Dim utm13 As ISpatialReference = New SpatialReferenceEnvironment().CreateProjectedCoordinateSystem(26913)
         Dim fields As IFieldsEdit = New FieldsClass()
         Dim oid As IFieldEdit = New FieldClass()
-        oid.Name = "OBJECTID"
+        oid.Name = "FID"
         oid.Type = esriFieldType.esriFieldTypeOID
         fields.AddField(oid)
         Dim def As IGeometryDefEdit = New GeometryDefClass()
@@ -138,7 +139,7 @@ Public Class ReportLayoutTests
         owner.Name = "Owner"
         owner.Type = esriFieldType.esriFieldTypeString
         fields.AddField(owner)
-        Dim fc As IFeatureClass = CObj(ws).CreateFeatureClass("Owners", fields, Nothing, Nothing, esriFeatureType.esriFTSimple, "SHAPE", "")
+        Dim fc As IFeatureClass = CObj(ws).CreateFeatureClass("Ownership", fields, Nothing, Nothing, esriFeatureType.esriFTSimple, "SHAPE", "")
         For Each part In {New With {.Name = "BLM", .West = X0 - 1000, .East = X0 + 250}, New With {.Name = "USFS", .West = X0 + 250, .East = X0 + 2000}}
             Dim f = fc.CreateFeature()
             Dim square = Shape(True, XY(part.West, Y0 - 1000), XY(part.West, Y0 + 2000), XY(part.East, Y0 + 2000), XY(part.East, Y0 - 1000))
@@ -147,10 +148,7 @@ Public Class ReportLayoutTests
             f.Value(fc.FindField("Owner")) = part.Name
             f.Store()
         Next
-        Dim layer As IFeatureLayer = New FeatureLayer()
-        layer.FeatureClass = fc
-        layer.Name = "Ownership"
-        Return layer
+        Return IO.Path.Combine(folder, "owners", "Ownership.shp")
     End Function
 
     <Fact>

@@ -63,6 +63,25 @@ Public Module Session
         End Using
     End Sub
 
+    ''' <summary>Clicks an item of a menu of the host's window, once enabled, answering its dialogs as they open.</summary>
+    Public Sub Menu(ByVal menuText As String, ByVal itemText As String, Optional ByVal dialogs As Dialogs = Nothing)
+        Using dialogs
+            Dim menu = App.Window.MainMenuStrip.Items.OfType(Of ToolStripMenuItem)().First(Function(m) m.Text = menuText)
+            Dim item = menu.DropDownItems.OfType(Of ToolStripMenuItem)().First(Function(m) m.Text = itemText)
+            Dim polled = Stopwatch.StartNew()
+            While Not item.Enabled AndAlso polled.ElapsedMilliseconds < 2000
+                Application.DoEvents()
+                Threading.Thread.Sleep(20)
+            End While
+            item.PerformClick()
+            Application.DoEvents()
+            If dialogs IsNot Nothing Then
+                Assert.Empty(dialogs.Unexpected)
+                Assert.True(dialogs.Done, itemText & ": not every dialog opened")
+            End If
+        End Using
+    End Sub
+
     ''' <summary>
     ''' Asks every toolbar item whether it is enabled, as the host's window polls them (some
     ''' commands refresh the add-in's edit-session and workspace flags as they answer).
