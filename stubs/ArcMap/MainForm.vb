@@ -10,6 +10,7 @@ Imports ESRI.ArcGIS.DataSourcesFile
 Imports ESRI.ArcGIS.DataSourcesGDB
 Imports ESRI.ArcGIS.Editor
 Imports ESRI.ArcGIS.Geodatabase
+Imports ESRI.ArcGIS.Geometry
 
 Public Class MainForm
     Inherits Form
@@ -23,6 +24,8 @@ Public Class MainForm
     Private ReadOnly m_startEditing As New ToolStripMenuItem("Start Editing")
     Private ReadOnly m_saveEdits As New ToolStripMenuItem("Save Edits")
     Private ReadOnly m_stopEditing As New ToolStripMenuItem("Stop Editing")
+    Private ReadOnly m_move As New ToolStripMenuItem("Move...")
+    Private ReadOnly m_delete As New ToolStripMenuItem("Delete")
     Private ReadOnly m_dataView As New ToolStripMenuItem("Data View")
     Private ReadOnly m_layoutView As New ToolStripMenuItem("Layout View")
 
@@ -57,7 +60,9 @@ Public Class MainForm
         fileMenu.DropDownItems.Add("Open...", Nothing, AddressOf Open_Click)
         fileMenu.DropDownItems.Add("Add Data...", Nothing, AddressOf AddData_Click)
         Dim editorMenu As New ToolStripMenuItem("Editor")
-        editorMenu.DropDownItems.AddRange({m_startEditing, m_saveEdits, m_stopEditing})
+        editorMenu.DropDownItems.AddRange({m_startEditing, m_saveEdits, m_stopEditing, m_move, m_delete})
+        AddHandler m_move.Click, AddressOf Move_Click
+        AddHandler m_delete.Click, AddressOf Delete_Click
         AddHandler m_startEditing.Click, AddressOf StartEditing_Click
         AddHandler m_saveEdits.Click, Sub() Run(Sub() m_app.Editor.SaveEdits())
         AddHandler m_stopEditing.Click, AddressOf StopEditing_Click
@@ -163,6 +168,8 @@ Public Class MainForm
         m_startEditing.Enabled = Not editing
         m_saveEdits.Enabled = editing
         m_stopEditing.Enabled = editing
+        m_move.Enabled = editing
+        m_delete.Enabled = editing
         m_dataView.Checked = Not m_app.MxDocument.IsLayoutView
         m_layoutView.Checked = m_app.MxDocument.IsLayoutView
         Text = m_app.MxDocument.Title & If(editing, " [editing]", "") & " - ArcMap"
@@ -220,6 +227,47 @@ Public Class MainForm
             End Select
         End If
         Run(Sub() m_app.Editor.StopEditing(save))
+    End Sub
+
+    ''' <summary>Editor, Move...: the selected features moved by the delta x, y typed (map units).</summary>
+    Private Sub Move_Click(ByVal sender As Object, ByVal e As EventArgs)
+        Dim delta As String = PlainDialog.Ask("Move", "Delta x, y:", "0, 0", "OK")
+        If delta Is Nothing Then Exit Sub
+        Dim d() As String = delta.Split({","c, " "c}, StringSplitOptions.RemoveEmptyEntries)
+        Run(Sub() EditSelection("Move",
+            Sub(f)
+                Dim shape As IGeometry = f.ShapeCopy
+                CType(shape, ITransform2D).Move(Val(d(0)), Val(d(1)))
+                f.Shape = shape
+                f.Store()
+            End Sub))
+    End Sub
+
+    ''' <summary>Editor, Delete: the selected features deleted; the selection is then empty.</summary>
+    Private Sub Delete_Click(ByVal sender As Object, ByVal e As EventArgs)
+        Run(Sub()
+                EditSelection("Delete", Sub(f) f.Delete())
+                m_app.MxDocument.FocusMap.ClearSelection()
+                m_app.Editor.SelectionChanged()
+            End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' The editor's edit of its selection (Move, Delete): each selected feature of the edit
+    ''' workspace edited in one edit operation, whose stores and deletes raise the editor's
+    ''' OnChangeFeature and OnDeleteFeature.
+    ''' </summary>
+    Private Sub EditSelection(ByVal operation As String, ByVal edit As Action(Of IFeature))
+        Dim features As New List(Of IFeature)
+        Dim selection As IEnumFeature = m_app.Editor.EditSelection
+        Dim feature As IFeature = selection.Next()
+        Do While feature IsNot Nothing
+            features.Add(feature)
+            feature = selection.Next()
+        Loop
+        m_app.Editor.StartOperation()
+        features.ForEach(edit)
+        m_app.Editor.StopOperation(operation)
     End Sub
 
 End Class

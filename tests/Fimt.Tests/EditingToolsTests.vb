@@ -63,6 +63,47 @@ Public Class EditingToolsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub MovedAndDeletedFirePolygonsTakeTheirSectorsAndBreaks()
+        Using guard = Editing()
+            Dim moved = AddPerimeter(Pt(100, 100), Pt(300, 100), Pt(300, 300), Pt(100, 300))
+            Dim deleted = AddPerimeter(Pt(500, 100), Pt(700, 100), Pt(700, 300), Pt(500, 300))
+            ' Each outline split into two divisions: two sectors and two breaks a polygon.
+            For Each x In {200, 600}
+                Click("toolSplitSectorLine")
+                Clicks(New Dialogs().Answer("Split Assignment Line",
+                    Sub(f)
+                        Dialogs.Press(f, "cmdChangeBlue")
+                        Dialogs.Press(f, "cmdOK")
+                    End Sub).Answer("Assign to Units",
+                    Sub(f)
+                        Dialogs.Ctl(Of CheckBox)(f, "chkDivision").CheckState = CheckState.Checked
+                        Dialogs.Ctl(Of ComboBox)(f, "cmbDivision").SelectedIndex = 2
+                        Dialogs.Press(f, "cmdOK")
+                    End Sub), False, Pt(x, 50), Pt(x, 150))
+            Next
+            Assert.Equal(4, Features("AssignmentBreak").Count)
+            ' Moved 50 m east and 20 m south with the host's Editor > Move...: its sectors and breaks follow.
+            SelectFeatures(Layer("FirePerimeter"), moved)
+            Menu("Editor", "Move...", New Dialogs().Answer("Move", Sub(f) Fill(f, "50, -20")))
+            SelectFeatures(Layer("FirePerimeter"), deleted)
+            Menu("Editor", "Delete")
+            ' Deleted with Editor > Delete: its sectors and breaks go; the moved one's stay.
+            Assert.Equal({moved.OID}, Features("FirePerimeter").Select(Function(f) f.OID))
+            Assert.Equal(X0 + 150, Features("FirePerimeter").Single().Shape.Envelope.XMin, 6)
+            Dim sectors = Features("PerimeterSector")
+            Assert.Equal(2, sectors.Count)
+            Assert.All(sectors, Sub(f) Assert.Equal(moved.OID, CInt(Value(f, "PerimeterID"))))
+            Dim ends = sectors.Select(Function(f) CType(f.Shape, IPolyline)).SelectMany(Function(l) {l.FromPoint, l.ToPoint})
+            Dim breaks = Features("AssignmentBreak")
+            Assert.Equal(2, breaks.Count)
+            Assert.All(breaks, Sub(f) Assert.Equal(moved.OID, CInt(Value(f, "PerimeterID"))))
+            Dim corners = Function(points As IEnumerable(Of IPoint)) points.Select(Function(p) $"{p.X - X0:0},{Y1 - p.Y:0}").Distinct().OrderBy(Function(c) c)
+            Assert.Equal({"150,120", "250,120"}, corners(ends))
+            Assert.Equal({"150,120", "250,120"}, corners(breaks.Select(Function(b) CType(b.Shape, IPoint))))
+        End Using
+    End Sub
+
     ' ---------------------------------------------------------------- copies
 
     <Fact>
