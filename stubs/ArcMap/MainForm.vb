@@ -2,9 +2,15 @@
 ' manifest (each button shows its command's caption, its enabled and checked state polled; a
 ' click runs the command or makes the tool current), the host's own File, Editor and View menus and
 ' Tools toolbar (Select Features, Full Extent), the map view and the status bar.
+Imports System.Text.RegularExpressions
 Imports ESRI.ArcGIS.Carto
+Imports ESRI.ArcGIS.Catalog
+Imports ESRI.ArcGIS.CatalogUI
+Imports ESRI.ArcGIS.DataSourcesFile
+Imports ESRI.ArcGIS.DataSourcesGDB
 Imports ESRI.ArcGIS.Editor
 Imports ESRI.ArcGIS.Geodatabase
+Imports ESRI.ArcGIS.Geometry
 
 Public Class MainForm
     Inherits Form
@@ -18,6 +24,8 @@ Public Class MainForm
     Private ReadOnly m_startEditing As New ToolStripMenuItem("Start Editing")
     Private ReadOnly m_saveEdits As New ToolStripMenuItem("Save Edits")
     Private ReadOnly m_stopEditing As New ToolStripMenuItem("Stop Editing")
+    Private ReadOnly m_move As New ToolStripMenuItem("Move...")
+    Private ReadOnly m_delete As New ToolStripMenuItem("Delete")
     Private ReadOnly m_dataView As New ToolStripMenuItem("Data View")
     Private ReadOnly m_layoutView As New ToolStripMenuItem("Layout View")
 
@@ -50,8 +58,11 @@ Public Class MainForm
         Dim fileMenu As New ToolStripMenuItem("File")
         fileMenu.DropDownItems.Add("New", Nothing, Sub() Run(AddressOf m_app.MxDocument.CreateNew))
         fileMenu.DropDownItems.Add("Open...", Nothing, AddressOf Open_Click)
+        fileMenu.DropDownItems.Add("Add Data...", Nothing, AddressOf AddData_Click)
         Dim editorMenu As New ToolStripMenuItem("Editor")
-        editorMenu.DropDownItems.AddRange({m_startEditing, m_saveEdits, m_stopEditing})
+        editorMenu.DropDownItems.AddRange({m_startEditing, m_saveEdits, m_stopEditing, m_move, m_delete})
+        AddHandler m_move.Click, AddressOf Move_Click
+        AddHandler m_delete.Click, AddressOf Delete_Click
         AddHandler m_startEditing.Click, AddressOf StartEditing_Click
         AddHandler m_saveEdits.Click, Sub() Run(Sub() m_app.Editor.SaveEdits())
         AddHandler m_stopEditing.Click, AddressOf StopEditing_Click
@@ -99,6 +110,33 @@ Public Class MainForm
         End Using
     End Sub
 
+    ''' <summary>
+    ''' File, Add Data: a shapefile (.shp) or a feature class of a personal (.mdb) or file (.gdb)
+    ''' geodatabase, by its path, added to the focus map as a feature layer (the map raises ItemAdded).
+    ''' </summary>
+    Private Sub AddData_Click(ByVal sender As Object, ByVal e As EventArgs)
+        Dim dialog As IGxDialog = New GxDialog With {.Title = "Add Data", .ButtonCaption = "Add"}
+        Dim picked As IEnumGxObject = Nothing
+        If Not dialog.DoModalOpen(0, picked) Then Exit Sub
+        Run(Sub() AddData(picked.Next().FullName))
+    End Sub
+
+    Private Sub AddData(ByVal path As String)
+        Dim gdb = Regex.Match(path, "^(.+?\.(mdb|gdb))[\\/](?:.+[\\/])?([^\\/]+)$", RegexOptions.IgnoreCase)
+        Dim featureClass As IFeatureClass
+        If gdb.Success Then
+            Dim factory As IWorkspaceFactory = If(gdb.Groups(2).Value.ToLower() = "mdb", New AccessWorkspaceFactory(), CType(New FileGDBWorkspaceFactory(), IWorkspaceFactory))
+            featureClass = CType(factory.OpenFromFile(gdb.Groups(1).Value, 0), IFeatureWorkspace).OpenFeatureClass(gdb.Groups(3).Value)
+        Else
+            Dim folder As IWorkspace = New ShapefileWorkspaceFactory().OpenFromFile(IO.Path.GetDirectoryName(path), 0)
+            featureClass = CType(folder, IFeatureWorkspace).OpenFeatureClass(IO.Path.GetFileNameWithoutExtension(path))
+        End If
+        Dim layer As IFeatureLayer = New FeatureLayerClass()
+        layer.FeatureClass = featureClass
+        layer.Name = featureClass.AliasName
+        m_app.MxDocument.FocusMap.AddLayer(layer)
+    End Sub
+
     ''' <summary>Runs a host action; an exception that escapes is shown, as the host shows it.</summary>
     Private Sub Run(ByVal action As Action)
         Try
@@ -130,6 +168,8 @@ Public Class MainForm
         m_startEditing.Enabled = Not editing
         m_saveEdits.Enabled = editing
         m_stopEditing.Enabled = editing
+        m_move.Enabled = editing
+        m_delete.Enabled = editing
         m_dataView.Checked = Not m_app.MxDocument.IsLayoutView
         m_layoutView.Checked = m_app.MxDocument.IsLayoutView
         Text = m_app.MxDocument.Title & If(editing, " [editing]", "") & " - ArcMap"
@@ -187,6 +227,47 @@ Public Class MainForm
             End Select
         End If
         Run(Sub() m_app.Editor.StopEditing(save))
+    End Sub
+
+    ''' <summary>Editor, Move...: the selected features moved by the delta x, y typed (map units).</summary>
+    Private Sub Move_Click(ByVal sender As Object, ByVal e As EventArgs)
+        Dim delta As String = PlainDialog.Ask("Move", "Delta x, y:", "0, 0", "OK")
+        If delta Is Nothing Then Exit Sub
+        Dim d() As String = delta.Split({","c, " "c}, StringSplitOptions.RemoveEmptyEntries)
+        Run(Sub() EditSelection("Move",
+            Sub(f)
+                Dim shape As IGeometry = f.ShapeCopy
+                CType(shape, ITransform2D).Move(Val(d(0)), Val(d(1)))
+                f.Shape = shape
+                f.Store()
+            End Sub))
+    End Sub
+
+    ''' <summary>Editor, Delete: the selected features deleted; the selection is then empty.</summary>
+    Private Sub Delete_Click(ByVal sender As Object, ByVal e As EventArgs)
+        Run(Sub()
+                EditSelection("Delete", Sub(f) f.Delete())
+                m_app.MxDocument.FocusMap.ClearSelection()
+                m_app.Editor.SelectionChanged()
+            End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' The editor's edit of its selection (Move, Delete): each selected feature of the edit
+    ''' workspace edited in one edit operation, whose stores and deletes raise the editor's
+    ''' OnChangeFeature and OnDeleteFeature.
+    ''' </summary>
+    Private Sub EditSelection(ByVal operation As String, ByVal edit As Action(Of IFeature))
+        Dim features As New List(Of IFeature)
+        Dim selection As IEnumFeature = m_app.Editor.EditSelection
+        Dim feature As IFeature = selection.Next()
+        Do While feature IsNot Nothing
+            features.Add(feature)
+            feature = selection.Next()
+        Loop
+        m_app.Editor.StartOperation()
+        features.ForEach(edit)
+        m_app.Editor.StopOperation(operation)
     End Sub
 
 End Class
