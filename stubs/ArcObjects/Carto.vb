@@ -673,7 +673,15 @@ Namespace ESRI.ArcGIS.Carto
 
         Private mDataSourceName As IName
         Private ReadOnly mLegendGroup As New LegendGroup
-        Friend ReadOnly SelectedFeatures As New List(Of IFeature)
+        Private ReadOnly mSelected As New List(Of IFeature)
+
+        ''' <summary>The selected features; a deleted feature has left them, as in the host.</summary>
+        Friend ReadOnly Property SelectedFeatures() As List(Of IFeature)
+            Get
+                mSelected.RemoveAll(Function(f) TypeOf f Is Row AndAlso (CType(f, Row).DataRow.RowState And (DataRowState.Deleted Or DataRowState.Detached)) <> 0)
+                Return mSelected
+            End Get
+        End Property
 
         Public Sub New()
             ' A new layer has one label class, as the host gives it.

@@ -244,6 +244,28 @@ Public Class EditingToolsTests
     End Sub
 
     <Fact>
+    Public Sub UpdateAssignmentBreaksLeavesTheMergedAwaySectorOutOfTheSelection()
+        Using guard = Editing()
+            Dim perim = AddPerimeter(Pt(100, 100), Pt(500, 100), Pt(500, 500), Pt(100, 500))
+            ' Two halves of one assignment, which the merge replaces by one sector; a half and a fireline selected.
+            App.Editor.StartOperation()
+            Features("PerimeterSector").Single().Delete()
+            App.Editor.StopOperation("Delete")
+            For Each half In {Shape(False, Px(100, 100), Px(500, 100), Px(500, 500)), Shape(False, Px(500, 500), Px(100, 500), Px(100, 100))}
+                Add("PerimeterSector", half, "PerimeterID", perim.OID, "ZoneID", "Unassigned", "BranchID", 0, "DivisionID", 1, "SectorID", 0)
+            Next
+            SelectFeatures(Layer("PerimeterSector"), Features("PerimeterSector").Last())
+            CType(Layer("FireLine"), IFeatureSelection).Add(Add("FireLine", Shape(False, Px(100, 50), Px(500, 50))))
+            Click("cmdMergeSectorLines")
+            ' Copy to Firelines walks the selection's shapes for its Enabled: only the fireline is left.
+            Guarded(Sub()
+                        Assert.Equal(1, App.MxDocument.FocusMap.SelectionCount)
+                        Assert.True(Item("cmdCopyToFireLines").Command.Enabled)
+                    End Sub)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SplitAssignmentLineWithANewAssignmentLeavesTwoSectorsAndTheirBreaks()
         Using guard = Editing()
             AddPerimeter(Pt(100, 100), Pt(500, 100), Pt(500, 500), Pt(100, 500))
