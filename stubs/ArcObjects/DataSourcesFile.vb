@@ -101,6 +101,18 @@ Namespace ESRI.ArcGIS.DataSourcesFile
             End Select
         End Function
 
+        ' The name cut to 10 characters; where another field has that name, its end becomes _1, _2, ...
+        Private Function DbfName(ByVal c As DataColumn) As String
+            If c.ColumnName.Length <= 10 Then Return c.ColumnName
+            Dim name As String = c.ColumnName.Substring(0, 10)
+            Dim n As Integer = 0
+            While c.Table.Columns.Contains(name)
+                n += 1
+                name = c.ColumnName.Substring(0, 9 - CStr(n).Length) & "_" & n
+            End While
+            Return name
+        End Function
+
         ' Writes the table as <folder>\<table name>.shp/.shx/.dbf (+ .prj when the system is known).
         Public Sub Write(ByVal t As FeatureClass, ByVal folder As String)
             Dim dt As DataTable = t.Data
@@ -115,6 +127,8 @@ Namespace ESRI.ArcGIS.DataSourcesFile
             Dim fields As New List(Of DbfField)
             For Each c As DataColumn In dt.Columns
                 Dim f As FieldClass = GdbUtil.FieldFromColumn(c, Nothing)
+                ' dBASE names hold 10 characters: the class's field takes the name the file gets.
+                If f.Type <> esriFieldType.esriFieldTypeOID AndAlso f.Type <> esriFieldType.esriFieldTypeGeometry Then c.ColumnName = DbfName(c)
                 Dim df As DbfField
                 Select Case f.Type
                     Case esriFieldType.esriFieldTypeOID, esriFieldType.esriFieldTypeGeometry, esriFieldType.esriFieldTypeBlob : Continue For

@@ -230,8 +230,8 @@ Namespace ESRI.ArcGIS.Geoprocessor
                     For i As Integer = 0 To row.Fields.FieldCount - 1
                         Dim f = row.Fields.Field(i)
                         If f.Type = ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeOID OrElse f.Type = ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeGeometry Then Continue For
-                        Dim target As Integer = output.FindField(f.Name)
-                        If target >= 0 Then feature.Value(target) = row.Value(i)
+                        ' The output's fields are the input's in order (a shapefile's names cut).
+                        feature.Value(i) = row.Value(i)
                     Next
                     feature.Shape = part
                     feature.Store()

@@ -112,11 +112,44 @@ Public Class ReportLayoutTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub OwnershipReportToAShapefileCutsTheLongFieldNames()
+        Using fire As New Incident()
+            Dim map As IMap = App.MxDocument.FocusMap
+            Dim folder = IO.Path.GetDirectoryName(fire.Path)
+            Dim owners = OwnershipLayer(folder, "OwnerAgency", "OwnerAgencyName")
+            map.AddLayer(owners)
+            Dim text As String = Nothing
+            Try
+                Dim answers = New Dialogs().Answer("Ownership Report",
+                    Sub(f)
+                        Dialogs.Ctl(Of ComboBox)(f, "cmbLayer").SelectedItem = "Ownership"
+                        Dialogs.Ctl(Of ComboBox)(f, "cmbField").SelectedItem = "OwnerAgency"
+                        Dialogs.Press(f, "cmdBrowse")
+                        Dialogs.Press(f, "cmdOK")
+                    End Sub).Answer("Create a new feature class...", Sub(f) Fill(f, folder & "/owners.shp")).Answer("frmReport",
+                    Sub(f)
+                        text = Dialogs.Ctl(Of TextBox)(f, "txtReport").Text
+                        Dialogs.Press(f, "cmdOK")
+                    End Sub)
+                Click("cmdOwnershipReport", answers)
+            Finally
+                map.DeleteLayer(owners)
+            End Try
+            ' Cut to 10 characters, the second made unique; the report finds the owner by the cut name.
+            Using shp = NetTopologySuite.IO.Esri.Shapefile.OpenRead(IO.Path.Combine(folder, "owners.shp"))
+                Assert.Equal({"OwnerAgenc", "OwnerAge_1", "ClipAc", "ClipHa"}, shp.Fields.Select(Function(f) f.Name))
+            End Using
+            Assert.Contains("OWNERSHIP CODE = BLM" & vbNewLine & vbNewLine & "     ACRES = 61.84", text)
+        End Using
+    End Sub
+
     ''' <summary>
     ''' An ownership layer in its own geodatabase: BLM owns the land west of 250 m into the fire,
-    ''' USFS the rest, each well beyond the fire.
+    ''' USFS the rest, each well beyond the fire; the owner is in each field named (Owner by default).
     ''' </summary>
-    Private Shared Function OwnershipLayer(ByVal folder As String) As IFeatureLayer
+    Private Shared Function OwnershipLayer(ByVal folder As String, ParamArray names() As String) As IFeatureLayer
+        If names.Length = 0 Then names = {"Owner"}
         Dim factory As IWorkspaceFactory = New AccessWorkspaceFactory()
         factory.Create(folder, "owners.mdb", Nothing, 0)
         Dim ws = factory.OpenFromFile(IO.Path.Combine(folder, "owners.mdb"), 0)
@@ -134,17 +167,21 @@ Public Class ReportLayoutTests
         shapeField.Type = esriFieldType.esriFieldTypeGeometry
         shapeField.GeometryDef = def
         fields.AddField(shapeField)
-        Dim owner As IFieldEdit = New FieldClass()
-        owner.Name = "Owner"
-        owner.Type = esriFieldType.esriFieldTypeString
-        fields.AddField(owner)
+        For Each name In names
+            Dim owner As IFieldEdit = New FieldClass()
+            owner.Name = name
+            owner.Type = esriFieldType.esriFieldTypeString
+            fields.AddField(owner)
+        Next
         Dim fc As IFeatureClass = CObj(ws).CreateFeatureClass("Owners", fields, Nothing, Nothing, esriFeatureType.esriFTSimple, "SHAPE", "")
         For Each part In {New With {.Name = "BLM", .West = X0 - 1000, .East = X0 + 250}, New With {.Name = "USFS", .West = X0 + 250, .East = X0 + 2000}}
             Dim f = fc.CreateFeature()
             Dim square = Shape(True, XY(part.West, Y0 - 1000), XY(part.West, Y0 + 2000), XY(part.East, Y0 + 2000), XY(part.East, Y0 - 1000))
             square.SpatialReference = utm13
             f.Shape = square
-            f.Value(fc.FindField("Owner")) = part.Name
+            For Each name In names
+                f.Value(fc.FindField(name)) = part.Name
+            Next
             f.Store()
         Next
         Dim layer As IFeatureLayer = New FeatureLayer()
