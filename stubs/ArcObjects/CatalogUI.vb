@@ -191,13 +191,20 @@ Namespace ESRI.ArcGIS.CatalogUI
                 AddHandler form.FormClosing,
                     Sub(sender, e)
                         Dim path As String = box.Text.Trim()
-                        If Not mustExist OrElse form.DialogResult <> System.Windows.Forms.DialogResult.OK OrElse IO.File.Exists(path) OrElse IO.Directory.Exists(path) Then Exit Sub
+                        If Not mustExist OrElse form.DialogResult <> System.Windows.Forms.DialogResult.OK OrElse Exists(path) Then Exit Sub
                         System.Windows.Forms.MessageBox.Show(form, path & " does not exist.", title)
                         e.Cancel = True
                     End Sub
                 If form.ShowDialog() <> System.Windows.Forms.DialogResult.OK Then Return Nothing
                 Return box.Text.Trim()
             End Using
+        End Function
+
+        ''' <summary>A file or folder that is there, or an item of a geodatabase (.mdb, .gdb) that is.</summary>
+        Private Shared Function Exists(ByVal path As String) As Boolean
+            If IO.File.Exists(path) OrElse IO.Directory.Exists(path) Then Return True
+            Dim container As String = IO.Path.GetDirectoryName(path)
+            Return Not String.IsNullOrEmpty(container) AndAlso {".mdb", ".gdb"}.Contains(IO.Path.GetExtension(container).ToLowerInvariant()) AndAlso Exists(container)
         End Function
     End Class
 

@@ -1,6 +1,7 @@
 Imports System.Windows.Forms
 Imports ESRI.ArcGIS.Carto
 Imports ESRI.ArcGIS.DataSourcesFile
+Imports ESRI.ArcGIS.DataSourcesGDB
 Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
 
@@ -78,9 +79,7 @@ Public Class ReportLayoutTests
     Public Sub OwnershipReportSharesTheFireAreaByOwner()
         Using fire As New Incident()
             Dim map As IMap = App.MxDocument.FocusMap
-            Dim shapefile = OwnershipShapefile(IO.Path.GetDirectoryName(fire.Path))
-            Menu("File", "Add Data...", New Dialogs().Answer("Add Data", Sub(f) Fill(f, shapefile)))
-            Dim owners = Layers().Single(Function(l) l.Name = "Ownership")
+            Dim owners = AddOwnership(IO.Path.GetDirectoryName(fire.Path), True)
             Dim text As String = Nothing
             Try
                 Dim answers = New Dialogs().Answer("Ownership Report",
@@ -113,14 +112,49 @@ Public Class ReportLayoutTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub OwnershipReportToAShapefileCutsTheLongFieldNames()
+        Using fire As New Incident()
+            Dim map As IMap = App.MxDocument.FocusMap
+            Dim folder = IO.Path.GetDirectoryName(fire.Path)
+            Dim owners = AddOwnership(folder, False, "OwnerAgency", "OwnerAgencyName")
+            Dim text As String = Nothing
+            Try
+                Dim answers = New Dialogs().Answer("Ownership Report",
+                    Sub(f)
+                        Dialogs.Ctl(Of ComboBox)(f, "cmbLayer").SelectedItem = "Ownership"
+                        Dialogs.Ctl(Of ComboBox)(f, "cmbField").SelectedItem = "OwnerAgency"
+                        Dialogs.Press(f, "cmdBrowse")
+                        Dialogs.Press(f, "cmdOK")
+                    End Sub).Answer("Create a new feature class...", Sub(f) Fill(f, folder & "/owners.shp")).Answer("frmReport",
+                    Sub(f)
+                        text = Dialogs.Ctl(Of TextBox)(f, "txtReport").Text
+                        Dialogs.Press(f, "cmdOK")
+                    End Sub)
+                Click("cmdOwnershipReport", answers)
+            Finally
+                map.DeleteLayer(owners)
+            End Try
+            ' Cut to 10 characters, the second made unique; the report finds the owner by the cut name.
+            Using shp = NetTopologySuite.IO.Esri.Shapefile.OpenRead(IO.Path.Combine(folder, "owners.shp"))
+                Assert.Equal({"OwnerAgenc", "OwnerAge_1", "ClipAc", "ClipHa"}, shp.Fields.Select(Function(f) f.Name))
+            End Using
+            Assert.Contains("OWNERSHIP CODE = BLM" & vbNewLine & vbNewLine & "     ACRES = 61.84", text)
+        End Using
+    End Sub
+
     ''' <summary>
-    ''' An ownership shapefile in its own folder: BLM owns the land west of 250 m into the fire,
-    ''' USFS the rest, each well beyond the fire. Returns the .shp's path.
+    ''' Ownership data in its own folder, added with File > Add Data: a shapefile, or a class of a
+    ''' personal geodatabase (whose field names are not cut). BLM owns the land west of 250 m into the
+    ''' fire, USFS the rest, each well beyond the fire; the owner is in each field named (Owner by
+    ''' default). Returns the added layer.
     ''' </summary>
-    Private Shared Function OwnershipShapefile(ByVal folder As String) As String
-        Dim factory As IWorkspaceFactory = New ShapefileWorkspaceFactory()
-        factory.Create(folder, "owners", Nothing, 0)
-        Dim ws = factory.OpenFromFile(IO.Path.Combine(folder, "owners"), 0)
+    Private Shared Function AddOwnership(ByVal folder As String, ByVal shapefile As Boolean, ParamArray names() As String) As ILayer
+        If names.Length = 0 Then names = {"Owner"}
+        Dim factory As IWorkspaceFactory = If(shapefile, CType(New ShapefileWorkspaceFactory(), IWorkspaceFactory), New AccessWorkspaceFactory())
+        Dim wsName = If(shapefile, "owners", "owners.mdb")
+        factory.Create(folder, wsName, Nothing, 0)
+        Dim ws = factory.OpenFromFile(IO.Path.Combine(folder, wsName), 0)
         Dim utm13 As ISpatialReference = New SpatialReferenceEnvironment().CreateProjectedCoordinateSystem(26913)
         Dim fields As IFieldsEdit = New FieldsClass()
         Dim oid As IFieldEdit = New FieldClass()
@@ -135,20 +169,26 @@ Public Class ReportLayoutTests
         shapeField.Type = esriFieldType.esriFieldTypeGeometry
         shapeField.GeometryDef = def
         fields.AddField(shapeField)
-        Dim owner As IFieldEdit = New FieldClass()
-        owner.Name = "Owner"
-        owner.Type = esriFieldType.esriFieldTypeString
-        fields.AddField(owner)
+        For Each name In names
+            Dim owner As IFieldEdit = New FieldClass()
+            owner.Name = name
+            owner.Type = esriFieldType.esriFieldTypeString
+            fields.AddField(owner)
+        Next
         Dim fc As IFeatureClass = CObj(ws).CreateFeatureClass("Ownership", fields, Nothing, Nothing, esriFeatureType.esriFTSimple, "SHAPE", "")
         For Each part In {New With {.Name = "BLM", .West = X0 - 1000, .East = X0 + 250}, New With {.Name = "USFS", .West = X0 + 250, .East = X0 + 2000}}
             Dim f = fc.CreateFeature()
             Dim square = Shape(True, XY(part.West, Y0 - 1000), XY(part.West, Y0 + 2000), XY(part.East, Y0 + 2000), XY(part.East, Y0 - 1000))
             square.SpatialReference = utm13
             f.Shape = square
-            f.Value(fc.FindField("Owner")) = part.Name
+            For Each name In names
+                f.Value(fc.FindField(name)) = part.Name
+            Next
             f.Store()
         Next
-        Return IO.Path.Combine(folder, "owners", "Ownership.shp")
+        Dim path = IO.Path.Combine(folder, wsName, If(shapefile, "Ownership.shp", "Ownership"))
+        Menu("File", "Add Data...", New Dialogs().Answer("Add Data", Sub(f) Fill(f, path)))
+        Return Layers().Single(Function(l) l.Name = "Ownership")
     End Function
 
     <Fact>
@@ -312,8 +352,7 @@ Public Class ReportLayoutTests
     Public Sub OwnershipReportRefusesToRunWithoutAnOutputClass()
         Using fire As New Incident()
             Dim map As IMap = App.MxDocument.FocusMap
-            Dim owners = OwnershipLayer(IO.Path.GetDirectoryName(fire.Path))
-            map.AddLayer(owners)
+            Dim owners = AddOwnership(IO.Path.GetDirectoryName(fire.Path), True)
             Dim answers = New Dialogs().Answer("Ownership Report",
                 Sub(f)
                     Dialogs.Ctl(Of ComboBox)(f, "cmbLayer").SelectedItem = "Ownership"
