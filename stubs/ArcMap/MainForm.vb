@@ -11,6 +11,8 @@ Public Class MainForm
 
     Private ReadOnly m_app As MxApplication
     Private ReadOnly m_view As MapView
+    Private ReadOnly m_contents As New TreeView() With {.Dock = DockStyle.Left, .Width = 240, .HideSelection = False}
+    Private m_contentsShown As String
     Private ReadOnly m_buttons As New List(Of ToolStripButton)
     Private ReadOnly m_status As New ToolStripStatusLabel()
     Private ReadOnly m_progress As New ToolStripProgressBar()
@@ -30,6 +32,17 @@ Public Class MainForm
 
         m_view = New MapView(m_app) With {.Dock = DockStyle.Fill}
         Controls.Add(m_view)
+        Dim contentsMenu As New ContextMenuStrip()
+        Dim activate As ToolStripItem = contentsMenu.Items.Add("Activate", Nothing, AddressOf Activate_Click)
+        Dim remove As ToolStripItem = contentsMenu.Items.Add("Remove", Nothing, AddressOf Remove_Click)
+        AddHandler contentsMenu.Opening,
+            Sub()
+                activate.Enabled = TypeOf m_contents.SelectedNode?.Tag Is IMap
+                remove.Enabled = TypeOf m_contents.SelectedNode?.Tag Is ILayer
+            End Sub
+        m_contents.ContextMenuStrip = contentsMenu
+        AddHandler m_contents.NodeMouseClick, Sub(s, e) m_contents.SelectedNode = e.Node
+        Controls.Add(m_contents)
 
         ' Toolbars: the add-in's, then the host's own Tools toolbar; the last added docks topmost.
         Dim bars As New List(Of ToolStrip)
@@ -59,7 +72,9 @@ Public Class MainForm
         viewMenu.DropDownItems.AddRange({m_dataView, m_layoutView})
         AddHandler m_dataView.Click, Sub() Run(Sub() m_app.MxDocument.ActiveView = CType(m_app.MxDocument.FocusMap, IActiveView))
         AddHandler m_layoutView.Click, Sub() Run(Sub() m_app.MxDocument.ActiveView = CType(m_app.MxDocument.PageLayout, IActiveView))
-        menu.Items.AddRange({fileMenu, editorMenu, viewMenu})
+        Dim insertMenu As New ToolStripMenuItem("Insert")
+        insertMenu.DropDownItems.Add("Data Frame", Nothing, Sub() Run(AddressOf m_app.MxDocument.InsertDataFrame))
+        menu.Items.AddRange({fileMenu, editorMenu, viewMenu, insertMenu})
         Controls.Add(menu)
         MainMenuStrip = menu
 
@@ -112,6 +127,8 @@ Public Class MainForm
     ''' <summary>The buttons' enabled and checked state, from their commands.</summary>
     Private Sub PollCommands(ByVal sender As Object, ByVal e As EventArgs)
         EnableForms()
+        ShowContents()
+        m_view.RedrawIfMoved()
         For Each button In m_buttons
             Dim item As CommandItem = CType(button.Tag, CommandItem)
             Dim enabled As Boolean, isChecked As Boolean
@@ -133,6 +150,65 @@ Public Class MainForm
         m_dataView.Checked = Not m_app.MxDocument.IsLayoutView
         m_layoutView.Checked = m_app.MxDocument.IsLayoutView
         Text = m_app.MxDocument.Title & If(editing, " [editing]", "") & " - ArcMap"
+    End Sub
+
+    ''' <summary>
+    ''' The table of contents: the document's data frames, the active one in bold, each with its
+    ''' layers and group layers; built again when they change.
+    ''' </summary>
+    Private Sub ShowContents()
+        Dim doc As MxDocument = m_app.MxDocument
+        Dim frames As New List(Of TreeNode)
+        Dim key As New Text.StringBuilder()
+        For i As Integer = 0 To doc.Maps.Count - 1
+            Dim map As IMap = doc.Maps.Item(i)
+            Dim frame As New TreeNode(map.Name) With {.Tag = map}
+            If map Is doc.FocusMap Then frame.NodeFont = New Font(m_contents.Font, FontStyle.Bold)
+            key.Append(Runtime.CompilerServices.RuntimeHelpers.GetHashCode(map)).Append(map Is doc.FocusMap).Append(map.Name)
+            For j As Integer = 0 To map.LayerCount - 1
+                frame.Nodes.Add(LayerNode(map.Layer(j), key))
+            Next
+            frames.Add(frame)
+        Next
+        If key.ToString() = m_contentsShown Then Exit Sub
+        m_contentsShown = key.ToString()
+        m_contents.BeginUpdate()
+        m_contents.Nodes.Clear()
+        m_contents.Nodes.AddRange(frames.ToArray())
+        m_contents.ExpandAll()
+        If frames.Count > 0 Then frames(0).EnsureVisible()
+        m_contents.EndUpdate()
+    End Sub
+
+    Private Shared Function LayerNode(ByVal layer As ILayer, ByVal key As Text.StringBuilder) As TreeNode
+        Dim node As New TreeNode(layer.Name) With {.Tag = layer}
+        key.Append("(").Append(Runtime.CompilerServices.RuntimeHelpers.GetHashCode(layer)).Append(layer.Name)
+        Dim group As ICompositeLayer = TryCast(layer, ICompositeLayer)
+        If group IsNot Nothing Then
+            For i As Integer = 0 To group.Count - 1
+                node.Nodes.Add(LayerNode(group.Layer(i), key))
+            Next
+        End If
+        key.Append(")")
+        Return node
+    End Function
+
+    ''' <summary>Activate on a data frame: it becomes the document's focus map.</summary>
+    Private Sub Activate_Click(ByVal sender As Object, ByVal e As EventArgs)
+        Dim map As IMap = TryCast(m_contents.SelectedNode?.Tag, IMap)
+        If map IsNot Nothing Then Run(Sub() m_app.MxDocument.FocusMap = map)
+        m_app.RefreshWindow()
+    End Sub
+
+    ''' <summary>Remove on a layer or group layer: its data frame deletes it (ItemDeleted).</summary>
+    Private Sub Remove_Click(ByVal sender As Object, ByVal e As EventArgs)
+        Dim node As TreeNode = m_contents.SelectedNode
+        Dim layer As ILayer = TryCast(node?.Tag, ILayer)
+        If layer Is Nothing Then Exit Sub
+        Do While node.Parent IsNot Nothing
+            node = node.Parent
+        Loop
+        Run(Sub() CType(node.Tag, IMap).DeleteLayer(layer))
     End Sub
 
     ''' <summary>

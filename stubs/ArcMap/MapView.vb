@@ -21,9 +21,22 @@ Public Class MapView
         m_app = application
         SetStyle(ControlStyles.AllPaintingInWmPaint Or ControlStyles.UserPaint Or ControlStyles.OptimizedDoubleBuffer Or ControlStyles.Selectable, True)
         BackColor = Color.White
+        AddHandler m_app.MxDocument.ActiveViewChanged, AddressOf OnActiveViewChanged
+        OnActiveViewChanged()
+    End Sub
+
+    ''' <summary>
+    ''' The document's view changed (File New or Open, another data frame, data or layout view):
+    ''' the page and the focus map fit this view, and a map not yet shown whole is, once it has features.
+    ''' </summary>
+    Private Sub OnActiveViewChanged()
         ShowPage()
-        AddHandler m_app.MxDocument.ActiveViewChanged, AddressOf ShowPage
-        AddHandler CType(m_app.MxDocument.FocusMap, IActiveViewEvents_Event).ItemAdded, AddressOf OnItemAdded
+        Dim map As IMap = m_app.MxDocument.FocusMap
+        If m_followed.Add(map) Then AddHandler CType(map, IActiveViewEvents_Event).ItemAdded, AddressOf OnItemAdded
+        Dim t As DisplayTransformation = Transformation(CType(map, IActiveView))
+        t.DeviceWidth = Math.Max(ClientSize.Width, 1) : t.DeviceHeight = Math.Max(ClientSize.Height, 1)
+        ShowWhole(map)
+        Invalidate()
     End Sub
 
     ''' <summary>The document's page layout, the first one and each it takes, shows the whole page in this view.</summary>
@@ -53,13 +66,31 @@ Public Class MapView
 
     ''' <summary>The first layer added to an empty view is shown whole, as the host does.</summary>
     Private Sub OnItemAdded(ByVal item As Object)
-        If TypeOf item Is ILayer AndAlso Not m_extentSet Then
-            m_extentSet = ZoomToFullExtent(m_app.MxDocument.FocusMap)
-        End If
+        If TypeOf item Is ILayer Then ShowWhole(m_app.MxDocument.FocusMap)
         Invalidate()
     End Sub
 
-    Private m_extentSet As Boolean
+    ' The maps whose added layers the view follows, and those it has shown whole once.
+    Private ReadOnly m_followed As New HashSet(Of IMap)
+    Private ReadOnly m_shownWhole As New HashSet(Of IMap)
+
+    Private Sub ShowWhole(ByVal map As IMap)
+        If Not m_shownWhole.Contains(map) AndAlso ZoomToFullExtent(map) Then m_shownWhole.Add(map)
+    End Sub
+
+    ' What the view showed when it was last drawn: the view, its extent and size.
+    Private m_drawn As String
+
+    Private Function Shown() As String
+        Dim view As IActiveView = m_app.MxDocument.ActiveView
+        Dim t As DisplayTransformation = Transformation(view)
+        Return String.Join(" ", Runtime.CompilerServices.RuntimeHelpers.GetHashCode(view), t.BoundsXMin, t.BoundsYMin, t.BoundsXMax, t.BoundsYMax, t.DeviceWidth, t.DeviceHeight)
+    End Function
+
+    ''' <summary>Draws again when the view's extent or size changed since it was drawn (the window polls it).</summary>
+    Public Sub RedrawIfMoved()
+        If Shown() <> m_drawn Then Invalidate()
+    End Sub
 
     ''' <summary>The feature layers of the map, inside group layers too.</summary>
     Public Shared Function FeatureLayers(ByVal map As IMap) As List(Of IFeatureLayer)
@@ -195,6 +226,7 @@ Public Class MapView
 
     Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
         MyBase.OnPaint(e)
+        m_drawn = Shown()
         Try
             If m_app.MxDocument.IsLayoutView Then
                 DrawLayout(e.Graphics)

@@ -86,6 +86,21 @@ Public Class MxDocument
         m_app.RefreshWindow()
     End Sub
 
+    ''' <summary>
+    ''' Insert, Data Frame: a new empty map in a new frame of the page becomes the focus map;
+    ''' raises MapsChanged.
+    ''' </summary>
+    Public Sub InsertDataFrame()
+        Dim frameShape As New ESRI.ArcGIS.Geometry.EnvelopeClass()
+        frameShape.PutCoords(1.0, 1.0, 4.0, 4.0)
+        Dim map As New Map() With {.Name = "New Data Frame"}
+        CType(m_pageLayout, ESRI.ArcGIS.Carto.IGraphicsContainer).AddElement(New MapFrame With {.Map = map, .Geometry = frameShape}, 0)
+        m_maps.Add(map)
+        RaiseEvent MapsChanged()
+        FocusMap = map
+        m_app.RefreshWindow()
+    End Sub
+
     Public Property Title() As String Implements IDocument.Title
 
     ''' <summary>True once SetDirty was called, until the document is saved.</summary>

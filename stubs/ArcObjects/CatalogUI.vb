@@ -188,6 +188,8 @@ Namespace ESRI.ArcGIS.CatalogUI
                 form.Controls.AddRange({label, box, ok, cancel})
                 form.AcceptButton = ok
                 form.CancelButton = cancel
+                ' The value shown is selected, so that typing replaces it.
+                AddHandler form.Shown, Sub() box.SelectAll()
                 AddHandler form.FormClosing,
                     Sub(sender, e)
                         Dim path As String = box.Text.Trim()
