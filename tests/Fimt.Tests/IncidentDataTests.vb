@@ -58,16 +58,16 @@ Public Class IncidentDataTests
     Public Sub CopyToDataframeLoadsTheIncidentIntoAnotherMapOnly()
         NewIncident()
         Dim first = App.MxDocument.FocusMap
-        Dim other As IMap = New Map()
-        App.MxDocument.Maps.Add(other)
-        App.MxDocument.FocusMap = other
+        Menu("Insert", "Data Frame")
+        Dim other As IMap = App.MxDocument.FocusMap
         Try
             Click("cmdCopyToDataframe")
             Assert.Equal("Ridge::U1::42", other.Layer(0).Name)
             Assert.Contains("FirePolygon", Layers(other).Select(Function(l) l.Name))
         Finally
-            App.MxDocument.FocusMap = first
+            Contents(first.Name, "Activate")
         End Try
+        Assert.Same(first, App.MxDocument.FocusMap)
         Dim answers = New Dialogs().Message("OK")
         Click("cmdCopyToDataframe", answers)
         Assert.Contains("already contains the current FIMT Incident", answers.Messages.Single())

@@ -61,11 +61,11 @@ Public Class IncidentSessionTests
         Incident("Knoll")
         Dim polygon = Info.LayerDict.Values.First(Function(i) i.ClassName = "FirePolygon")
         Dim first = App.MxDocument.FocusMap
-        Dim other As New Map()
-        App.MxDocument.Maps.Add(other)
-        Guarded(Sub() App.MxDocument.FocusMap = other)
+        Guarded(Sub() Menu("Insert", "Data Frame"))
+        Assert.NotSame(first, App.MxDocument.FocusMap)
         Assert.Null(polygon.CurrentLayer)
-        Guarded(Sub() App.MxDocument.FocusMap = first)
+        Guarded(Sub() Contents(first.Name, "Activate"))
+        Assert.Same(first, App.MxDocument.FocusMap)
         Assert.NotNull(polygon.CurrentLayer)
     End Sub
 
@@ -94,8 +94,7 @@ Public Class IncidentSessionTests
         Guarded(AddressOf App.MxDocument.CreateNew)
         Dim cove = Incident("Cove")
         Incident("Dell")
-        Dim map = App.MxDocument.FocusMap
-        Guarded(Sub() map.DeleteLayer(Layers().First(Function(l) l.Name = "Dell::U1::42")))
+        Guarded(Sub() Contents("Dell::U1::42", "Remove"))
         Assert.Equal(cove, Info.IncidentWorkspace.PathName)
         Assert.Equal("Cove", Info.IncidentName)
     End Sub

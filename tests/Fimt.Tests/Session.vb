@@ -83,6 +83,24 @@ Public Module Session
     End Sub
 
     ''' <summary>
+    ''' Right-clicks the first node of this text in the host's table of contents, once the window's
+    ''' poll shows it, and clicks the item of its menu.
+    ''' </summary>
+    Public Sub Contents(ByVal nodeText As String, ByVal itemText As String)
+        Dim tree = Dialogs.AllControls(App.Window).OfType(Of TreeView)().Single()
+        Dim nodes As Func(Of TreeNodeCollection, IEnumerable(Of TreeNode)) = Nothing
+        nodes = Function(c) c.Cast(Of TreeNode)().SelectMany(Function(n) {n}.Concat(nodes(n.Nodes)))
+        Dim polled = Stopwatch.StartNew()
+        While polled.ElapsedMilliseconds < 400
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+        tree.SelectedNode = nodes(tree.Nodes).First(Function(n) n.Text = nodeText)
+        tree.ContextMenuStrip.Items.Cast(Of ToolStripItem)().First(Function(i) i.Text = itemText).PerformClick()
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>
     ''' Asks every toolbar item whether it is enabled, as the host's window polls them (some
     ''' commands refresh the add-in's edit-session and workspace flags as they answer).
     ''' </summary>
