@@ -45,11 +45,13 @@ Public Class MainForm
         Dim remove As ToolStripItem = contentsMenu.Items.Add("Remove", Nothing, AddressOf Remove_Click)
         AddHandler contentsMenu.Opening,
             Sub()
+                ' Mono opens the menu before the right-click selects its node.
+                Dim under As TreeNode = m_contents.GetNodeAt(m_contents.PointToClient(Cursor.Position))
+                If under IsNot Nothing Then m_contents.SelectedNode = under
                 activate.Enabled = TypeOf m_contents.SelectedNode?.Tag Is IMap
                 remove.Enabled = TypeOf m_contents.SelectedNode?.Tag Is ILayer
             End Sub
         m_contents.ContextMenuStrip = contentsMenu
-        AddHandler m_contents.NodeMouseClick, Sub(s, e) m_contents.SelectedNode = e.Node
         Controls.Add(m_contents)
 
         ' Toolbars: the add-in's, then the host's own Tools toolbar; the last added docks topmost.
