@@ -101,11 +101,7 @@ Public NotInheritable Class Dialogs
     ''' <summary>Clicks the form's button of this name, once the host has enabled it (a poll of 300 ms).</summary>
     Public Shared Sub Press(ByVal f As Form, ByVal name As String)
         Dim b = Ctl(Of Button)(f, name)
-        Dim waited = Diagnostics.Stopwatch.StartNew()
-        While Not b.Enabled AndAlso waited.ElapsedMilliseconds < 2000
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        End While
+        WaitUntil(Function() b.Enabled)
         b.PerformClick()
     End Sub
 

@@ -71,16 +71,7 @@ Public Class EditingToolsTests
             ' Each outline split into two divisions: two sectors and two breaks a polygon.
             For Each x In {200, 600}
                 Click("toolSplitSectorLine")
-                Clicks(New Dialogs().Answer("Split Assignment Line",
-                    Sub(f)
-                        Dialogs.Press(f, "cmdChangeBlue")
-                        Dialogs.Press(f, "cmdOK")
-                    End Sub).Answer("Assign to Units",
-                    Sub(f)
-                        Dialogs.Ctl(Of CheckBox)(f, "chkDivision").CheckState = CheckState.Checked
-                        Dialogs.Ctl(Of ComboBox)(f, "cmbDivision").SelectedIndex = 2
-                        Dialogs.Press(f, "cmdOK")
-                    End Sub), False, Pt(x, 50), Pt(x, 150))
+                Clicks(BlueLineToDivisionB(), False, Pt(x, 50), Pt(x, 150))
             Next
             Assert.Equal(4, Features("AssignmentBreak").Count)
             ' Moved 50 m east and 20 m south with the host's Editor > Move...: its sectors and breaks follow.
@@ -324,17 +315,7 @@ Public Class EditingToolsTests
         Using guard = Editing()
             AddPerimeter(Pt(100, 100), Pt(500, 100), Pt(500, 500), Pt(100, 500))
             Click("toolSplitSectorLine")
-            Dim answers = New Dialogs().Answer("Split Assignment Line",
-                Sub(f)
-                    Dialogs.Press(f, "cmdChangeBlue")
-                    Dialogs.Press(f, "cmdOK")
-                End Sub).Answer("Assign to Units",
-                Sub(f)
-                    Dialogs.Ctl(Of CheckBox)(f, "chkDivision").CheckState = CheckState.Checked
-                    Dialogs.Ctl(Of ComboBox)(f, "cmbDivision").SelectedIndex = 2
-                    Dialogs.Press(f, "cmdOK")
-                End Sub)
-            Clicks(answers, False, Pt(300, 50), Pt(300, 150))
+            Clicks(BlueLineToDivisionB(), False, Pt(300, 50), Pt(300, 150))
             Dim sectors = Features("PerimeterSector").OrderBy(Function(x) CInt(Value(x, "DivisionID"))).ToList()
             Assert.Equal({0, 2}, sectors.Select(Function(x) CInt(Value(x, "DivisionID"))))
             ' The blue piece runs from the cut back to where the outline was drawn from.
@@ -347,6 +328,20 @@ Public Class EditingToolsTests
     End Sub
 
     ' ---------------------------------------------------------------- helpers
+
+    ''' <summary>The Split Assignment Line dialog answered: the blue piece assigned to division B.</summary>
+    Private Shared Function BlueLineToDivisionB() As Dialogs
+        Return New Dialogs().Answer("Split Assignment Line",
+            Sub(f)
+                Dialogs.Press(f, "cmdChangeBlue")
+                Dialogs.Press(f, "cmdOK")
+            End Sub).Answer("Assign to Units",
+            Sub(f)
+                Dialogs.Ctl(Of CheckBox)(f, "chkDivision").CheckState = CheckState.Checked
+                Dialogs.Ctl(Of ComboBox)(f, "cmbDivision").SelectedIndex = 2
+                Dialogs.Press(f, "cmdOK")
+            End Sub)
+    End Function
 
     ''' <summary>A layer of a class in a new personal geodatabase, in the incident's spatial reference, added to the map.</summary>
     Private Shared Function OtherLayer(ByVal name As String, ParamArray shapes() As IGeometry) As IFeatureLayer

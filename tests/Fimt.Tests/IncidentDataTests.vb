@@ -65,7 +65,7 @@ Public Class IncidentDataTests
             Assert.Equal("Ridge::U1::42", other.Layer(0).Name)
             Assert.Contains("FirePolygon", Layers(other).Select(Function(l) l.Name))
         Finally
-            Contents(first.Name, "Activate")
+            Contents(first, "Activate")
         End Try
         Assert.Same(first, App.MxDocument.FocusMap)
         Dim answers = New Dialogs().Message("OK")

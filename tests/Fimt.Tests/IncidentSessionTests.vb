@@ -64,7 +64,7 @@ Public Class IncidentSessionTests
         Guarded(Sub() Menu("Insert", "Data Frame"))
         Assert.NotSame(first, App.MxDocument.FocusMap)
         Assert.Null(polygon.CurrentLayer)
-        Guarded(Sub() Contents(first.Name, "Activate"))
+        Guarded(Sub() Contents(first, "Activate"))
         Assert.Same(first, App.MxDocument.FocusMap)
         Assert.NotNull(polygon.CurrentLayer)
     End Sub
@@ -94,7 +94,7 @@ Public Class IncidentSessionTests
         Guarded(AddressOf App.MxDocument.CreateNew)
         Dim cove = Incident("Cove")
         Incident("Dell")
-        Guarded(Sub() Contents("Dell::U1::42", "Remove"))
+        Guarded(Sub() Contents(Layers().First(Function(l) l.Name = "Dell::U1::42"), "Remove"))
         Assert.Equal(cove, Info.IncidentWorkspace.PathName)
         Assert.Equal("Cove", Info.IncidentName)
     End Sub

@@ -82,19 +82,7 @@ Public Class ReportLayoutTests
             Dim owners = AddOwnership(IO.Path.GetDirectoryName(fire.Path), True)
             Dim text As String = Nothing
             Try
-                Dim answers = New Dialogs().Answer("Ownership Report",
-                    Sub(f)
-                        Dialogs.Ctl(Of ComboBox)(f, "cmbLayer").SelectedItem = "Ownership"
-                        Dialogs.Ctl(Of ComboBox)(f, "cmbField").SelectedItem = "Owner"
-                        Dialogs.Ctl(Of CheckBox)(f, "chkAddToMap").Checked = True
-                        Dialogs.Press(f, "cmdBrowse")
-                        Dialogs.Press(f, "cmdOK")
-                    End Sub).Answer("Create a new feature class...", Sub(f) Fill(f, fire.Path & "/OwnersClip")).Answer("frmReport",
-                    Sub(f)
-                        text = Dialogs.Ctl(Of TextBox)(f, "txtReport").Text
-                        Dialogs.Press(f, "cmdOK")
-                    End Sub)
-                Click("cmdOwnershipReport", answers)
+                text = OwnershipReport("Owner", fire.Path & "/OwnersClip", True)
             Finally
                 map.DeleteLayer(owners)
             End Try
@@ -120,18 +108,7 @@ Public Class ReportLayoutTests
             Dim owners = AddOwnership(folder, False, "OwnerAgency", "OwnerAgencyName")
             Dim text As String = Nothing
             Try
-                Dim answers = New Dialogs().Answer("Ownership Report",
-                    Sub(f)
-                        Dialogs.Ctl(Of ComboBox)(f, "cmbLayer").SelectedItem = "Ownership"
-                        Dialogs.Ctl(Of ComboBox)(f, "cmbField").SelectedItem = "OwnerAgency"
-                        Dialogs.Press(f, "cmdBrowse")
-                        Dialogs.Press(f, "cmdOK")
-                    End Sub).Answer("Create a new feature class...", Sub(f) Fill(f, folder & "/owners.shp")).Answer("frmReport",
-                    Sub(f)
-                        text = Dialogs.Ctl(Of TextBox)(f, "txtReport").Text
-                        Dialogs.Press(f, "cmdOK")
-                    End Sub)
-                Click("cmdOwnershipReport", answers)
+                text = OwnershipReport("OwnerAgency", folder & "/owners.shp")
             Finally
                 map.DeleteLayer(owners)
             End Try
@@ -142,6 +119,28 @@ Public Class ReportLayoutTests
             Assert.Contains("OWNERSHIP CODE = BLM" & vbNewLine & vbNewLine & "     ACRES = 61.84", text)
         End Using
     End Sub
+
+    ''' <summary>
+    ''' Runs Ownership Report on the Ownership layer, summed by the field, into the output class
+    ''' (added to the map when asked); returns the report's text.
+    ''' </summary>
+    Private Shared Function OwnershipReport(ByVal field As String, ByVal output As String, Optional ByVal addToMap As Boolean = False) As String
+        Dim text As String = Nothing
+        Dim answers = New Dialogs().Answer("Ownership Report",
+            Sub(f)
+                Dialogs.Ctl(Of ComboBox)(f, "cmbLayer").SelectedItem = "Ownership"
+                Dialogs.Ctl(Of ComboBox)(f, "cmbField").SelectedItem = field
+                Dialogs.Ctl(Of CheckBox)(f, "chkAddToMap").Checked = addToMap
+                Dialogs.Press(f, "cmdBrowse")
+                Dialogs.Press(f, "cmdOK")
+            End Sub).Answer("Create a new feature class...", Sub(f) Fill(f, output)).Answer("frmReport",
+            Sub(f)
+                text = Dialogs.Ctl(Of TextBox)(f, "txtReport").Text
+                Dialogs.Press(f, "cmdOK")
+            End Sub)
+        Click("cmdOwnershipReport", answers)
+        Return text
+    End Function
 
     ''' <summary>
     ''' Ownership data in its own folder, added with File > Add Data: a shapefile, or a class of a

@@ -39,6 +39,15 @@ Public Module Session
         Return Dialogs.AllControls(App.Window).OfType(Of ToolStrip)().SelectMany(Function(s) s.Items.OfType(Of ToolStripButton)()).First(Function(b) b.Tag Is Item(className))
     End Function
 
+    ''' <summary>Runs the message loop until the condition holds, two seconds at most (the window polls every 300 ms).</summary>
+    Public Sub WaitUntil(ByVal condition As Func(Of Boolean))
+        Dim waited = Stopwatch.StartNew()
+        While Not condition() AndAlso waited.ElapsedMilliseconds < 2000
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+    End Sub
+
     ''' <summary>
     ''' Clicks the command's toolbar button in the host's window, answering its dialogs as they open; fails
     ''' when a dialog that was to be answered never opened.
@@ -47,12 +56,7 @@ Public Module Session
         Using dialogs
             Poll()
             Assert.True(Item(className).Command.Enabled, className & " is not enabled")
-            ' The window polls its buttons' state every 300 ms.
-            Dim polled = Stopwatch.StartNew()
-            While Not ToolbarButton(className).Enabled AndAlso polled.ElapsedMilliseconds < 2000
-                Application.DoEvents()
-                Threading.Thread.Sleep(20)
-            End While
+            WaitUntil(Function() ToolbarButton(className).Enabled)
             Assert.True(ToolbarButton(className).Enabled, className & ": the host's window or button is disabled")
             ToolbarButton(className).PerformClick()
             Application.DoEvents()
@@ -68,11 +72,7 @@ Public Module Session
         Using dialogs
             Dim menu = App.Window.MainMenuStrip.Items.OfType(Of ToolStripMenuItem)().First(Function(m) m.Text = menuText)
             Dim item = menu.DropDownItems.OfType(Of ToolStripMenuItem)().First(Function(m) m.Text = itemText)
-            Dim polled = Stopwatch.StartNew()
-            While Not item.Enabled AndAlso polled.ElapsedMilliseconds < 2000
-                Application.DoEvents()
-                Threading.Thread.Sleep(20)
-            End While
+            WaitUntil(Function() item.Enabled)
             item.PerformClick()
             Application.DoEvents()
             If dialogs IsNot Nothing Then
@@ -83,19 +83,15 @@ Public Module Session
     End Sub
 
     ''' <summary>
-    ''' Right-clicks the first node of this text in the host's table of contents, once the window's
+    ''' Right-clicks the node of the map or layer in the host's table of contents, once the window's
     ''' poll shows it, and clicks the item of its menu.
     ''' </summary>
-    Public Sub Contents(ByVal nodeText As String, ByVal itemText As String)
+    Public Sub Contents(ByVal target As Object, ByVal itemText As String)
         Dim tree = Dialogs.AllControls(App.Window).OfType(Of TreeView)().Single()
         Dim nodes As Func(Of TreeNodeCollection, IEnumerable(Of TreeNode)) = Nothing
         nodes = Function(c) c.Cast(Of TreeNode)().SelectMany(Function(n) {n}.Concat(nodes(n.Nodes)))
-        Dim polled = Stopwatch.StartNew()
-        While polled.ElapsedMilliseconds < 400
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        End While
-        tree.SelectedNode = nodes(tree.Nodes).First(Function(n) n.Text = nodeText)
+        WaitUntil(Function() nodes(tree.Nodes).Any(Function(n) n.Tag Is target))
+        tree.SelectedNode = nodes(tree.Nodes).First(Function(n) n.Tag Is target)
         tree.ContextMenuStrip.Items.Cast(Of ToolStripItem)().First(Function(i) i.Text = itemText).PerformClick()
         Application.DoEvents()
     End Sub
