@@ -53,31 +53,27 @@ Public Module Session
     ''' when a dialog that was to be answered never opened.
     ''' </summary>
     Public Sub Click(ByVal className As String, Optional ByVal dialogs As Dialogs = Nothing)
-        Using dialogs
-            Poll()
-            Assert.True(Item(className).Command.Enabled, className & " is not enabled")
-            WaitUntil(Function() ToolbarButton(className).Enabled)
-            Assert.True(ToolbarButton(className).Enabled, className & ": the host's window or button is disabled")
-            ToolbarButton(className).PerformClick()
-            Application.DoEvents()
-            If dialogs IsNot Nothing Then
-                Assert.Empty(dialogs.Unexpected)
-                Assert.True(dialogs.Done, className & ": not every dialog opened")
-            End If
-        End Using
+        Poll()
+        Assert.True(Item(className).Command.Enabled, className & " is not enabled")
+        ClickItem(ToolbarButton(className), className, dialogs)
     End Sub
 
     ''' <summary>Clicks an item of a menu of the host's window, once enabled, answering its dialogs as they open.</summary>
     Public Sub Menu(ByVal menuText As String, ByVal itemText As String, Optional ByVal dialogs As Dialogs = Nothing)
+        Dim menu = App.Window.MainMenuStrip.Items.OfType(Of ToolStripMenuItem)().First(Function(m) m.Text = menuText)
+        ClickItem(menu.DropDownItems.OfType(Of ToolStripMenuItem)().First(Function(m) m.Text = itemText), itemText, dialogs)
+    End Sub
+
+    ' Clicks a button or menu item of the host's window once the window's poll has enabled it.
+    Private Sub ClickItem(ByVal item As ToolStripItem, ByVal name As String, ByVal dialogs As Dialogs)
         Using dialogs
-            Dim menu = App.Window.MainMenuStrip.Items.OfType(Of ToolStripMenuItem)().First(Function(m) m.Text = menuText)
-            Dim item = menu.DropDownItems.OfType(Of ToolStripMenuItem)().First(Function(m) m.Text = itemText)
             WaitUntil(Function() item.Enabled)
+            Assert.True(item.Enabled, name & ": the host's window or its item is disabled")
             item.PerformClick()
             Application.DoEvents()
             If dialogs IsNot Nothing Then
                 Assert.Empty(dialogs.Unexpected)
-                Assert.True(dialogs.Done, itemText & ": not every dialog opened")
+                Assert.True(dialogs.Done, name & ": not every dialog opened")
             End If
         End Using
     End Sub
