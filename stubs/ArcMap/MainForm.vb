@@ -1,7 +1,8 @@
 ' Stand-in for the host program: the application window. A toolbar per toolbar of the add-in's
 ' manifest (each button shows its command's caption, its enabled and checked state polled; a
-' click runs the command or makes the tool current), the host's own File, Editor and View menus and
-' Tools toolbar (Select Features, Full Extent), the map view and the status bar.
+' click runs the command or makes the tool current), the host's own File, Editor, View and Insert
+' menus and Tools toolbar (Select Features, Full Extent), the table of contents, the map view and the
+' status bar.
 Imports System.Text.RegularExpressions
 Imports ESRI.ArcGIS.Carto
 Imports ESRI.ArcGIS.Catalog
