@@ -343,23 +343,7 @@ Public Class EditingTests
     ''' view, runs the job on the incident's workspace and stops editing, saving.
     ''' </summary>
     Private Shared Sub Edit(ByVal job As Action(Of IFeatureWorkspace))
-        ' The incidents of earlier tests lie on the same ground: they leave the map first.
-        Dim map As IMap = App.MxDocument.FocusMap
-        ' Removing the active incident runs Switch Incident, whose dialog is closed unanswered.
-        Using switch As New Dialogs()
-            While map.LayerCount > 0
-                map.DeleteLayer(map.Layer(0))
-            End While
-        End Using
-        NewIncident()
-
-        Click("cmdEditIncident")
-        Dim ws As IFeatureWorkspace = App.Editor.EditWorkspace
-        Assert.NotNull(ws)
-        Dim t As DisplayTransformation = CType(CType(App.MxDocument.FocusMap, IActiveView).ScreenDisplay.DisplayTransformation, DisplayTransformation)
-        t.DeviceWidth = 800 : t.DeviceHeight = 600
-        t.BoundsXMin = X0 : t.BoundsXMax = X0 + 800
-        t.BoundsYMin = Y1 - 600 : t.BoundsYMax = Y1
+        Dim ws As IFeatureWorkspace = EditNewIncident(X0, Y1)
         Try
             job(ws)
         Finally

@@ -400,21 +400,7 @@ Public Class EditingToolsTests
     ''' </summary>
     Private Shared Function Editing() As Session
         StopEditing()
-        ' The incidents of earlier tests lie on the same ground: they leave the map first.
-        Dim map As IMap = App.MxDocument.FocusMap
-        ' Removing the active incident runs Switch Incident, whose dialog is closed unanswered.
-        Using switch As New Dialogs()
-            While map.LayerCount > 0
-                map.DeleteLayer(map.Layer(0))
-            End While
-        End Using
-        NewIncident()
-        Click("cmdEditIncident")
-        Assert.Equal(ESRI.ArcGIS.Editor.esriEditState.esriStateEditing, App.Editor.EditState)
-        Dim t = CType(App.Display.DisplayTransformation, ESRI.ArcGIS.Display.DisplayTransformation)
-        t.DeviceWidth = 800 : t.DeviceHeight = 600
-        t.BoundsXMin = X0 : t.BoundsXMax = X0 + 800
-        t.BoundsYMin = Y1 - 600 : t.BoundsYMax = Y1
+        EditNewIncident(X0, Y1)
         Return New Session()
     End Function
 

@@ -140,6 +140,30 @@ Public Module Session
         Return IO.Directory.GetFileSystemEntries(folder).Single()
     End Function
 
+    ''' <summary>
+    ''' Makes an incident alone in the map (the incidents of earlier tests lie on the same ground, so
+    ''' they leave it; removing the active one runs Switch Incident, whose dialog is closed unanswered),
+    ''' starts editing it with Edit Incident and shows 800 x 600 m from the upper left corner (x0, y1)
+    ''' at a metre a pixel in the data view; returns the edit workspace.
+    ''' </summary>
+    Public Function EditNewIncident(ByVal x0 As Double, ByVal y1 As Double) As IFeatureWorkspace
+        Dim map As IMap = App.MxDocument.FocusMap
+        Using switch As New Dialogs()
+            While map.LayerCount > 0
+                map.DeleteLayer(map.Layer(0))
+            End While
+        End Using
+        NewIncident()
+        Click("cmdEditIncident")
+        Assert.Equal(ESRI.ArcGIS.Editor.esriEditState.esriStateEditing, App.Editor.EditState)
+        Assert.NotNull(App.Editor.EditWorkspace)
+        Dim t = CType(CType(map, IActiveView).ScreenDisplay.DisplayTransformation, ESRI.ArcGIS.Display.DisplayTransformation)
+        t.DeviceWidth = 800 : t.DeviceHeight = 600
+        t.BoundsXMin = x0 : t.BoundsXMax = x0 + 800
+        t.BoundsYMin = y1 - 600 : t.BoundsYMax = y1
+        Return App.Editor.EditWorkspace
+    End Function
+
     ''' <summary>Types the value into a plain dialog of the host and clicks OK.</summary>
     Public Sub Fill(ByVal f As Form, ByVal value As String)
         Dialogs.Ctl(Of TextBox)(f, "txtValue").Text = value
