@@ -227,12 +227,17 @@ Public NotInheritable Class cmdFirelineReport
                 pRow = pCursor.NextRow
                 If Not pRow Is Nothing Then comReleaser.ManageLifetime(pRow)
 
-                ' The first row seeds the current group before the loop compares against it.
+                ' The first row seeds the current group, its levels and names, before the loop
+                ' compares against it; with a single row the final WriteOut labels it with these.
                 mlBranchLevel = GetUnitLevel(pRow, "Branch")
                 mlDivisionLevel = GetUnitLevel(pRow, "Division")
                 mlSectorLevel = GetUnitLevel(pRow, "Sector")
 
                 mlZoneLevel = GetZoneLevel(pRow)
+                msBranchLevel = NameFromCodedValue(pRow, "BranchID", mlBranchLevel)
+                msDivisionLevel = NameFromCodedValue(pRow, "DivisionID", mlDivisionLevel)
+                msSectorLevel = NameFromCodedValue(pRow, "SectorID", mlSectorLevel)
+                msZoneLevel = mlZoneLevel
 
                 DoAccumulation(pRow)
 

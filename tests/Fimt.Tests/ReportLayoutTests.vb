@@ -53,6 +53,18 @@ Public Class ReportLayoutTests
             Assert.Equal(text, copied)
             Assert.Matches("^\d{8}_\d{4}_Ridge_U142_FirelineReport\.txt$", proposed)
             Assert.Equal(text, IO.File.ReadAllText(IO.Path.Combine(folder, proposed)))
+            ' One fireline left, assigned: its row is named after its own assignment.
+            Dim lines = Layer("Fireline").FeatureClass
+            App.Editor.StartOperation()
+            lines.GetFeature(2).Delete()
+            Dim line = lines.GetFeature(1)
+            line.Value(lines.FindField("ZoneID")) = "East"
+            line.Value(lines.FindField("BranchID")) = 2
+            line.Value(lines.FindField("DivisionID")) = 1
+            line.Value(lines.FindField("SectorID")) = 2
+            line.Store()
+            App.Editor.StopOperation("Assign")
+            Assert.Contains("Zone:East    Branch:II    Division:A    Sector:Sector 2", Report("cmdFirelineReport"))
         End Using
     End Sub
 
