@@ -283,6 +283,7 @@ Public NotInheritable Class cmdPerimeterToLine
 
                     targetInfo = New clsUnitAssignmentDH()
                     targetInfo.GetFeatureAssignment(GetFIMTWorkspace(), pFeat)
+                    targetInfo.SetUpdateTrue()
 
                     'Save off the label.
                     nCount = pFeat.Fields.FindField("Label")

@@ -224,7 +224,7 @@ Public Class EditingToolsTests
     <Fact>
     Public Sub PerimeterToLineWritesTheOutlineIntoTheChosenLayer()
         Using guard = Editing()
-            Dim perim = Add("FirePerimeter", Square(X0 + 100, Y1 - 500, 400))
+            Dim perim = Add("FirePerimeter", Square(X0 + 100, Y1 - 500, 400), "ZoneID", "West", "DivisionID", 3)
             SelectFeatures(Layer("FirePerimeter"), perim)
             Click("cmdPerimeterToLine", New Dialogs().Answer("Fire Perimeter to Line",
                 Sub(f)
@@ -235,6 +235,7 @@ Public Class EditingToolsTests
             Dim line = Features("FireLine").Single()
             Assert.Equal(1600.0, CType(line.Shape, IPolyline).Length, 6)
             Assert.True(CType(line.Shape, IRelationalOperator).Equals(CType(perim.Shape, ITopologicalOperator).Boundary))
+            Assert.Equal({"West", "3"}, {CStr(Value(line, "ZoneID")), CStr(Value(line, "DivisionID"))})
         End Using
     End Sub
 
