@@ -34,7 +34,8 @@ Friend Class frmIncidentSymbols
         End Set
     End Property
     ''' <summary>
-    ''' Running product of label size factors, used the same way as the marker total.
+    ''' Running product of label size factors, used the same way as the marker total, except that
+    ''' loading a symbol set leaves it: a set replaces only the renderers, not the labels.
     ''' </summary>
     Private _labelMultiplier As Double = 1.0
     Private Property LabelMultiplier() As Double
@@ -737,7 +738,7 @@ Friend Class frmIncidentSymbols
                 LoadLayerSymbols(layerInfo, layerInfo.CurrentLayer, UseColor, UseNoHaloVersion)
                 LoadLayerSymbols(layerInfo, layerInfo.CurrentHistLayer, UseColor, UseNoHaloVersion)
             End While
-            MarkerMultiplier = 1.0 : LineMultiplier = 1.0 : LabelMultiplier = 1.0
+            MarkerMultiplier = 1.0 : LineMultiplier = 1.0
         Catch ex As Exception
             LogError(ex.ToString)
         End Try

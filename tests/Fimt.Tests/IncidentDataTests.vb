@@ -245,19 +245,30 @@ Public Class IncidentDataTests
     End Sub
 
     <Fact>
-    Public Sub IncidentSymbolsResetAfterASetKeepsTheSetsSizes()
+    Public Sub IncidentSymbolsResetAfterASetKeepsTheSetsSizesAndTheLabelsFirstSize()
         Dim ws = CType(New AccessWorkspaceFactory().OpenFromFile(NewIncident(), 0), IFeatureWorkspace)
         Dim shown As String = Nothing
         Dim answers = New Dialogs().Answer("Symbols and Labels",
             Sub(f)
                 Dialogs.Press(f, "cmdIncreaseMarker")
+                Dialogs.Press(f, "cmdIncreaseLabel")
                 Dialogs.Press(f, "cmdNoHaloColor")
                 shown = Dialogs.Ctl(Of Label)(f, "lblMarkerSize").Text
                 Dialogs.Press(f, "cmdResetMarker")
+                Dialogs.Press(f, "cmdResetLabel")
                 Dialogs.Press(f, "cmdClose")
             End Sub)
+        Dim points = CType(LayerOf(ws, "Firepoint"), IGeoFeatureLayer)
+        Dim labelSize = Function()
+                            Dim labels As IAnnotateLayerProperties = Nothing
+                            points.AnnotationProperties.QueryItem(0, labels, Nothing, Nothing)
+                            Return CType(labels, ILabelEngineLayerProperties).Symbol.Size
+                        End Function
+        Dim before = labelSize()
         Click("cmdIncidentSymbols", answers)
-        Dim renderer = CType(CType(LayerOf(ws, "Firepoint"), IGeoFeatureLayer).Renderer, IUniqueValueRenderer)
+        ' A set leaves the labels as they were, so Reset takes them back to their first size.
+        Assert.Equal(before, labelSize(), 6)
+        Dim renderer = CType(points.Renderer, IUniqueValueRenderer)
         ' FirePointNoHalo.lyr's own sizes: 10 for value 1, 8 for the others.
         Assert.Equal({10.0, 8.0}, {CType(renderer.Symbol("1"), IMarkerSymbol).Size, CType(renderer.Symbol("2"), IMarkerSymbol).Size})
         Assert.Equal("Marker Size: 100%", shown.Replace(" %", "%"))
