@@ -234,9 +234,7 @@ Public Class IncidentDataTests
             Dim renderer = CType(breaks.Renderer, IUniqueValueRenderer)
             Assert.Equal(1, renderer.ValueCount)
             Assert.Equal(7.7, CType(renderer.Symbol("2"), IMarkerSymbol).Size, 6)
-            Dim labels As IAnnotateLayerProperties = Nothing
-            breaks.AnnotationProperties.QueryItem(0, labels, Nothing, Nothing)
-            Dim text = CType(labels, ILabelEngineLayerProperties).Symbol
+            Dim text = Labels(breaks).Symbol
             Assert.Equal(8.8, text.Size, 6)
             Assert.True(text.Font.Bold)
         Finally
@@ -259,15 +257,10 @@ Public Class IncidentDataTests
                 Dialogs.Press(f, "cmdClose")
             End Sub)
         Dim points = CType(LayerOf(ws, "Firepoint"), IGeoFeatureLayer)
-        Dim labelSize = Function()
-                            Dim labels As IAnnotateLayerProperties = Nothing
-                            points.AnnotationProperties.QueryItem(0, labels, Nothing, Nothing)
-                            Return CType(labels, ILabelEngineLayerProperties).Symbol.Size
-                        End Function
-        Dim before = labelSize()
+        Dim before = Labels(points).Symbol.Size
         Click("cmdIncidentSymbols", answers)
         ' A set leaves the labels as they were, so Reset takes them back to their first size.
-        Assert.Equal(before, labelSize(), 6)
+        Assert.Equal(before, Labels(points).Symbol.Size, 6)
         Dim renderer = CType(points.Renderer, IUniqueValueRenderer)
         ' FirePointNoHalo.lyr's own sizes: 10 for value 1, 8 for the others.
         Assert.Equal({10.0, 8.0}, {CType(renderer.Symbol("1"), IMarkerSymbol).Size, CType(renderer.Symbol("2"), IMarkerSymbol).Size})
@@ -289,9 +282,7 @@ Public Class IncidentDataTests
             End Sub)
         Click("cmdMultiFieldLabel", answers)
         Dim points = CType(LayerOf(ws, "Firepoint"), IGeoFeatureLayer)
-        Dim labels As IAnnotateLayerProperties = Nothing
-        points.AnnotationProperties.QueryItem(0, labels, Nothing, Nothing)
-        Assert.Equal("""Label"" &"": "" &[Label] & vbcrlf & ""PointName"" &"": "" &[PointName]", CType(labels, ILabelEngineLayerProperties).Expression)
+        Assert.Equal("""Label"" &"": "" &[Label] & vbcrlf & ""PointName"" &"": "" &[PointName]", Labels(points).Expression)
         Assert.True(points.DisplayAnnotation)
     End Sub
 
@@ -307,11 +298,8 @@ Public Class IncidentDataTests
                 Dialogs.Press(f, "cmdClose")
             End Sub)
         Click("cmdMultiFieldLabel", answers)
-        Dim labels As IAnnotateLayerProperties = Nothing
-        CType(LayerOf(ws, "Hist_Firepoint"), IGeoFeatureLayer).AnnotationProperties.QueryItem(0, labels, Nothing, Nothing)
-        Assert.Equal("[PointName]", CType(labels, ILabelEngineLayerProperties).Expression)
-        CType(LayerOf(ws, "Firepoint"), IGeoFeatureLayer).AnnotationProperties.QueryItem(0, labels, Nothing, Nothing)
-        Assert.NotEqual("[PointName]", CType(labels, ILabelEngineLayerProperties).Expression)
+        Assert.Equal("[PointName]", Labels(LayerOf(ws, "Hist_Firepoint")).Expression)
+        Assert.NotEqual("[PointName]", Labels(LayerOf(ws, "Firepoint")).Expression)
     End Sub
 
     ' ------------------------------------------------------------------ helpers
@@ -360,6 +348,13 @@ Public Class IncidentDataTests
     ''' <summary>The focus map's layer of the class in this workspace.</summary>
     Private Shared Function LayerOf(ByVal ws As IFeatureWorkspace, ByVal className As String) As IFeatureLayer
         Return Layers().OfType(Of IFeatureLayer)().First(Function(l) l.FeatureClass IsNot Nothing AndAlso CType(l.FeatureClass, IDataset).Name = className AndAlso CType(l.FeatureClass, IDataset).Workspace Is ws)
+    End Function
+
+    ''' <summary>The layer's first label class, the one the add-in's label commands change.</summary>
+    Private Shared Function Labels(ByVal layer As IFeatureLayer) As ILabelEngineLayerProperties
+        Dim first As IAnnotateLayerProperties = Nothing
+        CType(layer, IGeoFeatureLayer).AnnotationProperties.QueryItem(0, first, Nothing, Nothing)
+        Return CType(first, ILabelEngineLayerProperties)
     End Function
 
     Private Shared Function ColorOf(ByVal symbol As ISymbol) As String
