@@ -306,10 +306,10 @@ Partial Public Class FimtExtension
             Dim pDocWorkspaces As ISet = GetDocWorkspaces(My.ArcMap.Document)
             Dim lIndex As Integer
             Dim strProposedIncName As String
-            pDocWorkspaces.Reset()
             If pDocWorkspaces Is Nothing Then
                 Exit Sub
             End If
+            pDocWorkspaces.Reset()
 
             For lIndex = 0 To pDocWorkspaces.Count - 1
                 pWorkspace = CType(pDocWorkspaces.Next(), IWorkspace)
@@ -518,11 +518,11 @@ Partial Public Class FimtExtension
 
         Dim pDocWorkspaces As ISet = GetDocWorkspaces(pMxDoc)
         Dim lIndex As Integer
-        pDocWorkspaces.Reset()
-
         If pDocWorkspaces Is Nothing Then
             Return False
         End If
+
+        pDocWorkspaces.Reset()
 
         For lIndex = 0 To pDocWorkspaces.Count - 1
             pWorkspace = CType(pDocWorkspaces.Next(), IWorkspace)
@@ -743,7 +743,7 @@ Partial Public Class FimtExtension
         Get
             On Error Resume Next
             If mdctFIMTLayers.ContainsKey(CStr(elayer)) Then
-                Return CType(mdctFIMTLayers(CStr(elayer)), IFeatureLayer)
+                Return mdctFIMTLayers(CStr(elayer)).CurrentLayer
             Else
                 Return Nothing
             End If
@@ -753,7 +753,9 @@ Partial Public Class FimtExtension
                 If mdctFIMTLayers Is Nothing Then
                     mdctFIMTLayers = New Dictionary(Of String, clsFIMTLayerInfo)
                 End If
-                mdctFIMTLayers.Add(CStr(elayer), CType(Value, clsFIMTLayerInfo))
+                If mdctFIMTLayers.ContainsKey(CStr(elayer)) Then
+                    mdctFIMTLayers(CStr(elayer)).CurrentLayer = Value
+                End If
             Catch ex As Exception
                 m_pLog.HandleErrorNET("Extension", ex.ToString)
             End Try
@@ -920,7 +922,7 @@ Partial Public Class FimtExtension
             If Len(Trim(strDefault)) = 0 Then
                 strDefault = "0"
             End If
-            mMagneticDeclination = CDbl(IIf(IsNumeric(strDefault), CDbl(strDefault), 0))
+            mMagneticDeclination = CDbl(If(IsNumeric(strDefault), CDbl(strDefault), 0))
             strDefault = GetFIMTInfoProp(mIncidentWorkspace, "INCIDENT_COUNTRY")
             If Len(Trim(strDefault)) = 0 Then
                 strDefault = ""
@@ -1306,7 +1308,7 @@ NextLayer:
                 ieList.Reset()
                 Dim FieldInfo As clsFIMTFieldInfo
                 While ieList.MoveNext()
-                    Dim iObject As Object = ieList.Current
+                    Dim iObject As Object = CType(ieList.Current, System.Collections.DictionaryEntry).Key
                     If Not iObject Is Nothing Then
                         If Not mdctFIMTFields.Item(iObject) Is Nothing Then
                             FieldInfo = CType(mdctFIMTFields.Item(iObject), clsFIMTFieldInfo)
