@@ -11,10 +11,9 @@ Public Module GstopNaming
     End Function
 
     Public Function GetReportFilename(info As IIncidentInfo, reportName As String) As String
-        ' hh is 12-hour with no AM/PM marker, so stamps from 1 AM and 1 PM look alike; the export
-        ' name uses HH. Unit id and number are joined with no separator, and only spaces are
-        ' removed from reportName.
-        Return String.Format("{0:yyyyMMdd_hhmm}_{1}_{2}{3}_{4}", _
+        ' HH is 24-hour, as in the export name. Unit id and number are joined with no separator,
+        ' and only spaces are removed from reportName.
+        Return String.Format("{0:yyyyMMdd_HHmm}_{1}_{2}{3}_{4}", _
                              DateTime.Now, _
                              info.IncidentName, _
                              info.IncidentUnitId, _
@@ -58,7 +57,7 @@ Public Module GstopNaming
 
     Public Function GetArchiveFilename(info As IIncidentInfo)
         ' The extension is taken from the workspace type and added after a dot.
-        Return GetFimtFilename(info.IncidentName, info.IncidentUnitId, info.IncidentNumber, "yyyyMMdd_hhmm") & "." & info.IncidentWrkspcType
+        Return GetFimtFilename(info.IncidentName, info.IncidentUnitId, info.IncidentNumber, "yyyyMMdd_HHmm") & "." & info.IncidentWrkspcType
     End Function
 
     Public Function EnsureExportPath(path As String)
