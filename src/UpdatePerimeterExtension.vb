@@ -130,6 +130,7 @@ Public Class UpdatePerimeterExtension
 
             pFeat = Nothing
         Catch ex As Exception
+            Me.bUpdating = False
             modCom_Extension.LogError(ex.ToString)
         End Try
 
@@ -171,6 +172,7 @@ Public Class UpdatePerimeterExtension
             pFeat = Nothing
         Catch ex As Exception
             ' SyncWarning is shown only when the deletion sync failed.
+            Me.bUpdating = False
             LogError(ex.ToString)
             SyncWarning()
         End Try
