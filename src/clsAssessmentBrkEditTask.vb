@@ -141,7 +141,7 @@ Public Class clsAssessmentBrkEditTask
         Dim activeMxDocument As IMxDocument
         Dim MetadataForm As clsFIMTMetadataNET
 
-        Dim frmBrk As frmAssignmentBreak
+        Dim frmBrk As frmAssignmentBreak = Nothing
 
         Dim iField As Int16
         Dim pEditSketch As ESRI.ArcGIS.Editor.IEditSketch
@@ -273,6 +273,7 @@ Public Class clsAssessmentBrkEditTask
                 End With
 
                 frmBrk.Close()
+                frmBrk.Dispose()
 
                 'cleanup form variables after we're done
                 activeMxDocument = Nothing
@@ -296,6 +297,10 @@ Public Class clsAssessmentBrkEditTask
                 mEditor.AbortOperation()
             End If
             Call Fimt.LogError(ex.ToString())
+        Finally
+            If Not frmBrk Is Nothing Then
+                frmBrk.Dispose()
+            End If
         End Try
     End Sub
 
