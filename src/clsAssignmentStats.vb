@@ -371,8 +371,8 @@ Friend Class clsAssignmentStats
 
     End Sub
     ''' <summary>
-    ''' lIndex is used as the position in the field's coded value list. Returns "" when the field
-    ''' has no coded value domain or the lookup fails.
+    ''' lIndex is matched against the codes in the field's coded value list. Returns "" when the field
+    ''' has no coded value domain, no code matches or the lookup fails.
     ''' </summary>
     Private Function NameFromCodedValue(ByRef pRow As IRow, ByRef sFieldName As String, ByRef lIndex As Integer) As String
 
@@ -391,7 +391,13 @@ Friend Class clsAssignmentStats
                 pDomain = pField.Domain
                 If TypeOf pDomain Is ICodedValueDomain Then
                     pCodedValueDomain = pDomain
-                    NameFromCodedValue = pCodedValueDomain.Name(lIndex)
+                    Dim i As Integer
+                    For i = 0 To pCodedValueDomain.CodeCount - 1
+                        If CInt(pCodedValueDomain.Value(i)) = lIndex Then
+                            NameFromCodedValue = pCodedValueDomain.Name(i)
+                            Exit For
+                        End If
+                    Next
                 End If
             End If
         Catch ex As Exception
