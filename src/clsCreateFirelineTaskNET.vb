@@ -146,7 +146,7 @@ Public Class clsCreateFirelineTaskNET
             pFeatureLayer = pLayerInfo.CurrentLayer
             Dim pIncidentInfo As IIncidentInfo = GetIncidentInfo()
 
-            m_nFireLineTypeCode = 0
+            m_nFireLineTypeCode = -9
 
             If Not pFeatureLayer Is Nothing Then
                 pTempApp = mMxApp
@@ -225,6 +225,7 @@ Public Class clsCreateFirelineTaskNET
                 ' operation needs closing.
                 If frmFirelineType.Cancelled Then
                     frmFirelineType.Close()
+                    frmFirelineType.Dispose()
                     frmFirelineType = Nothing
 
                     Exit Sub
@@ -241,6 +242,7 @@ Public Class clsCreateFirelineTaskNET
                     ' Label and width are read before Close, because the form is released right
                     ' after.
                     frmFirelineType.Close()
+                    frmFirelineType.Dispose()
                     frmFirelineType = Nothing
 
                     Dim pEditSketch As IEditSketch = mEditor
@@ -327,6 +329,7 @@ Public Class clsCreateFirelineTaskNET
                 mEditor.AbortOperation()
             End If
             LogError(ex.ToString)
+            MsgBox("The fireline could not be created." & vbNewLine & ex.Message, MsgBoxStyle.Critical, EDITTASK_NAME)
         End Try
     End Sub
 
