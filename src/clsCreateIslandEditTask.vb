@@ -194,9 +194,12 @@ Public Class clsCreateIslandEditTask
                 ' The perimeter update handler is switched off for this Store and switched back on
                 ' right after it.
                 perimUpdate.Enabled = False
-                pSourceFeat.Shape = pNewGeometry
-                pSourceFeat.Store()
-                perimUpdate.Enabled = True
+                Try
+                    pSourceFeat.Shape = pNewGeometry
+                    pSourceFeat.Store()
+                Finally
+                    perimUpdate.Enabled = True
+                End Try
                 Dim FPMetadata As clsFIMTMetadataNET = New clsFIMTMetadataNET
                 FPMetadata.IncidentWorkspace = GetFIMTWorkspace()
                 ' Metadata and unit assignment are read from the updated perimeter and copied
