@@ -334,9 +334,9 @@ Public Class clsFIMTLatLonPointNET
             dcValue = -999
             Dim iSign As Double
             iSign = 1
-            Dim Deg As Single
-            Dim DecMin As Single
-            Dim DecSec As Single
+            Dim Deg As Double
+            Dim DecMin As Double
+            Dim DecSec As Double
             Dim sRef As String
 
             'First remove the reference and set the sign
@@ -364,8 +364,8 @@ Public Class clsFIMTLatLonPointNET
                 DMS_Array = Split(sCoord, " ")
                 'Verify that each token in the array has data
                 If UBound(DMS_Array) = 1 Then
-                    Deg = CSng(DMS_Array(0))
-                    DecMin = CSng(DMS_Array(1))
+                    Deg = CDbl(DMS_Array(0))
+                    DecMin = CDbl(DMS_Array(1))
                     ' Example: "45 30.6 N" gives 45 + 30.6 / 60 = 45.51.
                     dcValue = (Deg + DecMin / 60) * iSign
                 End If
@@ -373,9 +373,9 @@ Public Class clsFIMTLatLonPointNET
                 DMS_Array = Split(sCoord, " ")
                 'Verify that each token in the array has data
                 If UBound(DMS_Array) = 2 Then
-                    Deg = CSng(DMS_Array(0))
-                    DecMin = CSng(DMS_Array(1))
-                    DecSec = CSng(DMS_Array(2))
+                    Deg = CDbl(DMS_Array(0))
+                    DecMin = CDbl(DMS_Array(1))
+                    DecSec = CDbl(DMS_Array(2))
                     DecMin = DecMin + DecSec / 60
                     dcValue = (Deg + DecMin / 60) * iSign
                 End If
