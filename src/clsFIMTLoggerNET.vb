@@ -126,6 +126,7 @@ Public Class clsFIMTLoggerNET
         Try
             If System.IO.File.Exists(m_sLogPath) = True Then
                 Process.Start(m_sLogPath)
+                ShowLog = True
                 Exit Function
             Else
                 MsgBox("Show Log, Can not find log file: " + m_sLogPath, MsgBoxStyle.Information, "Show Log")
