@@ -250,8 +250,9 @@ Public Class clsFIMTMetadataNET
     ''' except by checking Cancelled.
     ''' </summary>
     Public Sub GetUserMetadata()
+        Dim frmMeta As frmFireMetaDataNet = Nothing
         Try
-            Dim frmMeta As New frmFireMetaDataNet()
+            frmMeta = New frmFireMetaDataNet()
             With frmMeta
                 .CurrentWorkspace = m_IncidentWorkspace
                 ' After a cancel the form is seeded from the first-call snapshot, not from the
@@ -364,9 +365,11 @@ Public Class clsFIMTMetadataNET
 
             End With
             frmMeta.Close()
-            frmMeta = Nothing
         Catch ex As Exception
             m_pLog.HandleErrorNET("Extension", ex.ToString)
+        Finally
+            If frmMeta IsNot Nothing Then frmMeta.Dispose()
+            frmMeta = Nothing
         End Try
 
     End Sub
