@@ -36,8 +36,8 @@ Friend Class clsSectorDissolve
             If pFC.FeatureCount(Nothing) > 0 Then
                 Using RC As New ESRI.ArcGIS.ADF.ComReleaser
 
-                    ' This is paired with RecalculateSpatialIndices after the Using block, which
-                    ' runs even when the class has no features.
+                    ' This is paired with RecalculateSpatialIndices in the Finally, which runs
+                    ' even when the class has no features or an error is logged.
                     modEditLargeFeatures.EnableLargeFeatureEditing(pFC)
 
                     'SEARCH THROUGH THE FC AND SEE IF ANY SHAPES NEED DISSOLVED
@@ -80,7 +80,6 @@ Friend Class clsSectorDissolve
                 End Using
             End If
             'clean up
-            modEditLargeFeatures.RecalculateSpatialIndices()
             pFC = Nothing
             pDict = Nothing
             pFeat = Nothing
@@ -89,6 +88,12 @@ Friend Class clsSectorDissolve
 
         Catch ex As Exception
             LogError(ex.ToString)
+        Finally
+            Try
+                modEditLargeFeatures.RecalculateSpatialIndices()
+            Catch ex As Exception
+                LogError(ex.ToString)
+            End Try
         End Try
     End Sub
 
@@ -145,8 +150,8 @@ Friend Class clsSectorDissolve
     End Function
 
     ''' <summary>
-    ''' Unions all the pieces in the set, deletes the originals, and inserts one feature per
-    ''' resulting part with the first piece's metadata.
+    ''' Unions all the pieces in the set, inserts one feature per resulting part with the first
+    ''' piece's metadata, and then deletes the originals.
     ''' </summary>
     Private Sub CombineFeatures(ByRef FeatureSet As ISet, ByRef SectorFC As IFeatureClass, ByRef AssignmentKey As String)
         Try
@@ -221,17 +226,6 @@ Friend Class clsSectorDissolve
                 pFeat = CType(FeatureSet.Next, IFeature)
             End While
 
-            'DELETE THE FEATURES IN THE FC THAT MATCH THE SELECTION SET
-            FeatureSet.Reset()
-            pFeat = CType(FeatureSet.Next, IFeature)
-
-            ' The original pieces are deleted before any new feature is created. If the insert
-            ' loop fails, the error is logged and nothing here restores the deleted pieces.
-            While Not pFeat Is Nothing
-                pFeat.Delete()
-                pFeat = CType(FeatureSet.Next, IFeature)
-            End While
-
             'ONE MULTI-PART FEATURE SHAPE, EXTRACT THE GEOMETRIES
             pGeoColl = CType(pOutputPolyline, IGeometryCollection)
             'create new features with the same metadata, parse out the parts of the multipart feature
@@ -266,14 +260,26 @@ Friend Class clsSectorDissolve
                 End With
             Next
 
+            'DELETE THE FEATURES IN THE FC THAT MATCH THE SELECTION SET
+            FeatureSet.Reset()
+            pFeat = CType(FeatureSet.Next, IFeature)
+
+            ' The original pieces are deleted only after every new feature is stored. If the
+            ' insert loop fails, the error is logged and the original pieces remain.
+            While Not pFeat Is Nothing
+                pFeat.Delete()
+                pFeat = CType(FeatureSet.Next, IFeature)
+            End While
+
         Catch ex As Exception
             LogError(ex.ToString)
         End Try
     End Sub
 
     ''' <summary>
-    ''' This follows the same steps as CombineFeatures, except that only the running union is
-    ''' simplified before each Union; the incoming piece and the final result are not.
+    ''' This follows the same steps as CombineFeatures, except that it deletes the originals before
+    ''' inserting, and only the running union is simplified before each Union; the incoming piece
+    ''' and the final result are not.
     ''' </summary>
     Private Sub zzCombineFeatures(ByRef FeatureSet As ISet, ByRef SectorFC As IFeatureClass, ByRef AssignmentKey As String)
         Try
