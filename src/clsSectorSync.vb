@@ -9,6 +9,7 @@ Imports ESRI.ArcGIS.Geometry
 Imports ESRI.ArcGIS.ADF
 Imports ESRI.ArcGIS.Catalog
 Imports ESRI.ArcGIS.CatalogUI
+Imports ESRI.ArcGIS.esriSystem
 
 
 ''' <summary>
@@ -139,8 +140,8 @@ Friend Class clsSectorSync
                         'This is an 'O' sector and all of it has to be changed
                         tPoly = tLine
                     Else
-                        Dim PT1ZC As Double = Me.GetPercentAlong(pPT1, tLine)
-                        Dim PT2ZC As Double = Me.GetPercentAlong(OldSectorPt, tLine)
+                        Dim PT1ZC As Double = Me.GetPercentAlong(NewSectorPt, tLine)
+                        Dim PT2ZC As Double = Me.GetPercentAlong(PT2, tLine)
                         ' When the start lies further round the ring than the end, the sector
                         ' crosses the ring's start vertex. It is then built in two pieces, e.g.
                         ' 0.8 to 1 and 0 to 0.2.
@@ -458,14 +459,22 @@ Friend Class clsSectorSync
             Dim pNewCurve As ESRI.ArcGIS.Geometry.ICurve = pNewGeometry
             Dim pOldArea As ESRI.ArcGIS.Geometry.IArea = pOldGeometry
             Dim pNewArea As ESRI.ArcGIS.Geometry.IArea = pNewGeometry
-            ' A move is assumed when length and area agree after truncating to five decimals. For
+            ' A move is first suspected when length and area agree after truncating to five decimals. For
             ' example, lengths 1234.567891 and 1234.567894 both become 123456789.
             bMoved = ((Int(pOldCurve.Length * 100000)) = (Int(pNewCurve.Length * 100000))) And ((Int(pOldArea.Area * 100000)) = (Int(pNewArea.Area * 100000)))
             If bMoved Then
                 ' The offset comes from the first vertex. An old FromPoint of (100,200) and a new
                 ' one of (103,198) give DX=3 and DY=-2.
-                DeltaX = pNewCurve.FromPoint.X - pOldCurve.FromPoint.X
-                DeltaY = pNewCurve.FromPoint.Y - pOldCurve.FromPoint.Y
+                Dim ShiftX As Double = pNewCurve.FromPoint.X - pOldCurve.FromPoint.X
+                Dim ShiftY As Double = pNewCurve.FromPoint.Y - pOldCurve.FromPoint.Y
+                ' It is a move only if the old shape shifted by that offset matches the new shape.
+                Dim pShifted As ESRI.ArcGIS.Geometry.IGeometry = CType(CType(pOldGeometry, IClone).Clone, ESRI.ArcGIS.Geometry.IGeometry)
+                CType(pShifted, ESRI.ArcGIS.Geometry.ITransform2D).Move(ShiftX, ShiftY)
+                bMoved = CType(pShifted, ESRI.ArcGIS.Geometry.IRelationalOperator).Equals(pNewGeometry)
+                If bMoved Then
+                    DeltaX = ShiftX
+                    DeltaY = ShiftY
+                End If
             End If
             PerimHasMoved = bMoved
             pFeatureChanges = Nothing
