@@ -103,6 +103,7 @@ Public Class clsUnitAssignmentDH
                 End If
 
             End With
+            pfrmUnitAssignNewFea.Dispose()
             pfrmUnitAssignNewFea = Nothing
 
         Catch ex As Exception
@@ -154,6 +155,7 @@ Public Class clsUnitAssignmentDH
                     m_bUpdateSector = .SectorChecked
                 End If
             End With
+            pfrmUnitAssignExistingFea.Dispose()
             pfrmUnitAssignExistingFea = Nothing
 
         Catch ex As Exception
