@@ -39,7 +39,7 @@ Public NotInheritable Class cmdAddAssignmentBreak
         If Not hook Is Nothing Then
 
             m_application = hook
-            mMXApp = CType(m_application, IMxApplication)
+            mMXApp = TryCast(m_application, IMxApplication)
 
             ' Only the first command to be created sets the shared g_App.
             If g_App Is Nothing Then
