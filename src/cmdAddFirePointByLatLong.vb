@@ -160,6 +160,7 @@ Public NotInheritable Class cmdAddFirePointByLatLong
 
             End With
             frmLatLong.Close()
+            frmLatLong.Dispose()
             frmLatLong = Nothing
 
         Catch ex As Exception
@@ -214,6 +215,7 @@ Public NotInheritable Class cmdAddFirePointByLatLong
                 End If
 
                 Dim frmPoint As frmFPAttributes = New frmFPAttributes
+                Try
 
                 With frmPoint
 
@@ -354,6 +356,9 @@ Public NotInheritable Class cmdAddFirePointByLatLong
 
                 End With
                 frmPoint.Close()
+                Finally
+                    frmPoint.Dispose()
+                End Try
                 pMxdoc = Nothing
                 frmPoint = Nothing
                 pEditor = Nothing
