@@ -91,6 +91,7 @@ Public NotInheritable Class cmdArchiveIncident
             With pfrmArchive
                 ' Cancelling ends the command before anything is written.
                 If .Cancelled Then
+                    .Dispose()
                     Exit Sub
                 Else
                     bCompact = .Compact
@@ -99,6 +100,7 @@ Public NotInheritable Class cmdArchiveIncident
                     sArchiveName = .FileName
                 End If
             End With
+            pfrmArchive.Dispose()
 
             Dim zipFileName As FileInfo
             ' Both archive types write to the same name.zip, so this one check covers XML too. An
@@ -240,9 +242,11 @@ Public NotInheritable Class cmdArchiveIncident
                         Dim pZipFile As IZipArchive
                         pZipFile = New ZipArchive
                         pZipFile.CreateArchive(sZipFileName)
-                        pZipFile.AddFile(sPathName)
-
-                        pZipFile.CloseArchive()
+                        Try
+                            pZipFile.AddFile(sPathName)
+                        Finally
+                            pZipFile.CloseArchive()
+                        End Try
 
                         ' The temporary .mdb copy is removed only once the zip is on disk.
                         ' Otherwise it stays in sPath and blocks later runs.
