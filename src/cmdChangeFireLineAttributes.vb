@@ -143,6 +143,7 @@ Public NotInheritable Class cmdChangeFireLineAttributes
                     pFselection = pLayer
                     pSelSet = pFselection.SelectionSet
                     pSelSet.Search(Nothing, False, pCursor)
+                    rls.ManageLifetime(pCursor)
 
                     ' The first selected feature is read before the dialog so that a single
                     ' selection can prefill the form. The same cursor then drives the update loop,
