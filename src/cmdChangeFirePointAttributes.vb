@@ -137,6 +137,7 @@ Public NotInheritable Class cmdChangeFirePointAttributes : Inherits ESRI.ArcGIS.
                     pSelSet = pFSelection.SelectionSet
                     pSelSet.Search(Nothing, False, saveCursor)
                     saveCursor = CType(saveCursor, IFeatureCursor)
+                    compRel.ManageLifetime(saveCursor)
                     ' The first feature is read here to fill the dialog. The update loop below
                     ' starts from this same feature and continues down the cursor.
                     saveFeature = saveCursor.NextFeature
@@ -227,6 +228,7 @@ Public NotInheritable Class cmdChangeFirePointAttributes : Inherits ESRI.ArcGIS.
                             blnChangeDate = .bChangeDate
                             blnChangeTime = .bChangeTime
                         End With
+                        dlgInstance.Dispose()
 
                         ' All Store calls up to StopOperation form one undo step named after the
                         ' tool. blnStartEdit tells the handler below whether there is an operation
@@ -256,6 +258,7 @@ Public NotInheritable Class cmdChangeFirePointAttributes : Inherits ESRI.ArcGIS.
                         ' Refresh so the map redraws with the stored values.
                         pDoc.ActiveView.Refresh()
                     Else
+                        dlgInstance.Dispose()
                         dlgInstance = Nothing
                     End If
 
