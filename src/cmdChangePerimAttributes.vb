@@ -157,12 +157,12 @@ Public NotInheritable Class cmdChangePerimAttributes : Inherits BaseCommand
             pProjCoordSystem = pPerimGeoDataset.SpatialReference
 
             Dim pProjCoord As IProjectedCoordinateSystem2
-            ' This implicit cast requires the perimeter feature class to use a projected
-            ' coordinate system. A geographic one throws here, and the error is only logged.
-            pProjCoord = pProjCoordSystem
+            ' The cast gives Nothing unless the perimeter feature class uses a projected
+            ' coordinate system, and the unit name is then left empty.
+            pProjCoord = TryCast(pProjCoordSystem, IProjectedCoordinateSystem2)
 
-            Dim pDistanceUnit_UnitID As String
-            pDistanceUnit_UnitID = pProjCoord.CoordinateUnit.Name
+            Dim pDistanceUnit_UnitID As String = ""
+            If pProjCoord IsNot Nothing Then pDistanceUnit_UnitID = pProjCoord.CoordinateUnit.Name
 
             ' Get an instance of the perimeter form
             Dim dlgInstance As New frmFirePerimeterType
@@ -241,7 +241,7 @@ Public NotInheritable Class cmdChangePerimAttributes : Inherits BaseCommand
                     ' display pre-determined value and disable field
                     .cmbFireClass.Enabled = False
 
-                    .BurnCode = CType(ReadAttribute(pFeature, inBurnCode), Integer)
+                    .BurnCode = CType(IIf(Len(ReadAttribute(pFeature, inBurnCode)) > 0, ReadAttribute(pFeature, inBurnCode), 0), Integer)
                     .BurnClassCode = CType(IIf(Len(ReadAttribute(pFeature, inBurnClass)) > 0, ReadAttribute(pFeature, inBurnClass), 0), Integer)
                     Dim FireSizeDBL As Double
                     ' AutoHectares is converted to square metres for GetPolySizeString. For
@@ -269,8 +269,10 @@ Public NotInheritable Class cmdChangePerimAttributes : Inherits BaseCommand
                 pFireLayerInfo = GetFIMTLayerInfo(pMxApp, "PerimeterSector")
 
                 ' Get the "PerimeterSector" currentlayer of the layerinfo object.
-                pCurrentFireLayer = pFireLayerInfo.CurrentLayer
+                If pFireLayerInfo IsNot Nothing Then pCurrentFireLayer = pFireLayerInfo.CurrentLayer
 
+                pQueryFireFeature = Nothing
+                If pCurrentFireLayer IsNot Nothing Then
                 ' Get the feature class of the current layer.
                 pNewFireFeatureClass = pCurrentFireLayer.FeatureClass
 
@@ -288,6 +290,7 @@ Public NotInheritable Class cmdChangePerimAttributes : Inherits BaseCommand
                 ' Only the first matching sector is updated. With no match, only the perimeter
                 ' changes.
                 pQueryFireFeature = pCursor.NextFeature
+                End If
 
                 ' The operation starts only after the dialog and the sector query. blnStartEdit is
                 ' set only once StartOperation has succeeded, so the handler aborts only an
