@@ -136,7 +136,7 @@ Public NotInheritable Class cmdCopyToDataframe
                         pDS = CType(pFeatLayer.FeatureClass, IDataset)
                         ' Compared with Is, so only the very same workspace object counts as a
                         ' match, not a second workspace opened on the same data.
-                        If pDS.Workspace Is pWksp Then
+                        If Not (pDS Is Nothing) AndAlso pDS.Workspace Is pWksp Then
                             bFound = True
                             Exit Do
                         End If
