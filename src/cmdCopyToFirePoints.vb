@@ -30,7 +30,7 @@ Public NotInheritable Class cmdCopyToFirePoints
     Private mEditor As IEditor
     Private mEditor2 As IEditor
 
-    Private mlTypeCode As Integer
+    Private mlTypeCode As Integer = -9
     Const TOOL_NAME As String = "Copy to Firepoints"
 
     Public Sub New()
@@ -287,7 +287,7 @@ Public NotInheritable Class cmdCopyToFirePoints
 
                     ' The source feature needs a Label field: FindField returns -1 otherwise and
                     ' reading that index fails into the Catch.
-                    sLabel = pFeature.Value(pFeature.Fields.FindField("Label"))
+                    sLabel = Convert.ToString(pFeature.Value(pFeature.Fields.FindField("Label")))
 
                     pGeo = modCopySelFeatures.ProjectInFeature(pIncidentInfo.IncidentSpatialRef, pFeature)
 
@@ -343,6 +343,7 @@ Public NotInheritable Class cmdCopyToFirePoints
         Try
 
             pResultFeatureSet = Nothing
+            pAttributesDialog = Nothing
             pFireMetadata = New clsFIMTMetadataNET
             pUnitA = New clsUnitAssignmentDH
 
@@ -493,6 +494,7 @@ Public NotInheritable Class cmdCopyToFirePoints
                     pGeo = pFeature.Shape
                     pTargetLayer = modCom_Mx.FindFIMTLayer(pMap, "AnnoPoints", pIncidentInfo.IncidentWorkspace)
 
+                    pFeature.Store()
                     mEditor.StopOperation(TOOL_NAME)
                     If Not pTargetLayer Is Nothing Then
                         ' The label text comes from the dialog, so every point copied in one click
@@ -502,7 +504,6 @@ Public NotInheritable Class cmdCopyToFirePoints
                     End If
 
 
-                    pFeature.Store()
                     pFeature = DirectCast(pResultFeatureSet.Next(), IFeature)
                     j = j + 1
                 End While
@@ -529,6 +530,8 @@ Public NotInheritable Class cmdCopyToFirePoints
 
             Return False
 
+        Finally
+            If Not pAttributesDialog Is Nothing Then pAttributesDialog.Dispose()
         End Try
 
     End Function
@@ -566,10 +569,12 @@ Public NotInheritable Class cmdCopyToFirePoints
         Dim pTypeCode As Integer
         Dim lShape As Integer
         Dim bHasSubtypes As Boolean
+        Dim bInOperation As Boolean
 
 
         Try
             pNewFeatureSet = Nothing
+            pProgress = Nothing
 
             pApp = DirectCast(MXApp, IApplication)
             pProgress = pApp.StatusBar.ProgressBar
@@ -601,6 +606,7 @@ Public NotInheritable Class cmdCopyToFirePoints
             pEnumFeature = DirectCast(pSelection, IEnumFeature)
             pEditor = modCom_Editing.GetEditor()
             pEditor.StartOperation()
+            bInOperation = True
 
             pEnumFeature.Reset()
             pFeature = pEnumFeature.Next()
@@ -668,6 +674,7 @@ Public NotInheritable Class cmdCopyToFirePoints
             End While
 
             pEditor.StopOperation("Copy Features")
+            bInOperation = False
 
             pEditor.Map.ClearSelection()
 
@@ -682,6 +689,8 @@ Public NotInheritable Class cmdCopyToFirePoints
         Catch ex As System.Exception
             modCom_Extension.LogError(ex.ToString)
 
+            If bInOperation Then pEditor.AbortOperation()
+            If Not pProgress Is Nothing Then pProgress.Hide()
             CopySelFeatures2 = Nothing
 
         End Try
