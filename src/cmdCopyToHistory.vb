@@ -89,6 +89,7 @@ Public NotInheritable Class cmdCopyToHistory
             With pfrmArchive
                 If .Cancelled Then
                     pfrmArchive.Close()
+                    pfrmArchive.Dispose()
                     pfrmArchive = Nothing
                     Exit Sub
                 Else
@@ -96,6 +97,7 @@ Public NotInheritable Class cmdCopyToHistory
                     sTime = .ArchiveTime
                     sArchiveTypes = .ArchiveTypes
                     pfrmArchive.Close()
+                    pfrmArchive.Dispose()
                     pfrmArchive = Nothing
                 End If
             End With
@@ -115,11 +117,11 @@ Public NotInheritable Class cmdCopyToHistory
                 pKeys = pLayerDict.Keys
                 For Each oKey In pKeys
                     pLayerInfo = pLayerDict.Item(CStr(oKey))
-                    ' Case-insensitive substring search for the layer's HistoryGroup in the chosen
-                    ' types. The added ";" lets the last entry match like the others. With
-                    ' "Perimeter;Points", a group "Points" matches, and so would any group whose
-                    ' name is part of another entry.
-                    If InStr(1, sArchiveTypes & ";", pLayerInfo.HistoryGroup, CompareMethod.Text) > 0 Then
+                    ' Case-insensitive search for the layer's HistoryGroup as a whole entry of the
+                    ' chosen types. The added ";" on both sides lets the first and last entries match
+                    ' like the others. With "Perimeter;Points", a group "Points" matches, but a group
+                    ' whose name is only part of another entry does not.
+                    If InStr(1, ";" & sArchiveTypes & ";", ";" & pLayerInfo.HistoryGroup & ";", CompareMethod.Text) > 0 Then
                         ArchiveLayer(pLayerInfo, sDate, sTime)
                     End If
                 Next
@@ -169,6 +171,7 @@ Public NotInheritable Class cmdCopyToHistory
                             ArchiveFeature(pFeat, pHFC, ArchiveDate, ArchiveTime)
                             pFeat = pFeatCursor.NextFeature
                         Loop
+                        ESRI.ArcGIS.ADF.ComReleaser.ReleaseCOMObject(pFeatCursor)
                     End If
                     ' Runs for every editable history class, even when the source layer is empty.
                     RecalculateSpatialIndices()
