@@ -42,11 +42,11 @@ Public NotInheritable Class cmdCreateIsland
 
         If Not hook Is Nothing Then
 
-            m_application = hook
+            m_application = TryCast(hook, IApplication)
             ' Only the first command created sets the shared g_App. Later hooks do not replace it.
             If g_App Is Nothing Then g_App = m_application
 
-            mMXApp = m_application
+            mMXApp = TryCast(m_application, IMxApplication)
             mEditor = modCom_Editing.GetEditor
 
             If TypeOf hook Is IMxApplication Then
