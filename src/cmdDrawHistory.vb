@@ -99,9 +99,8 @@ Public NotInheritable Class cmdDrawHistory
             Dim pFLayer As IFeatureLayer = Nothing
             Dim pFeatCls As IFeatureClass
             Dim pDoc As IMxDocument = CType(m_application.Document, IMxDocument)
-            ' This cast only succeeds in data view. In layout view the active view is not a map,
-            ' so the cast throws and the click only logs the error.
-            Dim pMap As IMap = CType(pDoc.ActiveView, IMap)
+            ' The focus map is used so the command works in both data view and layout view.
+            Dim pMap As IMap = pDoc.FocusMap
 
             pFWS = CType(GetFIMTWorkspace(), IFeatureWorkspace) 'added 20 March 2008
             pFLayer = FindFIMTLayer(pMap, "Hist_FirePolygon", pFWS)
@@ -443,7 +442,7 @@ Public NotInheritable Class cmdDrawHistory
             Else
                 sLabel = sLabel & sTime
             End If
-            If Len(sAcres) > 1 Then
+            If sAcres > 0 Then
                 ' Acres are rounded to whole numbers, so 152.6 is shown as 153 acres.
                 sLabel = sLabel & String.Format(" - {0:0} acres", sAcres)
             End If
