@@ -88,6 +88,7 @@ Public NotInheritable Class cmdEditFeatureMetadata
         Dim bGdbDefaults As Boolean
         Dim i As Short
         Dim Res As Short
+        Dim bInOperation As Boolean = False
 
         Try
             Dim incInfo As IIncidentInfo = GetIncidentInfo()
@@ -133,6 +134,7 @@ Public NotInheritable Class cmdEditFeatureMetadata
 
                 ' One operation, so the whole batch undoes as a single step.
                 mEditor.StartOperation()
+                bInOperation = True
 
                 ' The enumerator was already advanced for the first feature, so it must restart
                 ' before the save loop.
@@ -146,11 +148,15 @@ Public NotInheritable Class cmdEditFeatureMetadata
                 Next i
 
                 mEditor.StopOperation("Edit Feature Metadata")
+                bInOperation = False
             End If
 
             bGdbDefaults = False
 
         Catch error_res As Exception
+            If bInOperation Then
+                mEditor.AbortOperation()
+            End If
             LogError(error_res.ToString)
         End Try
     End Sub
