@@ -209,8 +209,13 @@ Public NotInheritable Class cmdExportPerimToGDB
             Dim pDataset As IDataset = pFClass
             Dim pInFCName As IFeatureClassName = pDataset.FullName
             'Execute the FeatureDataConverter
+            Dim pNewFields As IFields = Nothing
+            Dim pFieldChecker As IFieldChecker = New FieldChecker
+            pFieldChecker.InputWorkspace = pDataset.Workspace
+            pFieldChecker.ValidateWorkspace = pWorkspaceFactory.OpenFromFile(pWorkspaceName.PathName, 0)
+            pFieldChecker.Validate(pFClass.Fields, Nothing, pNewFields)
             Dim pFeatDataConvert As New FeatureDataConverter
-            pFeatDataConvert.ConvertFeatureClass(pInFCName, Nothing, Nothing, pFClassName, Nothing, pFClass.Fields, "", 100, 0)
+            pFeatDataConvert.ConvertFeatureClass(pInFCName, Nothing, Nothing, pFClassName, Nothing, pNewFields, "", 100, 0)
 
             MsgBox("Perimeter Feature Layer created in:" & vbCrLf & OutPath & "\" & PerimFileName & ".mdb   ")
 
