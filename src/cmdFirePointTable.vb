@@ -134,7 +134,7 @@ Public NotInheritable Class cmdFirePointTable
             Dim pQueryFilter As New QueryFilter
             ' The filter matches every row with a non-negative ID, so each run replaces the
             ' table's contents instead of appending to it.
-            pQueryFilter.WhereClause = pFeatureClass.OIDFieldName & " >= " & "0"
+            pQueryFilter.WhereClause = pFimtTable.OIDFieldName & " >= " & "0"
             pFimtTable.DeleteSearchedRows(pQueryFilter)
 
             Dim pFeatCursor As IFeatureCursor = Nothing
