@@ -66,6 +66,7 @@ Public NotInheritable Class cmdIncidentInfo
                 oFeatWrkspc = oWorkFact.OpenFromFile(strDbPath, 0)
             Else
                 MsgBox("You have an invalid workspace." + vbCrLf + "The database at " + strDbPath + "  is invalid.", MsgBoxStyle.Exclamation, "Invalid Workspace")
+                pFimt_InfoForm.Dispose()
                 Exit Sub
             End If
             Dim enumDS As IEnumDataset = oFeatWrkspc.Datasets(esriDatasetType.esriDTTable)
@@ -153,11 +154,11 @@ Public NotInheritable Class cmdIncidentInfo
             With pFimt_InfoForm
                 If Not (.Cancelled) Then
                     Dim sOldID As String = "", sNewID As String = ""
-                    ' The identity is Name::UnitId::Number. Under Option Compare Text the
-                    ' comparison ignores case, so a change only in case is not seen as a new ID.
+                    ' The identity is Name::UnitId::Number. The comparison is ordinal, so a
+                    ' change only in case is seen as a new ID.
                     sOldID = pInciInfo.IncidentName + "::" + pInciInfo.IncidentUnitId + "::" + pInciInfo.IncidentNumber
                     sNewID = .IncName + "::" + .IncUnitId + "::" + .IncNumber
-                    If sOldID <> sNewID Then
+                    If Not String.Equals(sOldID, sNewID) Then
                         pInciInfo.IncidentName = .IncName
                         pInciInfo.IncidentNumber = .IncNumber
                         pInciInfo.IncidentUnitId = .IncUnitId
@@ -170,19 +171,19 @@ Public NotInheritable Class cmdIncidentInfo
                         End If
                     End If
                     'Compare the info with the incident
-                    If Not (.IncAgency = pInciInfo.IncidentAgency) Then
+                    If Not String.Equals(.IncAgency, pInciInfo.IncidentAgency) Then
                         pInciInfo.IncidentAgency = .IncAgency
                     End If
-                    If Not (.IncContact = pInciInfo.IncidentContact) Then
+                    If Not String.Equals(.IncContact, pInciInfo.IncidentContact) Then
                         pInciInfo.IncidentContact = .IncContact
                     End If
-                    If Not (.IncPhone = pInciInfo.IncidentPhone) Then
+                    If Not String.Equals(.IncPhone, pInciInfo.IncidentPhone) Then
                         pInciInfo.IncidentPhone = .IncPhone
                     End If
-                    If Not (.IncEmail = pInciInfo.IncidentEmail) Then
+                    If Not String.Equals(.IncEmail, pInciInfo.IncidentEmail) Then
                         pInciInfo.IncidentEmail = .IncEmail
                     End If
-                    If Not (.IncComments = pInciInfo.IncidentComments) Then
+                    If Not String.Equals(.IncComments, pInciInfo.IncidentComments) Then
                         pInciInfo.IncidentComments = .IncComments
                     End If
                     ' Non-numeric text throws here. The fields above are already written, and the
@@ -193,12 +194,13 @@ Public NotInheritable Class cmdIncidentInfo
                     If Not (.IncCoordFormat = pInciInfo.CoordinateFormat) Then
                         pInciInfo.CoordinateFormat = .IncCoordFormat
                     End If
-                    If Not (.IncCountry = pInciInfo.IncidentCountry) Then
+                    If Not String.Equals(.IncCountry, pInciInfo.IncidentCountry) Then
                         pInciInfo.IncidentCountry = .IncCountry
                     End If
                     RefreshCaption(m_application)
                 End If
             End With
+            pFimt_InfoForm.Dispose()
             pCursor = Nothing
         Catch ex As Exception
             LogError(ex.ToString)
