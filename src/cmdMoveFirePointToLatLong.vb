@@ -124,7 +124,7 @@ Public NotInheritable Class cmdMoveFirePointToLatLong
         Dim pEditor As IEditor = Nothing
         Dim bMoveFPLL_StartedEditOp As Boolean
         Dim CoordinateFormat As FIMTCoordinateFormat
-        Dim FPLL As frmLatLong_MoveFPLL
+        Dim FPLL As frmLatLong_MoveFPLL = Nothing
         Dim pApp As IApplication
         Dim pEnumIDs As IEnumIDs
         Dim pFeaSel As IFeatureSelection
@@ -239,7 +239,7 @@ Public NotInheritable Class cmdMoveFirePointToLatLong
                     End If
                 End With
 
-                FPLL.Close()
+                FPLL.Dispose()
                 FPLL = Nothing
 
             End If
@@ -249,7 +249,8 @@ Public NotInheritable Class cmdMoveFirePointToLatLong
             'Stop the operation if we are editing
             If bMoveFPLL_StartedEditOp Then pEditor.AbortOperation()
         Catch ex As Exception
-            If Not pEditor Is Nothing Then pEditor.AbortOperation()
+            If bMoveFPLL_StartedEditOp AndAlso Not pEditor Is Nothing Then pEditor.AbortOperation()
+            If Not FPLL Is Nothing Then FPLL.Dispose()
             LogError(ex.ToString)
         End Try
 
