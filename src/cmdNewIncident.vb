@@ -112,9 +112,12 @@ Public NotInheritable Class cmdNewIncident
     ''' <summary>Occurs when this command is clicked</summary>
     Public Overrides Sub OnClick()
 
+        Dim frm As frmFIMTInfo = Nothing
+        Dim pArrowCur As MouseCursor = Nothing
+
         Try
 
-            Dim frm As New frmFIMTInfo
+            frm = New frmFIMTInfo
 
             ' Force styles to be in the exe folder
             EnsureFimtStyles()
@@ -135,7 +138,7 @@ Public NotInheritable Class cmdNewIncident
 
                 Else
 
-                    Dim pArrowCur As New MouseCursor
+                    pArrowCur = New MouseCursor
                     pArrowCur.SetCursor(2)
                     Application.DoEvents()
 
@@ -149,6 +152,10 @@ Public NotInheritable Class cmdNewIncident
                     ' CreateDataBase logs its own failures and returns Nothing instead of
                     ' throwing.
                     Dim pDB As IWorkspace = CreateDataBase(.IncGDBPath, .IncGDBName, .IncGDBType, .IncSpatRef)
+                    If pDB Is Nothing Then
+                        SetMXStatusMsg("Incident creation failed.")
+                        Exit Sub
+                    End If
                     opIncInfo.IncidentWorkspace = pDB
                     opIncInfo.IncidentName = .IncName
                     opIncInfo.IncidentNumber = .IncNumber
@@ -199,6 +206,9 @@ Public NotInheritable Class cmdNewIncident
 
         Catch ex As Exception
             LogError(ex.ToString)
+        Finally
+            If Not pArrowCur Is Nothing Then pArrowCur.SetCursor(0)
+            If Not frm Is Nothing Then frm.Dispose()
         End Try
 
     End Sub
@@ -519,6 +529,7 @@ Public NotInheritable Class cmdNewIncident
                         ' This is a buffered insert cursor. It is registered with the ComReleaser
                         ' so it is released when the Using block ends.
                         pCursor = pTable2.Insert(True)
+                        rehCur.ManageLifetime(pCursor)
                         pRow = pCursor2.NextRow()
 
                         While Not pRow Is Nothing
@@ -531,7 +542,6 @@ Public NotInheritable Class cmdNewIncident
                             pRowBuffer = pTable2.CreateRowBuffer()
                             AddFields(pRowBuffer, pRow)
                             pCursor.InsertRow(pRowBuffer)
-                            rehCur.ManageLifetime(pCursor)
                             pRowBuffer = Nothing
                             pRow = pCursor2.NextRow()
                         End While
