@@ -111,7 +111,7 @@ Public NotInheritable Class cmdOpenIncident
 
             EnsureFimtStyles()
 
-            Dim frm As New frmOpenGeoDb
+            Using frm As New frmOpenGeoDb
 
             frm.ShowDialog()
 
@@ -150,7 +150,7 @@ Public NotInheritable Class cmdOpenIncident
 
             End With
 
-            frm.Dispose()
+            End Using
 
         Catch ex As Exception
             pArrowCur.SetCursor(0)
