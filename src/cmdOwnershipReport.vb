@@ -133,9 +133,9 @@ Public NotInheritable Class cmdOwnershipReport
             End Using
         Catch ex As Exception
             LogError(ex.ToString)
-            Me.m_application.StatusBar.PlayProgressAnimation(True)
+            Me.m_application.StatusBar.PlayProgressAnimation(False)
             Dim pMouseCursor As IMouseCursor = New MouseCursor
-            pMouseCursor.SetCursor(2)
+            pMouseCursor.SetCursor(0)
         End Try
 
     End Sub
@@ -544,11 +544,11 @@ Public NotInheritable Class cmdOwnershipReport
                 Loop
 
                 ' PerimeterAreaCalc returns "acres,hectares". If it returns an empty string,
-                ' pArea(0) is empty, CDbl throws, and the outer Catch returns the error report.
+                ' pArea(0) is empty, Double.Parse throws, and the outer Catch returns the error report.
                 Dim sArea As String = PerimeterAreaCalc()
                 Dim pArea() As String = sArea.Split(","c)
 
-                pCursor = pTb.Search(Nothing, True)
+                pCursor = pTb.Search(Nothing, False)
                 If pCursor IsNot Nothing Then
                     comReleaser.ManageLifetime(pCursor)
                 End If
@@ -568,8 +568,8 @@ Public NotInheritable Class cmdOwnershipReport
                     ' Shares are scaled to the perimeter's recorded area, not the clipped
                     ' geometry. With AutoAcres totalling 1200, shares of 0.7 and 0.3 give 840 and
                     ' 360, so the report total equals the recorded 1200.
-                    pRow.Value(pRow.Fields.FindField("FimtAc")) = dbPer * CDbl(pArea(0))
-                    pRow.Value(pRow.Fields.FindField("FimtHa")) = dbPerHa * CDbl(pArea(1))
+                    pRow.Value(pRow.Fields.FindField("FimtAc")) = dbPer * Double.Parse(pArea(0), System.Globalization.CultureInfo.InvariantCulture)
+                    pRow.Value(pRow.Fields.FindField("FimtHa")) = dbPerHa * Double.Parse(pArea(1), System.Globalization.CultureInfo.InvariantCulture)
                     pRow.Store()
                     pRow = pCursor.NextRow
                 Loop
@@ -660,6 +660,10 @@ Public NotInheritable Class cmdOwnershipReport
             CompileRept = sErr
             GP = Nothing
 
+        Finally
+            If pProgressDlg IsNot Nothing Then
+                pProgressDlg.HideDialog()
+            End If
         End Try
 
     End Function
@@ -794,7 +798,7 @@ Public NotInheritable Class cmdOwnershipReport
 
             ' The format must stay "acres,hectares", because the caller splits on the comma and
             ' takes acres first. Example: "1200.5,485.83".
-            rtnVal = tot & "," & totHa
+            rtnVal = tot.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & totHa.ToString(System.Globalization.CultureInfo.InvariantCulture)
 
             Return rtnVal
         Catch ex As Exception
