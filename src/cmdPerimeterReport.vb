@@ -32,7 +32,7 @@ Public NotInheritable Class cmdPerimeterReport
     Public Overrides Sub OnCreate(ByVal hook As Object)
         If Not hook Is Nothing Then
             m_application = CType(hook, ESRI.ArcGIS.Framework.IApplication)
-            mMxApp = m_application
+            mMxApp = TryCast(m_application, ESRI.ArcGIS.ArcMapUI.IMxApplication)
 
             ' Obtain the g_App global variable
             '-------------------------------------------
