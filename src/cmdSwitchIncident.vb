@@ -101,12 +101,12 @@ Public NotInheritable Class cmdSwitchIncident
 
       dctIncidentNames = New Dictionary(Of String, Object)
 
-      pWSSet.Reset()
-
       If pWSSet Is Nothing Then
         LogError("pWSSet - DocWorkspaces is NOTHING, aborting  Switch Incident()")
         Exit Sub
       End If
+
+      pWSSet.Reset()
       For i = 0 To pWSSet.Count - 1
 
         WorkSpace = CType(pWSSet.Next, IWorkspace)
