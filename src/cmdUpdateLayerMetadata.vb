@@ -119,6 +119,8 @@ Public NotInheritable Class cmdUpdateLayerMetadata
         pFeature = CType(obj, IFeature)
         ' Annotation, dimension and other non-simple features are skipped.
         If pFeature.FeatureType <> esriFeatureType.esriFTSimple Then Exit Sub
+      Else
+        Exit Sub
       End If
 
 
