@@ -7,14 +7,15 @@ Public Class frmAssignmentBreak
     Private mLableValue As String
     Public Property AngleValue() As Short
         Get
-            ' Reads the text box, not the value kept by cmdOK_Click, so an angle outside ±360 is
-            ' returned as typed.
+            ' Returns the value kept by cmdOK_Click, or the value last set, so an angle outside ±360
+            ' is not returned as typed.
             If IsNumeric(txtAngle.Text) Then
-                AngleValue = CShort(txtAngle.Text)
+                AngleValue = mAngleValue
             Else : AngleValue = 0
             End If
         End Get
         Set(ByVal Value As Short)
+            mAngleValue = Value
             txtAngle.Text = CStr(Value)
         End Set
     End Property
@@ -58,9 +59,9 @@ Public Class frmAssignmentBreak
         End Set
     End Property
     Private Sub cmdOK_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdOK.Click
-        ' A number outside the Short range, such as 40000, passes IsNumeric and makes CShort
+        ' A number outside ±360, such as 40000, is checked before CShort so that it cannot
         ' throw.
-        If IsNumeric(txtAngle.Text) Then
+        If IsNumeric(txtAngle.Text) AndAlso Math.Abs(CDbl(txtAngle.Text)) <= 360 Then
             mAngleValue = CShort(txtAngle.Text)
         Else : mAngleValue = 0
         End If
@@ -77,12 +78,12 @@ Public Class frmAssignmentBreak
         Me.Hide()
     End Sub
     ''' <summary>
-    ''' Load runs only on the first show, so this replaces any AngleValue set before ShowDialog, and
+    ''' Load runs only on the first show, so this shows any AngleValue set before ShowDialog, and
     ''' mCancelled is not reset when the hidden form is shown again.
     ''' </summary>
     Private Sub frmAssignmentBreak_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
         mCancelled = False
-        txtAngle.Text = "0"
+        txtAngle.Text = CStr(mAngleValue)
     End Sub
     Private Sub PopulateDomainCombos(ByVal pWrkSpc As ESRI.ArcGIS.Geodatabase.IWorkspace)
         Dim domainItem As clsDomainCntlItem
