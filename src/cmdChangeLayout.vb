@@ -50,7 +50,7 @@ Public NotInheritable Class cmdChangeLayout
     Public Overrides Sub OnClick()
         Try
 
-            If _dialog.ShowDialog() = Windows.Forms.DialogResult.OK Then
+            If _dialog.ShowDialog() = Windows.Forms.DialogResult.OK AndAlso _dialog.SelectedTemplate IsNot Nothing Then
                 UpdateLayout(_dialog.SelectedTemplate)
             End If
 

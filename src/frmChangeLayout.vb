@@ -3,12 +3,13 @@ Option Compare Text
 Public Class frmChangeLayout
     Public Property SelectedTemplate() As String
         Get
+            If lstFiles.SelectedItem Is Nothing Then Return Nothing
             Return GetLongFileName(TryCast(lstFiles.SelectedItem, String))
         End Get
         Set(ByVal value As String)
-            ' FindString takes the first item starting with the text, ignoring case, and finds
+            ' FindStringExact takes the first item equal to the text, ignoring case, and finds
             ' nothing until Shown has filled the list.
-            Dim iPos As Integer = lstFiles.FindString(GetShortName(value))
+            Dim iPos As Integer = lstFiles.FindStringExact(GetShortName(value))
             If iPos >= 0 Then
                 lstFiles.SetSelected(iPos, True)
             End If
@@ -29,10 +30,13 @@ Public Class frmChangeLayout
     ''' becomes "Land Use"; GetLongFileName turns it back.
     ''' </summary>
     Private Function GetShortName(ByVal filename As String) As String
-        Return filename.Substring(filename.LastIndexOf("\") + 1).Replace(".mxd", "").Replace("_", " ")
+        Return Replace(filename.Substring(filename.LastIndexOf("\") + 1), ".mxd", "", Compare:=CompareMethod.Text).Replace("_", " ")
     End Function
 
     Private Function GetLongFileName(ByVal filename As String) As String
+        For Each path As String In IO.Directory.GetFiles(ResourceFolder + "Templates\", "*.mxd")
+            If GetShortName(path) = filename Then Return path
+        Next
         Return ResourceFolder + "Templates\" + filename.Replace(" ", "_") + ".mxd"
     End Function
 
