@@ -61,7 +61,7 @@ Friend Class frmCopyToHistory
 
     Private Sub frmHistoryArchiveLayer_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
         Try
-            mCancelled = False
+            mCancelled = True
             mArchiveDate = ""
             mArchiveTime = ""
             mArchiveTypes = ""
@@ -160,7 +160,7 @@ Friend Class frmCopyToHistory
                     Loop
                 End Using
 
-                arr = strHistoryGroupsList.Split("|"c)
+                arr = If(n = 0, New String() {}, strHistoryGroupsList.Split("|"c))
 
                 lstArchiveTypes.Items.Clear()
 
