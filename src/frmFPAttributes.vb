@@ -575,6 +575,14 @@ Public Class frmFPAttributes
         End If
     End Sub
 
+    Private Sub frmFPAttributes_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
+        If e.CloseReason = CloseReason.UserClosing AndAlso Me.Visible Then
+            Dim nCancel As Short = 0
+            Dim nMode As Short = 0
+            FormQueryUnload(nCancel, nMode)
+        End If
+    End Sub
+
     Public Sub New()
         MyBase.New()
 
