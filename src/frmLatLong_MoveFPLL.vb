@@ -62,8 +62,10 @@ Public Class frmLatLong_MoveFPLL
                 ' Every assigned point starts out displayed in WGS84, whatever datum was chosen
                 ' before.
                 mDatum = clsFIMTLatLonPointNET.FIMTLatLonDatum.FIMTDatumWGS84
+                bLoading = True
                 optWGS84.Checked = True
                 optNAD27.Checked = False
+                bLoading = False
                 ShowLatLon()
             Catch ex As Exception
                 LogError(ex.ToString)
