@@ -152,7 +152,7 @@ Friend Class frmOwnerRept
                     ' Option Compare Text makes these name checks case-insensitive, so
                     ' "firepolygon" is excluded too. Any other polygon layer is listed, including
                     ' ones in group layers.
-                    If pFeatCls.ShapeType = esriGeometryType.esriGeometryPolygon And _
+                    If Not pFeatCls Is Nothing AndAlso pFeatCls.ShapeType = esriGeometryType.esriGeometryPolygon And _
                        pLayer.Name <> "FirePolygon" And _
                        pLayer.Name <> "Hist_FirePolygon" Then
 
