@@ -51,9 +51,10 @@ Friend Class frmReport
 
             End If
         Catch ex As Exception
-            ' Failures from the dialog, the path check or the write are only logged, and no retry
-            ' is offered.
+            ' Failures from the dialog, the path check or the write are logged and shown to the
+            ' user, and no retry is offered.
             LogError(ex.ToString)
+            MessageBox.Show(Me, "The report could not be saved." & vbCrLf & ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub
