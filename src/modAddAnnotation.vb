@@ -13,6 +13,9 @@ Module modAddAnnotation
         If String.IsNullOrEmpty(sText) = True Then
             Exit Sub
         End If
+        Dim pPreviousTask As ESRI.ArcGIS.Editor.IEditTask = Nothing
+        Dim wsEdit As ESRI.ArcGIS.Geodatabase.ITransactions = Nothing
+        Dim bOperation As Boolean = False
         Try
 
             Dim pApp As ESRI.ArcGIS.Framework.IApplication
@@ -46,7 +49,6 @@ Module modAddAnnotation
                     pGraphicsLayer.Activate(pActiveView.ScreenDisplay)
 
                     ' ----- store the current task
-                    Dim pPreviousTask As ESRI.ArcGIS.Editor.IEditTask
                     pPreviousTask = pEditor.CurrentTask
 
                     ' ----- must set the create new feature task so new feature can be made -----
@@ -80,6 +82,7 @@ Module modAddAnnotation
                     ' new feature goes to this layer.
                     pEditLayers.SetCurrentLayer(pMainLayer, SubtypeCode)
                     pEditor.StartOperation()
+                    bOperation = True
                     Dim pAnnoLayer As ESRI.ArcGIS.Carto.IAnnotationLayer
                     Dim pAnnoClassEx As ESRI.ArcGIS.Carto.IAnnotationClassExtension
 
@@ -88,11 +91,14 @@ Module modAddAnnotation
                         pAnnoClassEx = pMainLayer.FeatureClass.Extension 'IAnnotationClassExtension
                     Else
                         MsgBox("This layer is not annotation: " & vbCrLf & pMainLayer.Name & vbCrLf & vbCrLf & "Will not add Annotation.", vbExclamation)
+                        pEditor.AbortOperation()
+                        bOperation = False
+                        pGraphicsLayer.Deactivate()
+                        pEditor.CurrentTask = pPreviousTask
                         Exit Sub
                     End If
 
                     Dim pDataSet As ESRI.ArcGIS.Geodatabase.IDataset
-                    Dim wsEdit As ESRI.ArcGIS.Geodatabase.ITransactions
 
                     pDataSet = pMainLayer.FeatureClass
 
@@ -126,6 +132,8 @@ Module modAddAnnotation
                         pAnnoLayer.DoAddElements(pElemCollection, 0)
                         pElemCollection.Clear()
                         wsEdit.CommitTransaction()
+                    Else
+                        wsEdit.AbortTransaction()
                     End If
 
                     ' This call pairs with BeginAddElements and runs whatever the geometry type.
@@ -136,6 +144,7 @@ Module modAddAnnotation
 
                     ' The layer key becomes the operation's name in the undo list.
                     pEditor.StopOperation(sLayKey)
+                    bOperation = False
                     pEditor.CurrentTask = pPreviousTask
                 Else
                     MsgBox("The Assignment Break Annotation layer is not in the editable workspace.", vbExclamation, "Assignment Break Edit Task")
@@ -145,6 +154,15 @@ Module modAddAnnotation
             pMainLayer = Nothing
 
         Catch ex As Exception
+            If Not wsEdit Is Nothing AndAlso wsEdit.InTransaction Then
+                wsEdit.AbortTransaction()
+            End If
+            If bOperation Then
+                pEditor.AbortOperation()
+            End If
+            If Not pPreviousTask Is Nothing Then
+                pEditor.CurrentTask = pPreviousTask
+            End If
             LogError(ex.ToString)
         End Try
 

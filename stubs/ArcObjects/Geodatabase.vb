@@ -419,6 +419,8 @@ Namespace ESRI.ArcGIS.Geodatabase
     Public Interface ITransactions
         Sub StartTransaction()
         Sub CommitTransaction()
+        Sub AbortTransaction()
+        Function InTransaction() As Boolean
     End Interface
 
     Public Interface IDatabaseCompact
@@ -2126,10 +2128,10 @@ Namespace ESRI.ArcGIS.Geodatabase
             mInTransaction = False
             Changed()
         End Sub
-        Public Sub AbortTransaction()
+        Public Sub AbortTransaction() Implements ITransactions.AbortTransaction
             mInTransaction = False
         End Sub
-        Public Function InTransaction() As Boolean
+        Public Function InTransaction() As Boolean Implements ITransactions.InTransaction
             Return mInTransaction
         End Function
 
