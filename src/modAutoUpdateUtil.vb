@@ -277,10 +277,9 @@ Friend Module modAutoUpdateUtil
   & ") in incident number '" & pIncInfo.IncidentNumber & "'.", _
   MsgBoxStyle.Information, "Incident Number-" & pIncInfo.IncidentNumber)
 
-            ' The Integer count is narrowed to Short here. More than 32767 features overflows, and
-            ' the Catch then returns 0 after the message has been shown and the operation already
-            ' stopped.
-            Return iFeatureCount
+            ' The Integer count is narrowed to Short here, capped at Short.MaxValue so that a
+            ' larger count does not overflow.
+            Return CShort(Math.Min(iFeatureCount, CInt(Short.MaxValue)))
 
         Catch ex As Exception
             LogError(ex.ToString)
@@ -632,17 +631,17 @@ Friend Module modAutoUpdateUtil
             If Not pRow Is Nothing Then
                 'get the latest date/time(i.e.last modified) 
                 If IsDBNull(pRow.Value(pRow.Fields.FindField("CaptureDate"))) Then
-                    ' Today becomes text in the current culture's short date format, while the
+                    ' Today becomes text in ccyymmdd format, e.g. "20040319", while the
                     ' time is HHmm, e.g. 14:30 gives "1430". This branch also applies when
                     ' CaptureDate is null, even if CaptureTime is set.
-                    sDateTime = Today & "|" & Now.ToString("HHmm")
+                    sDateTime = Today.ToString("yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture) & "|" & Now.ToString("HHmm")
                 Else
-                    sDateTime = CStr(pRow.Value(pRow.Fields.FindField("CaptureDate"))) & "|" _
+                    sDateTime = CDate(pRow.Value(pRow.Fields.FindField("CaptureDate"))).ToString("yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture) & "|" _
                     & pRow.Value(pRow.Fields.FindField("CaptureTime"))
                 End If
             Else
                 'get todays date/time
-                sDateTime = Today & "|" & Now.ToString("HHmm")
+                sDateTime = Today.ToString("yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture) & "|" & Now.ToString("HHmm")
             End If
 
             'clear VB6 references
