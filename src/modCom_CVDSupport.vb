@@ -107,19 +107,23 @@ Public Module modCom_CVDSupport
 
             For nLoop = 0 To pDomain.CodeCount - 1
                 ' CInt needs codes that convert to Integer. A code that cannot convert ends the
-                ' loop with the list only partly filled.
+                ' loop, and the Catch clears the list and returns -1.
                 pCVDItem = New clsCVDItem(CInt(pDomain.Value(nLoop)), pDomain.Name(nLoop))
 
                 pCmboBox.Items.Add(pCVDItem)
             Next
 
-            ' This throws when the domain has no codes, and the Catch hides the error. The return
-            ' value is 0 in every case.
-            pCmboBox.SelectedIndex = 0
+            ' A domain with no codes leaves nothing to select. The return value is 0 on success
+            ' and -1 when loading fails.
+            If pCmboBox.Items.Count > 0 Then pCmboBox.SelectedIndex = 0
 
             Return 0
-        Catch
-            Return 0
+        Catch ex As Exception
+            LogError(ex.ToString)
+            If pCmboBox IsNot Nothing Then
+                pCmboBox.Items.Clear()
+            End If
+            Return -1
         End Try
     End Function
     'This function will return the coded value domain of the given name from the workspace
