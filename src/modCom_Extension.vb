@@ -201,7 +201,7 @@ Public Module modCom_Extension
 
         Catch ex As Exception
             modExtensionNETGlobals.m_pLog.HandleErrorNET("Extension", ex.ToString)
-            IsWorkspaceLoaded = True
+            IsWorkspaceLoaded = False
         End Try
 
     End Function
@@ -446,7 +446,7 @@ Public Module modCom_Extension
 
             ' If the path has no dot, LastIndexOf returns -1 and Left throws. The function then
             ' returns False, so the incident is not opened.
-            Dim sPath As String = Left(MDBPath, MDBPath.LastIndexOf(".")) & "ldb"
+            Dim sPath As String = Left(MDBPath, MDBPath.LastIndexOf(".")) & ".ldb"
             Dim lockFile As FileInfo
             Dim sMsg As String
 
