@@ -582,10 +582,10 @@ Module modCopySelFeatures
                                 sVal = pInFeat.Value(lShpFldIdx)
                                 fvTempVal = GetCodedVal(pWS, sDomNm, sVal)
                             Else
-                                fvTempVal = pInFeat.Value(lCodeFldIdx)
+                                fvTempVal = pInFeat.Value(lShpFldIdx)
                             End If
                         Else
-                            fvTempVal = pInFeat.Value(lCodeFldIdx)
+                            fvTempVal = pInFeat.Value(lShpFldIdx)
                         End If
                     End If
                 Else
