@@ -45,6 +45,7 @@ Public Module modMxSupport
                         pBitmap = New Bitmap(pCmdType, sBitmapName)
                         ' FaceID takes an OLE picture, so the bitmap must be converted first.
                         pItem.FaceID = OLE.GetIPictureDispFromBitmap(pBitmap)
+                        pBitmap.Dispose()
                     End If
                 End If
             End If
