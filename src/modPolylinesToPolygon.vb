@@ -314,9 +314,9 @@ Module modPolylinesToPolygon
                 ' Passing the first element lets the call fill the whole array.
                 .QuerySegments(0, .SegmentCount, SegArray(0))
             End With
-            ' Segments are copied only when there are two or more, so a single-segment polyline
-            ' yields an empty polygon.
-            If UBound(SegArray) > 0 Then
+            ' Segments are copied whenever the array holds at least one, so a single-segment
+            ' polyline is converted as well.
+            If UBound(SegArray) >= 0 Then
                 pSC.AddSegments(UBound(SegArray) + 1, SegArray(0))
             End If
             pPolygon.SimplifyPreserveFromTo()
