@@ -3,7 +3,7 @@ Option Compare Text
 Module modProjectToFC
     ''' <summary>
     ''' Projects the geometry in place, and only when its spatial reference differs from that of the
-    ''' feature class.
+    ''' feature class. A failure is logged and thrown again.
     ''' </summary>
     Public Sub ProjectGeomToFC(ByRef Geometry As ESRI.ArcGIS.Geometry.IGeometry, ByRef FeatureClass As ESRI.ArcGIS.Geodatabase.IFeatureClass)
 
@@ -25,6 +25,7 @@ Module modProjectToFC
         Catch ex As System.Exception
 
             LogError(ex.ToString)
+            Throw
 
         End Try
 
