@@ -135,6 +135,7 @@ Partial Public NotInheritable Class toolAddFirepointTab
     End Sub
     Private strArr(,) As String = New String(0, 0) {}
     Private Sub AddTextTable(ByRef pMXApp As IMxApplication, ByRef pPnt As IPoint)
+        Dim pDlg As frmAddFirePointTab = Nothing
         Try
             Dim pMxDoc As IMxDocument = m_application.Document
             Dim pView As IActiveView = CType(pMxDoc.PageLayout, IActiveView)
@@ -157,7 +158,7 @@ Partial Public NotInheritable Class toolAddFirepointTab
             Dim pFirepointTable As ITable = Nothing
             Dim pFirePointCursor As ICursor = Nothing
 
-            Dim pDlg As New frmAddFirePointTab
+            pDlg = New frmAddFirePointTab
             pDlg.TypeDomain = pDomValues
             pDlg.ShowDialog()
 
@@ -401,12 +402,15 @@ Partial Public NotInheritable Class toolAddFirepointTab
             pFirePointCursor = Nothing
 
             pDlg.Close()
+            pDlg.Dispose()
             pDlg = Nothing
 
             pFirePointLayer = Nothing
 
         Catch ex As Exception
             LogError(ex.ToString)
+        Finally
+            If pDlg IsNot Nothing Then pDlg.Dispose()
         End Try
 
 
