@@ -151,8 +151,10 @@ Public NotInheritable Class toolSplitFireLines
                 mState = ToolState.StateSecondPt
             Else
                 mEndPoint = pPoint
-                mFeedback.Stop()
-                mFeedback = Nothing
+                If mFeedback IsNot Nothing Then
+                    mFeedback.Stop()
+                    mFeedback = Nothing
+                End If
                 SplitFireLine()
                 ResetTool()
                 mState = ToolState.StateFirstPt
@@ -219,12 +221,12 @@ Public NotInheritable Class toolSplitFireLines
 #Region "Private Methods"
     Private Sub SplitFireLine()
 
+        Dim bInEditOperation As Boolean = False
         Try
             ' The ComReleaser frees the feature cursor when the Using block ends, including on an
             ' early Exit Sub.
             Using comReleaser As New ESRI.ArcGIS.ADF.ComReleaser
                 Dim pFLayer As IFeatureLayer = Nothing
-                Dim bInEditOperation As Boolean = False
 
                 'get selected features in the fireline layer
                 Dim pFimtLayerInfo As clsFIMTLayerInfo = GetFIMTLayerInfo(mMxApp, "FireLine")
@@ -480,6 +482,9 @@ Public NotInheritable Class toolSplitFireLines
             RecalculateSpatialIndices()
 
         Catch ex As Exception
+            If bInEditOperation Then
+                mEditor.AbortOperation()
+            End If
             LogError(ex.ToString)
         End Try
     End Sub
