@@ -65,7 +65,7 @@ Public NotInheritable Class toolSplitSectorLine
             g_App = m_application
         End If
 
-        mMXApp = CType(m_application, IMxApplication)
+        mMXApp = TryCast(m_application, IMxApplication)
 
         mEditor = GetEditor()
         mState = ToolState.StateInactive
@@ -230,6 +230,7 @@ Public NotInheritable Class toolSplitSectorLine
 
     Private Sub SplitFireLine()
         Dim tOperationStarted As Boolean = False
+        Dim assignSplit As frmSplitAssignment = Nothing
 
         Try
 
@@ -368,7 +369,7 @@ Public NotInheritable Class toolSplitSectorLine
                 defaultGreen.Workspace = globalWorkspace
                 defaultGreen.GetFeatureAssignment(globalWorkspace, feature)
 
-                Dim assignSplit As New frmSplitAssignment
+                assignSplit = New frmSplitAssignment
                 With assignSplit
                     .BlueAssignment = defaultBlue
                     .GreenAssignment = defaultGreen
@@ -460,6 +461,7 @@ Public NotInheritable Class toolSplitSectorLine
                     tOperationStarted = False
                 End If
                 assignSplit.Close()
+                assignSplit.Dispose()
                 assignSplit = Nothing
 
                 System.Windows.Forms.Application.DoEvents()
@@ -512,6 +514,8 @@ Public NotInheritable Class toolSplitSectorLine
             LogError(ex.ToString)
             ' An exception before StopOperation rolls back every write made in this operation.
             If (tOperationStarted) Then mEditor.AbortOperation()
+        Finally
+            If assignSplit IsNot Nothing Then assignSplit.Dispose()
         End Try
     End Sub  'end SplitFireLine
 
