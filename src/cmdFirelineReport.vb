@@ -452,9 +452,14 @@ Public NotInheritable Class cmdFirelineReport
                 Dim pDomain As ESRI.ArcGIS.Geodatabase.IDomain = pField.Domain
                 If TypeOf pDomain Is ESRI.ArcGIS.Geodatabase.ICodedValueDomain Then
                     pCodedDomain = pDomain
-                    ' lIndex is used as a position in the domain's code list, not looked up as a
-                    ' code value; a field without a coded value domain gives "".
-                    NameFromCodedValue = pCodedDomain.Name(lIndex)
+                    ' lIndex is matched against the domain's codes; a field without a coded value
+                    ' domain, or a code that is not in it, gives "".
+                    For i As Integer = 0 To pCodedDomain.CodeCount - 1
+                        If CInt(pCodedDomain.Value(i)) = lIndex Then
+                            NameFromCodedValue = pCodedDomain.Name(i)
+                            Exit For
+                        End If
+                    Next
                 End If
             End If
         Catch ex As Exception
