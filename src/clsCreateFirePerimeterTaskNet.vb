@@ -242,6 +242,7 @@ Public Class clsCreateFirePerimeterTaskNet
                 End With
 
                 If frmPerimeterType.Cancelled Then
+                    frmPerimeterType.Dispose()
                     frmPerimeterType = Nothing
                     If (bStartedOp) Then
                         mEditor.AbortOperation()
@@ -322,6 +323,7 @@ Public Class clsCreateFirePerimeterTaskNet
             pPerimeterSectors = Nothing
             pPerimeterSectorFeat = Nothing
             pIncidentInfo = Nothing
+            frmPerimeterType.Dispose()
             frmPerimeterType = Nothing
             frmMD = Nothing
             pUnitAss = Nothing

@@ -304,6 +304,7 @@ Public Class clsCreateFirePointTaskNet
                 End With 'pFPAttributesForm
 
                 pMxDoc = Nothing
+                pFPAttributesForm.Dispose()
                 pFPAttributesForm = Nothing
                 pFPFeature = Nothing
                 fpGeom = Nothing

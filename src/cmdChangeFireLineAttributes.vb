@@ -199,6 +199,7 @@ Public NotInheritable Class cmdChangeFireLineAttributes
 
                         sLabel = pUvidFiremove.Feature_Label
 
+                        pUvidFiremove.Dispose()
                         pUvidFiremove = Nothing
 
                         ' All stores run inside one editor operation, so the whole batch undoes as
@@ -243,6 +244,7 @@ Public NotInheritable Class cmdChangeFireLineAttributes
                         mxDocument = CType(pApp.Document, ESRI.ArcGIS.ArcMapUI.IMxDocument)
                         mxDocument.ActiveView.Refresh()
                     Else
+                        pUvidFiremove.Dispose()
                         pUvidFiremove = Nothing
 
                     End If

@@ -257,6 +257,7 @@ Public NotInheritable Class cmdChangePerimAttributes : Inherits BaseCommand
                     ' No edit operation is open yet, so a cancel leaves both features untouched.
                     If .Cancelled Then
                         If blnStartEdit Then pEditor.StopOperation(TOOL_NAME)
+                        .Dispose()
                         Exit Sub
                     End If
 
@@ -337,7 +338,7 @@ Public NotInheritable Class cmdChangePerimAttributes : Inherits BaseCommand
                 pEditor.StopOperation(TOOL_NAME)
                 blnStartEdit = False
             End Using
-            dlgInstance.Close()
+            dlgInstance.Dispose()
 
             pEditor = Nothing
             pQueryFireFeature = Nothing

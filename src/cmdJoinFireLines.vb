@@ -305,6 +305,7 @@ Public NotInheritable Class cmdJoinFireLines
                 ' abort.
                 If fFirelineTypeFrom.Cancelled = True Then
                     fFirelineTypeFrom.Close()
+                    fFirelineTypeFrom.Dispose()
                     fFirelineTypeFrom = Nothing
                     Exit Sub
                 End If
@@ -315,6 +316,7 @@ Public NotInheritable Class cmdJoinFireLines
                 '  Close without saving new default settings
 
                 fFirelineTypeFrom.Close()
+                fFirelineTypeFrom.Dispose()
                 fFirelineTypeFrom = Nothing
 
                 ' Now create the new "joined" Fire Line

@@ -112,8 +112,10 @@ Public NotInheritable Class cmdOwnershipReport
                 End If
             End With
             If frmRept.Cancelled Then
+                frmRept.Dispose()
                 Exit Sub
             End If
+            frmRept.Dispose()
 
             Dim pCursor As IMouseCursor = New MouseCursor
             pCursor.SetCursor(2)

@@ -190,6 +190,7 @@ Public NotInheritable Class cmdPerimeterToLine
                     End If
                 End With
                 pDlgPerim2Line.Close()
+                pDlgPerim2Line.Dispose()
                 pDlgPerim2Line = Nothing
             Else
                 ' Shown when no editable polyline layer passed the filter above.

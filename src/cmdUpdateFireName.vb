@@ -94,9 +94,11 @@ Public NotInheritable Class cmdUpdateFireName
         .ShowDialog()
         ' A cancelled form keeps the previous auto-update setting.
         If .Cancel Then
+          .Dispose()
           Exit Sub
         End If
         mbDoAutoUpdates = .AutoUpdate
+        .Dispose()
       End With
 
     Catch ex As Exception

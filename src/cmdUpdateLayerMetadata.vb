@@ -92,10 +92,12 @@ Public NotInheritable Class cmdUpdateLayerMetadata
         .ShowDialog()
         ' A cancelled form keeps the previous auto-update setting.
         If .Cancel Then
+          .Dispose()
           Exit Sub
         End If
 
         mbDoAutoUpdates = .AutoUpdate
+        .Dispose()
 
       End With
 

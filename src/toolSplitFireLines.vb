@@ -394,11 +394,13 @@ Public NotInheritable Class toolSplitFireLines
                 ' Cancelling returns before StartOperation, so nothing is written; OnMouseDown
                 ' then calls ResetTool, which removes the preview graphics.
                 If frm.Cancelled Then
+                    frm.Dispose()
                     Exit Sub
                 End If
                 lGreenCategoryID = frm.GreenType
                 lBlueCategoryID = frm.BlueType
                 frm.Close()
+                frm.Dispose()
                 frm = Nothing
 
                 ' Both creates, all the stores and the delete share one edit operation, so a
