@@ -105,10 +105,9 @@ Public NotInheritable Class cmdAddFirePointByLatLong
 
         End If
 
-        ' If the hook is not an IMxApplication, the first cast throws, the error is logged, and
-        ' mMxApp, mApp and mEditor stay Nothing.
+        ' If the hook is not an IMxApplication, mMxApp stays Nothing.
         Try
-            mMxApp = CType(hook, IMxApplication)
+            mMxApp = TryCast(hook, IMxApplication)
             mApp = CType(hook, IApplication)
             mEditor = GetEditor()
 

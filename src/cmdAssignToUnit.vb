@@ -85,9 +85,8 @@ Public NotInheritable Class cmdAssignToUnit
 
         Try
 
-            ' If the hook is not an IMxApplication, this throws and is logged, and m_MxApp stays
-            ' Nothing.
-            m_MxApp = CType(hook, IMxApplication)
+            ' If the hook is not an IMxApplication, m_MxApp stays Nothing.
+            m_MxApp = TryCast(hook, IMxApplication)
         Catch ex As Exception
             envs.LogError(ex.ToString)
         End Try

@@ -34,7 +34,7 @@ Public NotInheritable Class cmdChangeReport
     Public Overrides Sub OnCreate(ByVal hook As Object)
         If Not hook Is Nothing Then
             m_application = hook
-            mMxApp = m_application 'Cast it 20100418
+            mMxApp = TryCast(m_application, IMxApplication) 'Cast it 20100418
             ' Only the first command to be created sets the shared g_App; later ones leave it as
             ' it is.
             If g_App Is Nothing Then g_App = m_application 'turn on for Update

@@ -92,9 +92,8 @@ Public NotInheritable Class cmdCopyToFirePoints
 
         Try
             mApp2 = DirectCast(hook, IApplication)
-            ' A hook that is not an IMxApplication makes this cast throw; the error is logged and
-            ' mMXApp is left Nothing.
-            mMXApp = DirectCast(hook, IMxApplication)
+            ' A hook that is not an IMxApplication leaves mMXApp Nothing.
+            mMXApp = TryCast(hook, IMxApplication)
             mEditor = modCom_Editing.GetEditor()
 
         Catch ex As System.Exception

@@ -38,7 +38,7 @@ Public NotInheritable Class cmdExportPerimToGDB
         If hook Is Nothing Then Exit Sub
         m_application = hook
         ' Kept for GetFIMTLayerInfo, which takes the ArcMap application.
-        mMxApp = m_application
+        mMxApp = TryCast(m_application, ESRI.ArcGIS.ArcMapUI.IMxApplication)
         mEditor = GetEditor()
         If g_App Is Nothing Then
             g_App = m_application

@@ -53,7 +53,7 @@ Public NotInheritable Class cmdFirelineReport
         If hook Is Nothing Then Exit Sub
 
         m_application = CType(hook, ESRI.ArcGIS.Framework.IApplication)
-        mMxApp = m_application
+        mMxApp = TryCast(m_application, ESRI.ArcGIS.ArcMapUI.IMxApplication)
 
         ' Only the first command created sets the shared application.
         If g_App Is Nothing Then

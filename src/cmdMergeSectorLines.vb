@@ -40,7 +40,7 @@ Public NotInheritable Class cmdMergeSectorLines
 
             m_application = hook
             If g_App Is Nothing Then g_App = m_application
-            mMXApp = m_application
+            mMXApp = TryCast(m_application, IMxApplication)
             mEditor = modCom_Editing.GetEditor
             If TypeOf hook Is IMxApplication Then
                 m_enabled = True

@@ -48,7 +48,7 @@ Public NotInheritable Class toolRemoveIsland
     Public Overrides Sub OnCreate(ByVal hook As Object)
         If Not hook Is Nothing Then
             m_application = hook
-            mMXApp = CType(m_application, IMxApplication)
+            mMXApp = TryCast(m_application, IMxApplication)
             ' g_App is set only by the first tool created with a hook.
             If g_App Is Nothing Then g_App = m_application
 

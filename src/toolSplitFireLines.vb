@@ -81,7 +81,7 @@ Public NotInheritable Class toolSplitFireLines
                 End If
             End If
 
-            mMxApp = CType(hook, ESRI.ArcGIS.ArcMapUI.IMxApplication)
+            mMxApp = TryCast(hook, ESRI.ArcGIS.ArcMapUI.IMxApplication)
             mEditor = GetEditor()
             mState = ToolState.StateInactive
         Catch ex As Exception
