@@ -152,7 +152,7 @@ Public NotInheritable Class cmdPerimeterToLine
                 pFeaClass = pFeaLayer.FeatureClass
                 ' Targets must be editable polylines and exclude Hist_ layers and the
                 ' PerimeterSector layer.
-                If pFeaClass.ShapeType = ESRI.ArcGIS.Geometry.esriGeometryType.esriGeometryPolyline Then
+                If Not pFeaClass Is Nothing AndAlso pFeaClass.ShapeType = ESRI.ArcGIS.Geometry.esriGeometryType.esriGeometryPolyline Then
                     If LayerIsEditable(pFeaLayer) Then
                         If Not pFeaLayer.Name.StartsWith("Hist_", System.StringComparison.OrdinalIgnoreCase) Then
                             If Not pFeaLayer.Name.Equals("PerimeterSector", System.StringComparison.OrdinalIgnoreCase) Then

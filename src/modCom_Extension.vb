@@ -173,7 +173,7 @@ Public Module modCom_Extension
                             pFDS = pFT.FeatureClass
                             ' Is compares object references, not paths; a match depends on the
                             ' layer holding the same workspace object that was passed in.
-                            If pFDS.Workspace Is pWksp Then
+                            If Not pFDS Is Nothing AndAlso pFDS.Workspace Is pWksp Then
                                 ' pWksp is ByRef, so this also rebinds the caller's variable to
                                 ' the layer's workspace object.
                                 pWksp = pFDS.Workspace

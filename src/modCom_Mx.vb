@@ -615,7 +615,7 @@ Public Module modCom_Mx
                         ' Names are compared trimmed and case-insensitively. The workspace must be
                         ' the same object, so the same class opened through another connection
                         ' does not match.
-                        If Trim(UCase(pDataset.Name)) = Trim(UCase(ClassName)) And pDataset.Workspace Is pIncidentWS Then
+                        If Not pDataset Is Nothing AndAlso Trim(UCase(pDataset.Name)) = Trim(UCase(ClassName)) AndAlso pDataset.Workspace Is pIncidentWS Then
                             Exit Do
                         End If
                     End If
