@@ -21,7 +21,7 @@ Public Class clsCreateFirePointTaskNet
     Private m_editLayer As IEditLayers
     Private m_mxDoc As IMxDocument
     Private mMxApp As IMxApplication
-    Private mlTypeCode As Integer
+    Private mlTypeCode As Integer = -9
     Private mlUnitOfMeasure As Integer
 
     Private Const EDITTASK_NAME = "FIMT(NET): Create firepoint"

@@ -38,7 +38,7 @@ Public NotInheritable Class cmdCopyToFireLines
     ''' The type and unit choices are kept on the command between clicks, so the next copy starts
     ''' with the last values chosen. A value of -9 means the field is not written.
     ''' </summary>
-    Private mlTypeCode As Integer, mlUnitOfMeasure As Integer
+    Private mlTypeCode As Integer = -9, mlUnitOfMeasure As Integer = -9
     Private Const TOOL_NAME As String = "Copy to Firelines"
 
     Public Sub New()
