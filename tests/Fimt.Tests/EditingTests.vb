@@ -106,14 +106,18 @@ Public Class EditingTests
         Edit(Sub(ws)
                  Click("cmdCreateFireLine")
                  Dim answers As New Dialogs()
+                 Dim preset As String = Nothing
                  answers.Answer("Create Fireline",
                      Sub(f)
+                         preset = Dialogs.Ctl(Of ComboBox)(f, "cmbType").Text
                          Choose(f, "cmbType", "Completed Hand Line")
                          Dialogs.Ctl(Of TextBox)(f, "txtWidth").Text = "3"
                          Dialogs.Ctl(Of TextBox)(f, "txtLabel").Text = "Line A"
                          Dialogs.Press(f, "cmdOK")
                      End Sub)
                  Sketch(answers, {New Drawing.Point(100, 100), New Drawing.Point(400, 100), New Drawing.Point(400, 300)})
+                 ' The dialog opens on the field's default type.
+                 Assert.Equal("Completed Dozer Line", preset)
                  Dim line = Rows(ws, "Fireline").Single()
                  Assert.Equal(2, CInt(line.Value(line.Fields.FindField("FLType"))))
                  Assert.Equal(3.0, CDbl(line.Value(line.Fields.FindField("LineWidth"))))

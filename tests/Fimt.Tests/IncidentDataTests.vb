@@ -41,7 +41,9 @@ Public Class IncidentDataTests
         Try
             AddFeature(ws, "Hist_FirePolygon", Square(500000, 4427000, 2000), "SnapshotDate", New Date(2024, 8, 4), "SnapshotTime", "0800")
             AddFeature(ws, "Hist_FirePolygon", Square(500000, 4427000, 1000), "SnapshotDate", New Date(2024, 8, 3), "SnapshotTime", "1400")
-            Click("cmdDrawHistory")
+            ' Drawn from the layout view, which shows the same focus map.
+            Menu("View", "Layout View")
+            Click("cmdDrawHistory", New Dialogs())
             Assert.Equal({2, 1}, RowsOf(ws, "Hist_FirePolygon").Select(Function(r) CInt(r("DrawOrder"))))
             Dim renderer As IClassBreaksRenderer = CType(LayerOf(ws, "Hist_FirePolygon"), IGeoFeatureLayer).Renderer
             Assert.Equal(2, renderer.BreakCount)
@@ -50,6 +52,7 @@ Public Class IncidentDataTests
             Assert.Equal("255 255 115", ColorOf(renderer.Symbol(0)))
             Assert.Equal("168 0 0", ColorOf(renderer.Symbol(1)))
         Finally
+            Menu("View", "Data View")
             App.Editor.StopEditing(True)
         End Try
     End Sub
@@ -153,6 +156,7 @@ Public Class IncidentDataTests
             Assert.Contains("<title>Ridge::U1::42</title>", MetadataOf(ws, "Firepoint"))
             AddFeature(ws, "Fireline", Shape(False, XY(500000, 4427000), XY(501000, 4427000)), "CaptureDate", New Date(2024, 8, 3), "CaptureTime", "1430")
             Assert.Contains("<pubtime>1430</pubtime>", MetadataOf(ws, "Fireline"))
+            Assert.Contains("<pubdate>20240803</pubdate>", MetadataOf(ws, "Fireline"))
         Finally
             App.Editor.StopEditing(True)
         End Try

@@ -181,6 +181,15 @@ Public Class IncidentSessionTests
         Assert.Equal("BLM", saved("AGENCY"))
         Assert.Contains("Fern2::U1::42", Layers().Select(Function(l) l.Name))
         Assert.False(App.MxDocument.Dirty)
+        ' A change only in letter case is a change too.
+        Click("cmdIncidentInfo", New Dialogs().Answer("Incident Information",
+            Sub(f)
+                Dialogs.Ctl(Of TextBox)(f, "txtIncName").Text = "FERN2"
+                Dialogs.Ctl(Of TextBox)(f, "txtAgency").Text = "blm"
+                Dialogs.Press(f, "cmdOK")
+            End Sub).Message("No"))
+        saved = SavedProps(gdb)
+        Assert.Equal({"FERN2", "blm"}, {saved("INCIDENT_NAME"), saved("AGENCY")})
     End Sub
 
     <Fact>
