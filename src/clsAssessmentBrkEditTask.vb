@@ -151,6 +151,7 @@ Public Class clsAssessmentBrkEditTask
 
         Dim incidentInfo As IIncidentInfo
         Dim EdSubtypes As IRowSubtypes
+        Dim bInOperation As Boolean = False
 
         Try
             BrackFLayer = Nothing
@@ -209,6 +210,7 @@ Public Class clsAssessmentBrkEditTask
                         ' StartOperation and StopOperation wrap the create so the new point is one
                         ' undoable edit; the Catch block aborts it if any step in between throws.
                         mEditor.StartOperation()
+                        bInOperation = True
                         'complete edit operation by creating a new feature from the shape with the user-specified parameters
                         pBrkCode = pFC.CreateFeature
                         pBrkCode.Shape = pPnts
@@ -259,6 +261,7 @@ Public Class clsAssessmentBrkEditTask
                         pBrkCode.Store()
 
                         mEditor.StopOperation(EDITTASK_NAME)
+                        bInOperation = False
 
                         ' The label annotation is added only after the point is stored and the
                         ' edit operation is closed.
@@ -293,7 +296,7 @@ Public Class clsAssessmentBrkEditTask
             ' field that does not have an associated domain or default
             ' value. In this case, we simply abort the edit operation
             ' and log the error.
-            If mEditor Is Nothing = False Then
+            If bInOperation Then
                 mEditor.AbortOperation()
             End If
             Call Fimt.LogError(ex.ToString())

@@ -338,7 +338,7 @@ Public Class clsCreateFirePerimeterTaskNet
             pMxDoc = Nothing
 
         Catch ex As Exception
-            If Not (mEditor Is Nothing) Then
+            If bStartedOp Then
                 ' Rolls back the open operation, which includes the perimeter and any sectors
                 ' already written.
                 mEditor.AbortOperation()

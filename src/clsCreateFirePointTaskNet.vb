@@ -116,6 +116,7 @@ Public Class clsCreateFirePointTaskNet
     ''' </summary>
     Private Sub IEditTask_OnFinishSketch() Implements ESRI.ArcGIS.Editor.IEditTask.OnFinishSketch
 
+        Dim bInOperation As Boolean = False
         Try
 
             Dim pFPAttributesForm As frmFPAttributes
@@ -215,6 +216,7 @@ Public Class clsCreateFirePointTaskNet
 
                         'Add new features with FP-EIT and metadata attribute values.
                         mEditor2.StartOperation()
+                        bInOperation = True
 
                         'Set First FP Feature
                         pFPFeature = fpFC.CreateFeature
@@ -284,6 +286,7 @@ Public Class clsCreateFirePointTaskNet
                         pFPFeature.Store()
 
                         mEditor2.StopOperation(EDITTASK_NAME)
+                        bInOperation = False
 
                         'Redraw new point after edit
                         pMxDoc = mApp2.Document
@@ -320,8 +323,7 @@ Public Class clsCreateFirePointTaskNet
 
 		Catch ex As Exception
             ' Rolls back the open edit operation, so a half-written fire point is not kept.
-            If Not mEditor2 Is Nothing Then mEditor2.AbortOperation()
-            If Not mEditor Is Nothing Then mEditor.AbortOperation()
+            If bInOperation Then mEditor2.AbortOperation()
 			LogError(ex.ToString)
 		End Try
 

@@ -140,6 +140,7 @@ Public Class clsCreateFirelineTaskNET
         If m_editSketch Is Nothing Then Exit Sub
 
         Dim pFeatureLayer As IFeatureLayer = Nothing
+        Dim bInOperation As Boolean = False
         Try
             Dim pTempApp As IApplication = mMxApp
             Dim pLayerInfo As clsFIMTLayerInfo = GetFIMTLayerInfo(mMxApp, "FireLine")
@@ -257,6 +258,7 @@ Public Class clsCreateFirelineTaskNET
                     ' Everything up to StopOperation forms one undoable edit. The Catch aborts it
                     ' if any step throws.
                     mEditor.StartOperation()
+                    bInOperation = True
 
 
                     Dim pFLFeat As IFeature = pFLFC.CreateFeature
@@ -311,6 +313,7 @@ Public Class clsCreateFirelineTaskNET
                     pFLFeat.Store()
 
                     mEditor.StopOperation(EDITTASK_NAME)
+                    bInOperation = False
 
                     ' Runs only after the operation is closed.
                     Call RecalculateSpatialIndices()
@@ -324,7 +327,7 @@ Public Class clsCreateFirelineTaskNET
             pFeatureLayer = Nothing
             pTempApp = Nothing
         Catch ex As Exception
-            If Not (mEditor Is Nothing) Then
+            If bInOperation Then
                 ' Rolls back the open operation, so a partly built feature is not kept.
                 mEditor.AbortOperation()
             End If

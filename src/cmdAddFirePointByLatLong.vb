@@ -174,6 +174,7 @@ Public NotInheritable Class cmdAddFirePointByLatLong
 
 
         Dim pEditor As IEditor = Nothing
+        Dim bInOperation As Boolean = False
 
         Try
             Dim pFirepointLayer As IFeatureLayer = Nothing
@@ -261,6 +262,7 @@ Public NotInheritable Class cmdAddFirePointByLatLong
                         pShape = LatLonToFC(pLatLon, pFeatureClass)
                         pEditor = GetEditor()
                         pEditor.StartOperation()
+                        bInOperation = True
                         pFeature = pFeatureClass.CreateFeature()
 
                         pFeature.Shape = pShape
@@ -339,6 +341,7 @@ Public NotInheritable Class cmdAddFirePointByLatLong
                         pFeature.Store()
 
                         pEditor.StopOperation("Create Firepoint: Lat/Long")
+                        bInOperation = False
                         pMxdoc = mApp.Document
                         pMap = pMxdoc.FocusMap
                         pFeatureLayer = Nothing
@@ -371,7 +374,7 @@ Public NotInheritable Class cmdAddFirePointByLatLong
             End If
 
         Catch ex As Exception
-            If pEditor Is Nothing = False Then
+            If bInOperation Then
                 pEditor.AbortOperation()
             End If
             envs.LogError(ex.ToString)

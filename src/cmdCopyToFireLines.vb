@@ -142,6 +142,7 @@ Public NotInheritable Class cmdCopyToFireLines
         Dim fimtMetadata As clsFIMTMetadataNET
         Dim frmUnitA As clsUnitAssignmentDH
         Dim bCancelled As Boolean
+        Dim bInOperation As Boolean = False
 
         Try
             ' All selected features must come from one layer, because the source type and the
@@ -193,6 +194,7 @@ Public NotInheritable Class cmdCopyToFireLines
                     Result = "Source FIRELINE attributes are in FIMT Format."
                     '   Start Editing
                     mEditor.StartOperation()
+                    bInOperation = True
 
                     pEnumFeature.Reset()
                     m_FF = pEnumFeature.Next
@@ -257,6 +259,7 @@ Public NotInheritable Class cmdCopyToFireLines
 
                     '   Stop Editing
                     mEditor.StopOperation(TOOL_NAME)
+                    bInOperation = False
                 Else
                     Result = "Source FIRELINE attributes are in NON-FIMT Format."
 
@@ -339,6 +342,7 @@ Public NotInheritable Class cmdCopyToFireLines
 
                     '   Start Editing
                     mEditor.StartOperation()
+                    bInOperation = True
 
                     pEnumFeature.Reset()
                     m_FF = pEnumFeature.Next
@@ -406,6 +410,7 @@ Public NotInheritable Class cmdCopyToFireLines
 
                     '   Stop Editing
                     mEditor.StopOperation(TOOL_NAME)
+                    bInOperation = False
 
                 End If
             End Using
@@ -427,7 +432,7 @@ Public NotInheritable Class cmdCopyToFireLines
         Catch ex As Exception
             ' AbortOperation discards the edits made since StartOperation, so an error part way
             ' through does not leave some features copied and others not.
-            If Not mEditor Is Nothing Then mEditor.AbortOperation()
+            If bInOperation Then mEditor.AbortOperation()
             LogError(ex.ToString)
         End Try
 

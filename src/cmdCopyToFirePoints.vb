@@ -172,7 +172,7 @@ Public NotInheritable Class cmdCopyToFirePoints
     ''' <summary>
     ''' Inserts one fire point per selected feature inside a single edit operation, then adds one
     ''' AnnoPoints label per feature after that operation ends. Returns False without editing when
-    ''' any argument is Nothing; any failure aborts the operation and returns False.
+    ''' any argument is Nothing; any failure returns False and aborts the operation if still open.
     ''' </summary>
     Private Function CopyFIMTFeatures(ByVal pFirePointFC As IFeatureClass,
                                       ByVal pMap As IMap,
@@ -194,6 +194,7 @@ Public NotInheritable Class cmdCopyToFirePoints
         Dim sLabel As String
         Dim pGeo As IGeometry
         Dim i As Integer, lRecordCount As Integer, N As Integer
+        Dim bInOperation As Boolean
 
         Try
 
@@ -210,6 +211,7 @@ Public NotInheritable Class cmdCopyToFirePoints
             pSelectionSet = pMap.FeatureSelection
             pEnumFeature = pSelectionSet
             mEditor.StartOperation()
+            bInOperation = True
 
             pEnumFeature.Reset()
             pFeature = pEnumFeature.Next()
@@ -273,6 +275,7 @@ Public NotInheritable Class cmdCopyToFirePoints
                 ' wrap up this edit operation
                 If Not pFeatureCursor Is Nothing Then pFeatureCursor.Flush()
                 mEditor.StopOperation(TOOL_NAME)
+                bInOperation = False
                 ' The selection is walked a second time so each copied point gets a label; this
                 ' runs after StopOperation, outside the insert operation.
                 pFIMTLayerInfo = GetFIMTLayerInfo(mMXApp, "AnnoPoints")
@@ -306,7 +309,7 @@ Public NotInheritable Class cmdCopyToFirePoints
             Return True
 
         Catch ex As System.Exception
-            If Not mEditor Is Nothing Then mEditor.AbortOperation()
+            If bInOperation Then mEditor.AbortOperation()
             modCom_Extension.LogError(ex.ToString)
             Return False
 
@@ -338,6 +341,7 @@ Public NotInheritable Class cmdCopyToFirePoints
         Dim pUnitA As clsUnitAssignmentDH
 
         Dim pRowSubtypes As IRowSubtypes
+        Dim bInOperation As Boolean
 
         Try
 
@@ -419,6 +423,7 @@ Public NotInheritable Class cmdCopyToFirePoints
                     ' Each copied feature gets its own edit operation for its attributes, metadata
                     ' and unit assignment.
                     mEditor.StartOperation()
+                    bInOperation = True
 
                     pRowSubtypes = DirectCast(pFeature, IRowSubtypes)
                     pRowSubtypes.InitDefaultValues()
@@ -495,6 +500,7 @@ Public NotInheritable Class cmdCopyToFirePoints
 
                     pFeature.Store()
                     mEditor.StopOperation(TOOL_NAME)
+                    bInOperation = False
                     If Not pTargetLayer Is Nothing Then
                         ' The label text comes from the dialog, so every point copied in one click
                         ' gets the same label; it is added only when the incident has an
@@ -524,7 +530,7 @@ Public NotInheritable Class cmdCopyToFirePoints
             Return True
 
         Catch ex As System.Exception
-            If Not mEditor Is Nothing Then mEditor.AbortOperation()
+            If bInOperation Then mEditor.AbortOperation()
             modCom_Extension.LogError(ex.ToString)
 
             Return False
