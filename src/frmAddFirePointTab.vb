@@ -25,7 +25,7 @@ Friend Class frmAddFirePointTab
 	End Sub
 	
 	Private Sub frmAddFirePointTab_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
-		Cancelled = False
+		Cancelled = True
 	End Sub
 	
 	''' <summary>

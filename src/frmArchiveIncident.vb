@@ -7,9 +7,9 @@ Friend Class frmArchiveIncident
     Dim pWS As Workspace
 
     ''' <summary>
-    ''' The form has no control box, so OK and Cancel are the only ways out. Hide rather than
-    ''' Close keeps the instance alive so the caller can still read Path, FileName, Compact and
-    ''' ArchiveType afterwards.
+    ''' The form has no control box, but Alt+F4 still closes it, and that reads as Cancel. Hide
+    ''' rather than Close keeps the instance alive so the caller can still read Path, FileName,
+    ''' Compact and ArchiveType afterwards.
     ''' </summary>
     Private Sub cmdCancel_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdCancel.Click
         isCancelled = True
@@ -53,7 +53,7 @@ Friend Class frmArchiveIncident
         End If
     End Sub
     Private Sub frmCompactDb_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
-        isCancelled = False
+        isCancelled = True
         chkCompact.CheckState = Windows.Forms.CheckState.Checked
         radDb.Checked = True
         radXml.Checked = False

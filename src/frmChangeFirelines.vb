@@ -166,7 +166,7 @@ Friend Class frmChangeFirelines
     End Sub
     Private Sub frmChangeFireline_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
         Try
-            mCancelled = False
+            mCancelled = True
             m_nFirelineType = 0
             m_nUnitOfMeasure = 0
             ' These must start True to match the designer's Checked state, because

@@ -245,11 +245,12 @@ Private Sub cmdOK_Click(ByVal eventSender As System.Object, ByVal eventArgs As S
         End If
       End If
     End If
-    ' On bad input the form stays open and mCancelled stays False, so the user can correct the
+    ' On bad input the form stays open and mCancelled stays True, so the user can correct the
     ' values and press OK again.
     If Not bOK Then MsgBox(sErrorMsg, vbInformation, "Input Errors") : Exit Sub
-    ' Only Cancel sets mCancelled, so callers tell OK from Cancel by reading Cancelled after the
+    ' Only OK clears mCancelled, so callers tell OK from Cancel by reading Cancelled after the
     ' form hides.
+    mCancelled = False
     Me.Hide()
   Catch ex As Exception
     LogError(ex.ToString)
@@ -258,7 +259,7 @@ End Sub
 
 Private Sub frmChangePoints_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
   On Error Resume Next
-  Me.mCancelled = False
+  Me.mCancelled = True
   ' Load runs on first show and clears m_nPointType, so a value stored by FirepointType or
   ' FirepointTypes before the first show is lost. The combo keeps its items and selection.
   m_nPointType = 0

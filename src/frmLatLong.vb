@@ -1,6 +1,6 @@
 Imports VB = Microsoft.VisualBasic
 Public Class frmLatLong
-	Private m_bCancelled As Boolean 'TRUE if user pressed cancel
+	Private m_bCancelled As Boolean 'TRUE unless user pressed OK
 
 	''' <summary>
 	''' Both fields are first set inside InitializeComponent: setting Checked on optCF_DD and
@@ -10,7 +10,7 @@ Public Class frmLatLong
 	Private eCoordDatum As clsFIMTLatLonPointNET.FIMTLatLonDatum
 
 	Private Sub frmLatLong_Load(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles MyBase.Load
-		m_bCancelled = False
+		m_bCancelled = True
 		Try
 		Catch excep As Exception
 			LogError(excep.ToString)

@@ -213,8 +213,9 @@ Public Class frmLatLong_MoveFPLL
     End Sub
     Private Sub frmLatLong_Load(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles MyBase.Load
         Try
-            ' Cancelled starts False on each load; Cancel or a failed OK sets it to True.
-            mCancelled = False
+            ' Cancelled starts True on each load, so closing the window reads as Cancel; only a
+            ' successful OK sets it to False.
+            mCancelled = True
         Catch ex As Exception
             LogError(ex.ToString)
         End Try

@@ -78,8 +78,8 @@ Friend Class frmOwnerRept
     '=========================================================================
     Private Sub cmdCancel_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdCancel.Click
 
-        ' With no control box, Cancel and OK are the only ways to dismiss the form, and each sets
-        ' Cancelled.
+        ' With no control box, Alt+F4 still closes the form; Load sets Cancelled to True, so that
+        ' reads as Cancel too.
         Cancelled = True
         Me.Hide()
 
@@ -118,6 +118,7 @@ Friend Class frmOwnerRept
     '=========================================================================
     Private Sub frmOwnerRept_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
 
+        Cancelled = True
         Try
 
             txtPath.Enabled = True
