@@ -130,13 +130,11 @@ Public NotInheritable Class cmdChangeFirePointAttributes : Inherits ESRI.ArcGIS.
                     ' Determine if selected feature may be changed.
                     saveCursor = Nothing
                     pSelSet.Search(Nothing, False, saveCursor)
-                    saveCursor = CType(saveCursor, IFeatureCursor)
                     compRel.ManageLifetime(saveCursor)
 
                     pFSelection = CType(currentLayer, IFeatureSelection)
                     pSelSet = pFSelection.SelectionSet
                     pSelSet.Search(Nothing, False, saveCursor)
-                    saveCursor = CType(saveCursor, IFeatureCursor)
                     compRel.ManageLifetime(saveCursor)
                     ' The first feature is read here to fill the dialog. The update loop below
                     ' starts from this same feature and continues down the cursor.
