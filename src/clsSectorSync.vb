@@ -468,7 +468,7 @@ Friend Class clsSectorSync
                 Dim ShiftX As Double = pNewCurve.FromPoint.X - pOldCurve.FromPoint.X
                 Dim ShiftY As Double = pNewCurve.FromPoint.Y - pOldCurve.FromPoint.Y
                 ' It is a move only if the old shape shifted by that offset matches the new shape.
-                Dim pShifted As ESRI.ArcGIS.Geometry.IGeometry = CType(CType(pOldGeometry, IClone).Clone, ESRI.ArcGIS.Geometry.IGeometry)
+                Dim pShifted As ESRI.ArcGIS.Geometry.IGeometry = CType(pOldGeometry, IClone).Clone
                 CType(pShifted, ESRI.ArcGIS.Geometry.ITransform2D).Move(ShiftX, ShiftY)
                 bMoved = CType(pShifted, ESRI.ArcGIS.Geometry.IRelationalOperator).Equals(pNewGeometry)
                 If bMoved Then

@@ -577,9 +577,7 @@ Public Class frmFPAttributes
 
     Private Sub frmFPAttributes_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
         If e.CloseReason = CloseReason.UserClosing AndAlso Me.Visible Then
-            Dim nCancel As Short = 0
-            Dim nMode As Short = 0
-            FormQueryUnload(nCancel, nMode)
+            FormQueryUnload(0, 0)
         End If
     End Sub
 
