@@ -391,13 +391,7 @@ Friend Class clsAssignmentStats
                 pDomain = pField.Domain
                 If TypeOf pDomain Is ICodedValueDomain Then
                     pCodedValueDomain = pDomain
-                    Dim i As Integer
-                    For i = 0 To pCodedValueDomain.CodeCount - 1
-                        If CInt(pCodedValueDomain.Value(i)) = lIndex Then
-                            NameFromCodedValue = pCodedValueDomain.Name(i)
-                            Exit For
-                        End If
-                    Next
+                    NameFromCodedValue = GetNameForCode(pCodedValueDomain, CStr(lIndex))
                 End If
             End If
         Catch ex As Exception

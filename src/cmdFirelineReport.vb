@@ -454,12 +454,7 @@ Public NotInheritable Class cmdFirelineReport
                     pCodedDomain = pDomain
                     ' lIndex is matched against the domain's codes; a field without a coded value
                     ' domain, or a code that is not in it, gives "".
-                    For i As Integer = 0 To pCodedDomain.CodeCount - 1
-                        If CInt(pCodedDomain.Value(i)) = lIndex Then
-                            NameFromCodedValue = pCodedDomain.Name(i)
-                            Exit For
-                        End If
-                    Next
+                    NameFromCodedValue = GetNameForCode(pCodedDomain, CStr(lIndex))
                 End If
             End If
         Catch ex As Exception
