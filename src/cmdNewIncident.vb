@@ -202,8 +202,6 @@ Public NotInheritable Class cmdNewIncident
 
             End With
 
-            frm.Dispose()
-
         Catch ex As Exception
             LogError(ex.ToString)
         Finally
