@@ -60,14 +60,10 @@ Public Class frmAssignmentBreak
     End Property
     Private Sub cmdOK_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdOK.Click
         ' A number outside ±360, such as 40000, is checked before CShort so that it cannot
-        ' throw.
+        ' throw. Out-of-range angles become 0: 400 gives 0, not 360 or 40.
         If IsNumeric(txtAngle.Text) AndAlso Math.Abs(CDbl(txtAngle.Text)) <= 360 Then
             mAngleValue = CShort(txtAngle.Text)
         Else : mAngleValue = 0
-        End If
-        ' Out-of-range angles become 0: 400 gives 0, not 360 or 40.
-        If mAngleValue > 360 Or mAngleValue < -360 Then
-            mAngleValue = 0
         End If
         mCancelled = False
         ' Hiding keeps the form alive so callers can read its properties after ShowDialog returns.
