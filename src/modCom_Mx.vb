@@ -432,11 +432,11 @@ Public Module modCom_Mx
                 If pDataset.Type = ESRI.ArcGIS.Geodatabase.esriDatasetType.esriDTFeatureClass Then
                     Dim pFc As IFeatureClass = pDataset
                     If pFc.FeatureType = esriFeatureType.esriFTAnnotation Then
-                        ' The alias name is matched against the schema class names, and the same
-                        ' alias opens the layer below.
-                        If Not IsFIMTLayer(pFc.AliasName, pLayerDict) Then
+                        ' The class name is matched against the schema class names, and the same
+                        ' name opens the layer below.
+                        If Not IsFIMTLayer(pDataset.Name, pLayerDict) Then
                             pFDOFactory = New FDOGraphicsLayerFactory
-                            pFcLayer = pFDOFactory.OpenGraphicsLayer(pWksp, Nothing, pFc.AliasName)
+                            pFcLayer = pFDOFactory.OpenGraphicsLayer(pWksp, Nothing, pDataset.Name)
                             pFcLayer.Visible = True
                             pCompositeLayer2 = pFcLayer
                             pCompositeLayer2.Expanded = False
@@ -452,9 +452,9 @@ Public Module modCom_Mx
                         If pSubDataset.Type = esriDatasetType.esriDTFeatureClass Then
                             Dim pFc As IFeatureClass = pSubDataset
                             If pFc.FeatureType = esriFeatureType.esriFTAnnotation Then
-                                If Not IsFIMTLayer(pFc.AliasName, pLayerDict) Then
+                                If Not IsFIMTLayer(pSubDataset.Name, pLayerDict) Then
                                     pFDOFactory = New FDOGraphicsLayerFactory
-                                    pFcLayer = pFDOFactory.OpenGraphicsLayer(pWksp, Nothing, pFc.AliasName)
+                                    pFcLayer = pFDOFactory.OpenGraphicsLayer(pWksp, Nothing, pSubDataset.Name)
                                     pFcLayer.Visible = True
                                     pCompositeLayer2 = pFcLayer
                                     pCompositeLayer2.Expanded = False
