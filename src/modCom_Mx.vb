@@ -331,6 +331,7 @@ Public Module modCom_Mx
                     If pFIMTLayerInfo.LayerAddOrder = iLayerNumber Then
                         'load these layers only (if they exist) for current layers
                         pLayer = CreateFIMTLayer(pWksp, pFIMTLayerInfo.ClassName, modResources.ResourceFolder & "Layers\" & pFIMTLayerInfo.LayerFileName)
+                        If pLayer Is Nothing Then Continue Do
                         pFClayer = pLayer
                         pFClayer.Selectable = True
 
@@ -370,6 +371,7 @@ Public Module modCom_Mx
                     If pFIMTLayerInfo.LayerAddOrder = iLayerNumber Then
                         'load these layers only (if they exist) for HISTORY layers
                         pLayer = CreateFIMTLayer(pWksp, pFIMTLayerInfo.HistoryClassName, modResources.ResourceFolder & "Layers\" & pFIMTLayerInfo.LayerFileName)
+                        If pLayer Is Nothing Then Continue Do
                         pFClayer = pLayer
                         ' History layers are not selectable, so selection tools pick only current
                         ' features.
