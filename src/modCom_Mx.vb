@@ -569,7 +569,7 @@ Public Module modCom_Mx
                     pLayer = CreateFIMTLayer(pWksp, pFIMTLayerInfo.ClassName, modResources.ResourceFolder & "Layers\" & pFIMTLayerInfo.LayerFileName)
                     ' Recreated layers go to the top level of the map, not into the incident group
                     ' layers.
-                    pMap.AddLayer(pLayer)
+                    If pLayer IsNot Nothing Then pMap.AddLayer(pLayer)
                 End If
                 ' The layer info is refreshed even when the layer was found, so it points at the
                 ' layer in the map.
@@ -579,7 +579,7 @@ Public Module modCom_Mx
                 pLayer = FindFIMTLayer(pMap, pFIMTLayerInfo.HistoryClassName, pFIMTInfo.IncidentWorkspace)
                 If pLayer Is Nothing Then
                     pLayer = CreateFIMTLayer(pWksp, pFIMTLayerInfo.HistoryClassName, modResources.ResourceFolder & "Layers\" & pFIMTLayerInfo.LayerFileName)
-                    pMap.AddLayer(pLayer)
+                    If pLayer IsNot Nothing Then pMap.AddLayer(pLayer)
                 End If
                 ' Same check for the history class, which uses the same layer file as the current
                 ' class.
