@@ -521,6 +521,8 @@ Public Module modCom_Mx
                     pLegendGroup.Visible = False
                 Else
                     pFIMMapLayer = New FeatureLayer
+                    ' A layer gets its renderer, and so its legend, from its class.
+                    pFIMMapLayer.FeatureClass = pFClass
                     pLegendGroup = CType(pFIMMapLayer, ILegendInfo).LegendGroup(0)
                     pLegendGroup.Visible = False
                 End If
