@@ -271,6 +271,8 @@ Public Class clsCreateFirePerimeterTaskNet
 
                 With frmPerimeterType
                     StoreAttribute(pPgnFeat, nLabelIdx, .Feature_Label)
+                    StoreAttribute(pPgnFeat, nNameIdx, .FireName)
+                    StoreAttribute(pPgnFeat, nNumIdx, .FireNumber)
                     StoreAttribute(pPgnFeat, nUnitIdx, .UnitID)
                     StoreAttribute(pPgnFeat, nFireClassIdx, .FireClassCode)
                     StoreAttribute(pPgnFeat, nFireBurnIdx, .BurnCode)
