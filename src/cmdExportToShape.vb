@@ -155,8 +155,7 @@ Public NotInheritable Class cmdExportToShape
                                 ' CopyFeatures writes ShapeCopy geometry unchanged, so the
                                 ' coordinates stay in the source's system.
                                 CopySpatialReference(pLayer.FeatureClass, pFeatClass)
-                                CopyFeatures(pLayer.FeatureClass, pFeatClass, Outpath, fldDict)
-                                i += CType(1, Short)
+                                If CopyFeatures(pLayer.FeatureClass, pFeatClass, Outpath, fldDict) Then i += CType(1, Short)
                             End If
                         End If
                     End If
@@ -168,8 +167,7 @@ Public NotInheritable Class cmdExportToShape
                             pFeatClass = CopyShapeFile(shapefolder, clyr.HistShapeFileName, Outpath, FileName)
                             If pFeatClass IsNot Nothing Then
                                 CopySpatialReference(pLayer.FeatureClass, pFeatClass)
-                                CopyFeatures(pLayer.FeatureClass, pFeatClass, Outpath, fldDict)
-                                i += CType(1, Short)
+                                If CopyFeatures(pLayer.FeatureClass, pFeatClass, Outpath, fldDict) Then i += CType(1, Short)
                             End If
                         End If
                     End If
@@ -194,8 +192,9 @@ Public NotInheritable Class cmdExportToShape
     ''' null values are skipped, and the OID is left for the target to assign. A field with no
     ''' FieldDict entry goes to the same-named target field. A field with an entry goes to its
     ''' ShapeFieldName. Target fields that are not found are dropped.
+    ''' Returns False when a step fails, so that file is not counted as written.
     ''' </summary>
-    Private Sub CopyFeatures(ByRef pFromFC As IFeatureClass, ByRef pToFC As IFeatureClass, ByRef DestFolder As String, ByRef FieldDict As ListDictionary)
+    Private Function CopyFeatures(ByRef pFromFC As IFeatureClass, ByRef pToFC As IFeatureClass, ByRef DestFolder As String, ByRef FieldDict As ListDictionary) As Boolean
         Try
             Dim pOutWrksp As IWorkspace
             Dim pOutWrkspEdit As IWorkspaceEdit
@@ -312,11 +311,12 @@ Public NotInheritable Class cmdExportToShape
             pToFeatBuf = Nothing
             pOutWrkspEdit = Nothing
             pOutWrksp = Nothing
+            Return True
         Catch ex As Exception
             LogError(ex.ToString)
-
+            Return False
         End Try
-    End Sub
+    End Function
 
     ''' <summary>
     ''' Copies the template SourceShapefile from SourceFolder into DestFolder, then renames it to
