@@ -248,14 +248,13 @@ Public NotInheritable Class cmdCopyToFireLines
                         ' pRecFeatures.
                         lRecID = pFeatureCursor.InsertFeature(pFeatureBuffer)
                         pRecFeatures.Add(lRecID)
+                        ' The cursors are opened with buffering, so each is flushed before the
+                        ' next is opened, while the edit operation is still open.
+                        pFeatureCursor.Flush()
 
                         j = j + 1
                         m_FF = pEnumFeature.Next
                     Loop
-
-                    ' The cursors were opened with buffering, so rows may not reach the table
-                    ' until a flush or release.
-                    pFeatureCursor.Flush()
 
                     '   Stop Editing
                     mEditor.StopOperation(TOOL_NAME)
@@ -355,6 +354,7 @@ Public NotInheritable Class cmdCopyToFireLines
 
                         '   Create a Feature Cursor object to hold in memory features
                         pFeatureCursor = pfc.Insert(True)
+                        rls.ManageLifetime(pFeatureCursor)
 
                         pFeature = pFeatureBuffer
                         ' On this path only the shape is taken from the source feature. None of
@@ -403,6 +403,7 @@ Public NotInheritable Class cmdCopyToFireLines
                         Dim lRecID As Integer
                         lRecID = pFeatureCursor.InsertFeature(pFeatureBuffer)
                         pRecFeatures.Add(lRecID)
+                        pFeatureCursor.Flush()
 
                         j = j + 1
                         m_FF = pEnumFeature.Next
