@@ -91,7 +91,7 @@ Friend Class frmIncidentSymbols
 
                 '    turn the dictionary into a sorted list of layers
                 Dim smpleLayers = (From item In mLayerDict
-                             Skip While item.Value.SymbolDialogOrder < 1).ToList()
+                             Where item.Value.SymbolDialogOrder >= 1).ToList()
                 smpleLayers.Sort(Function(item1, item2) item1.Value.SymbolDialogOrder.CompareTo(item2.Value.SymbolDialogOrder))
 
                 Dim sortedKeys = (From item In smpleLayers
