@@ -101,6 +101,8 @@ Public Class frmAssignmentBreak
         Dim mAss As clsDomainCntlItem
         Dim strValue As String
         mAss = CType(cmbAssignmentBreak.SelectedItem, clsDomainCntlItem)
+        ' Clearing the items for a second Workspace leaves no item selected.
+        If mAss Is Nothing Then Exit Sub
         strValue = mAss.Value
         If IsNumeric(strValue) Then
             mAssignmentBreakCode = CType(strValue, Short)
