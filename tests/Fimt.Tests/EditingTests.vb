@@ -133,6 +133,8 @@ Public Class EditingTests
     Public Sub CreateFirePolygonWithAreaClassAndSector()
         Edit(Sub(ws)
                  Dim size As String = Nothing
+                 ' The fire's name and number come from the task, with Update Fire Names' auto-update off.
+                 AutoUpdateFireName(False)
                  Click("cmdCreateFirePerimeter")
                  Dim answers As New Dialogs()
                  answers.Answer("Fire Perimeter Attributes",
@@ -142,9 +144,14 @@ Public Class EditingTests
                          Dialogs.Press(f, "cmdOk")
                      End Sub)
                  ' A square of 400 m a side on the grid: 16.01 ha on the ground, 39.6 acres, class C.
-                 Sketch(answers, Square(100, 100, 400))
+                 Try
+                     Sketch(answers, Square(100, 100, 400))
+                 Finally
+                     AutoUpdateFireName(True)
+                 End Try
                  Dim polygon = Rows(ws, "FirePolygon").Single()
                  Assert.Equal("Ridge fire", polygon.Value(polygon.Fields.FindField("Label")))
+                 Assert.Equal({"Ridge", "42"}, {polygon.Value(polygon.Fields.FindField("Fire_Name")), polygon.Value(polygon.Fields.FindField("Fire_Num"))})
                  Assert.Equal(3, CInt(polygon.Value(polygon.Fields.FindField("FireClass"))))
                  Assert.Contains("39.6", size)
                  Assert.Equal(160000.0, CType(CType(polygon, IFeature).Shape, IArea).Area, 3)
@@ -402,6 +409,15 @@ Public Class EditingTests
         Dim box = Dialogs.Ctl(Of ComboBox)(f, combo)
         box.SelectedIndex = box.FindStringExact(text)
         Assert.True(box.SelectedIndex >= 0, text & " is not offered in " & combo)
+    End Sub
+
+    ''' <summary>Turns Update Fire Names' auto-update on or off through its dialog.</summary>
+    Private Shared Sub AutoUpdateFireName(ByVal value As Boolean)
+        Click("cmdUpdateFireName", New Dialogs().Answer("Update Fire Name and Number",
+            Sub(f)
+                Dialogs.Ctl(Of CheckBox)(f, "chkAutoUpdate").Checked = value
+                Dialogs.Press(f, "btnOk")
+            End Sub))
     End Sub
 
     ''' <summary>The corners of a square of view pixels, from its upper left corner.</summary>

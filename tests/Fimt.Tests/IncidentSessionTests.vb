@@ -102,17 +102,27 @@ Public Class IncidentSessionTests
     <Fact>
     Public Sub OpenIncidentBrowsesToTheDatabaseAndLoadsItsLayers()
         Dim gdb = Incident("Ember", True)
+        ' Another annotation class, its alias apart from its name, and a history class missing: the
+        ' missing one is reported, the rest load, and opening the loaded incident again verifies them.
+        Dim ws = CType(New FileGDBWorkspaceFactory().OpenFromFile(gdb, 0), IFeatureWorkspace)
+        Dim labels = New FDOGraphicsLayerFactory().CreateAnnotationLayer(ws, ws.OpenFeatureDataset("incident"), "Labels", Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False, True, Nothing, "")
+        CType(CType(labels, IFeatureLayer).FeatureClass, IClassSchemaEdit).AlterAliasName("Map Labels")
+        CType(ws.OpenFeatureClass("Hist_AnnoBreaks"), IDataset).Delete()
         Guarded(AddressOf App.MxDocument.CreateNew)
-        Dim answers As New Dialogs()
-        answers.Answer("Open Incident Geodatabase",
-            Sub(f)
-                Dialogs.Press(f, "cmdBrowse")
-                Dialogs.Press(f, "cmdOpen")
-            End Sub)
-        answers.Answer("Browse Personal GeoDatabases", Sub(f) Fill(f, gdb))
-        Click("cmdOpenIncident", answers)
-        Assert.Equal(gdb, Info.IncidentWorkspace.PathName)
-        Assert.Contains("Ember::U1::42", Layers().Select(Function(l) l.Name))
+        For pass = 1 To 2
+            Dim answers As New Dialogs()
+            answers.Answer("Open Incident Geodatabase",
+                Sub(f)
+                    Dialogs.Press(f, "cmdBrowse")
+                    Dialogs.Press(f, "cmdOpen")
+                End Sub)
+            answers.Answer("Browse Personal GeoDatabases", Sub(f) Fill(f, gdb)).Message("No")
+            Click("cmdOpenIncident", answers)
+            Assert.Equal(gdb, Info.IncidentWorkspace.PathName)
+            Assert.Contains("Ember::U1::42", Layers().Select(Function(l) l.Name))
+            Assert.Contains("Map Labels", Layers().Select(Function(l) l.Name))
+            Assert.NotNull(Info.LayerDict("AnnoBreaks").CurrentLayer)
+        Next
     End Sub
 
     <Fact>
