@@ -152,6 +152,7 @@ Public Class clsCreateFirePerimeterTaskNet
         Dim nLabelIdx As Integer
         Dim nNameIdx As Integer
         Dim nNumIdx As Integer
+        Dim nFireUnitIdx As Integer
         Dim nUnitIdx As Integer
         Dim nFireClassIdx As Integer
         Dim nFireBurnIdx As Integer
@@ -262,6 +263,7 @@ Public Class clsCreateFirePerimeterTaskNet
                 nLabelIdx = pFCFields.FindField("Label")
                 nNameIdx = pFCFields.FindField("Fire_Name")
                 nNumIdx = pFCFields.FindField("Fire_Num")
+                nFireUnitIdx = pFCFields.FindField("Unit_ID")
                 nUnitIdx = pFCFields.FindField("UnitID")
                 nFireClassIdx = pFCFields.FindField("FireClass")
                 nFireBurnIdx = pFCFields.FindField("BurnCode")
@@ -273,6 +275,7 @@ Public Class clsCreateFirePerimeterTaskNet
                     StoreAttribute(pPgnFeat, nLabelIdx, .Feature_Label)
                     StoreAttribute(pPgnFeat, nNameIdx, .FireName)
                     StoreAttribute(pPgnFeat, nNumIdx, .FireNumber)
+                    StoreAttribute(pPgnFeat, nFireUnitIdx, .FireUnit_ID)
                     StoreAttribute(pPgnFeat, nUnitIdx, .UnitID)
                     StoreAttribute(pPgnFeat, nFireClassIdx, .FireClassCode)
                     StoreAttribute(pPgnFeat, nFireBurnIdx, .BurnCode)

@@ -133,7 +133,7 @@ Public Class EditingTests
     Public Sub CreateFirePolygonWithAreaClassAndSector()
         Edit(Sub(ws)
                  Dim size As String = Nothing
-                 ' The fire's name and number come from the task, with Update Fire Names' auto-update off.
+                 ' The fire's name, number and unit come from the task, with Update Fire Names' auto-update off.
                  AutoUpdateFireName(False)
                  Click("cmdCreateFirePerimeter")
                  Dim answers As New Dialogs()
@@ -151,7 +151,7 @@ Public Class EditingTests
                  End Try
                  Dim polygon = Rows(ws, "FirePolygon").Single()
                  Assert.Equal("Ridge fire", polygon.Value(polygon.Fields.FindField("Label")))
-                 Assert.Equal({"Ridge", "42"}, {polygon.Value(polygon.Fields.FindField("Fire_Name")), polygon.Value(polygon.Fields.FindField("Fire_Num"))})
+                 Assert.Equal({"Ridge", "42", "U1"}, {"Fire_Name", "Fire_Num", "Unit_ID"}.Select(Function(n) CStr(polygon.Value(polygon.Fields.FindField(n)))))
                  Assert.Equal(3, CInt(polygon.Value(polygon.Fields.FindField("FireClass"))))
                  Assert.Contains("39.6", size)
                  Assert.Equal(160000.0, CType(CType(polygon, IFeature).Shape, IArea).Area, 3)
