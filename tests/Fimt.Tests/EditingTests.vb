@@ -413,11 +413,7 @@ Public Class EditingTests
 
     ''' <summary>Turns Update Fire Names' auto-update on or off through its dialog.</summary>
     Private Shared Sub AutoUpdateFireName(ByVal value As Boolean)
-        Click("cmdUpdateFireName", New Dialogs().Answer("Update Fire Name and Number",
-            Sub(f)
-                Dialogs.Ctl(Of CheckBox)(f, "chkAutoUpdate").Checked = value
-                Dialogs.Press(f, "btnOk")
-            End Sub))
+        Click("cmdUpdateFireName", New Dialogs().Answer("Update Fire Name and Number", Sub(f) Toggle(f, "chkAutoUpdate", value, "btnOk")))
     End Sub
 
     ''' <summary>The corners of a square of view pixels, from its upper left corner.</summary>

@@ -318,12 +318,6 @@ Public Class IncidentDataTests
         Return CType(CType(ws.OpenFeatureClass(className), IMetadata).Metadata, ESRI.ArcGIS.esriSystem.XmlPropertySet).GetXml()
     End Function
 
-    ''' <summary>Sets the form's check box and presses its button.</summary>
-    Private Shared Sub Toggle(ByVal f As Form, ByVal box As String, ByVal value As Boolean, ByVal button As String)
-        Dialogs.Ctl(Of CheckBox)(f, box).Checked = value
-        Dialogs.Press(f, button)
-    End Sub
-
     ''' <summary>A new incident with an edit session on its geodatabase, as the host's Editor menu starts it.</summary>
     Private Shared Function EditIncident() As IFeatureWorkspace
         Dim ws = New AccessWorkspaceFactory().OpenFromFile(NewIncident(), 0)

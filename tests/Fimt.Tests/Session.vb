@@ -170,6 +170,12 @@ Public Module Session
         Dialogs.Press(f, "cmdOK")
     End Sub
 
+    ''' <summary>Sets the form's check box and presses its button.</summary>
+    Public Sub Toggle(ByVal f As Form, ByVal box As String, ByVal value As Boolean, ByVal button As String)
+        Dialogs.Ctl(Of CheckBox)(f, box).Checked = value
+        Dialogs.Press(f, button)
+    End Sub
+
     ''' <summary>A new folder in the temp folder.</summary>
     Public Function NewFolder() As String
         Dim folder = IO.Path.Combine(IO.Path.GetTempPath(), "incident_" & Guid.NewGuid().ToString("N").Substring(0, 8))
